@@ -1,0 +1,194 @@
+Imports MapWinGIS
+Imports System.Windows.Forms
+
+''' <summary>
+''' Creates layers
+''' </summary>
+''' <remarks>A layer is a container for categories.  </remarks>
+Public Class PolylineLayer
+    Implements ILayer
+
+    Private Const constLocationID As String = "LocationID"
+    Private Const constDate As String = "Date"
+
+    Private _map As MapControl = Nothing
+    Private _axMap As AxMapWinGIS.AxMap
+    Private _sShapefile As String
+    Private _dt As DataTable
+    Private _pRenderer As IRenderer
+    Private _handle As Integer
+    Private _ReportLocation As String = constLocationID
+    Private _SpatialFeaturesLocationIDFieldName As String = constLocationID
+    Private _DateFieldName As String = constDate
+    Private _CurrentDate As DateTime
+    Private _fldIndex As Integer 'the index of the field that defines a location ID
+    Private _ReprojectedShapefile As Shapefile = Nothing
+    Property ReportLocationIDFieldName As String
+        Get
+            Return _ReportLocation
+        End Get
+        Set(value As String)
+            _ReportLocation = value
+        End Set
+    End Property
+    ''' <summary>
+    ''' This is the field in the LOCATION Shapefile which defines a Location
+    ''' </summary>
+    Property SpatialFeaturesLocationIDFieldName As String Implements ILayer.SpatialFeaturesLocationIDFieldName
+        Get
+            Return _SpatialFeaturesLocationIDFieldName
+        End Get
+        Set(value As String)
+            _SpatialFeaturesLocationIDFieldName = value
+        End Set
+    End Property
+    ''' <summary>
+    ''' This is the field in the DATA CSV file which defines the date
+    ''' </summary>
+    Property DateFieldName As String Implements ILayer.DateFieldName
+        Get
+            Return _DateFieldName
+        End Get
+        Set(value As String)
+            _DateFieldName = value
+        End Set
+    End Property
+
+
+    ''' <summary>
+    ''' Only the first assignment takes effect. It runs Initialize once, so later assignments are
+    ''' ignored.
+    ''' </summary>
+    Public Property map As MapControl Implements ILayer.map
+        Get
+            Return _map
+        End Get
+        Set(value As MapControl)
+            If _map Is Nothing Then
+                _map = value
+                _axMap = _map.AxMap
+
+                Initialize()
+            End If
+        End Set
+    End Property
+
+    Public Property CurrentDate As Date Implements ILayer.CurrentDate
+        Get
+            Return _CurrentDate
+        End Get
+        Set(value As Date)
+            _CurrentDate = value
+        End Set
+    End Property
+
+    Public Sub New(ByVal sShapefile As String, ByVal dt As DataTable, ByVal pRenderer As IRenderer)
+        _sShapefile = sShapefile
+        _dt = dt
+        _pRenderer = pRenderer
+    End Sub
+
+    Private Sub Initialize()
+
+        Dim shapefile As New MapWinGIS.Shapefile
+
+        ' When the file cannot be opened, no map layer is added and no exception is raised.
+        If Not shapefile.Open(_sShapefile) Then
+            Exit Sub
+        End If
+
+        'Reproject if necessary
+        Dim projection As New GeoProjection
+        projection.ImportFromEPSG(_map.ProjectionEPSG)
+        projection.ImportFromWKT(_map.ProjectionWKT)
+        Dim cnt As Integer = 0
+        ' cnt receives the number of shapes reprojected; nothing reads it afterwards.
+        _ReprojectedShapefile = shapefile.Reproject(projection, cnt)
+
+        'Find the index of the LocationID field
+        _fldIndex = _ReprojectedShapefile.Table.FieldIndexByName(_SpatialFeaturesLocationIDFieldName)
+        ' FieldIndexByName returns -1 when no field has that name.
+        If _fldIndex = -1 Then
+            Throw New System.Exception("The requested field does not exist in the shapefile")
+        End If
+
+        'Now that we know the tabular data corresponds to the spatial data, we can delete
+        'all locations that are not in the datatable
+        DeleteUnnecessaryShapes()
+
+        ' Shapes are deleted before the layer is added, so the map receives only shapes that have
+        ' a matching data row.
+        _handle = _axMap.AddLayer(_ReprojectedShapefile, True)
+
+
+        'Set colors
+        SetSymbology(_ReprojectedShapefile)
+
+    End Sub ' Initialize
+
+    'Loop through all the shapes and delete the ones that do not correspond to an observed location in the data table
+    Private Sub DeleteUnnecessaryShapes()
+
+        _ReprojectedShapefile.StartEditingShapes()
+        Dim iShp As Integer
+        ' Walking from the last index down keeps the indices of the shapes not yet visited valid
+        ' after a deletion.
+        For iShp = _ReprojectedShapefile.NumShapes - 1 To 0 Step -1
+            ' Location IDs must be numeric. An empty or non-numeric cell throws
+            ' InvalidCastException here.
+            Dim CurrentLocationID As Integer = CType(_ReprojectedShapefile.CellValue(_fldIndex, iShp), Integer)
+            'check if this location ID is in the data table
+            Dim arrRows As DataRow() = _dt.Select(_SpatialFeaturesLocationIDFieldName & " = " & CurrentLocationID.ToString)
+            ' The filter reads like "LocationID = 42", so the data table needs a column named like
+            ' the shapefile field.
+            If arrRows.Length = 0 Then
+                'this location ID is NOT in the data table
+                _ReprojectedShapefile.EditDeleteShape(iShp)
+            End If
+        Next
+        _ReprojectedShapefile.StopEditingShapes()
+
+    End Sub ' DeleteUnnecessaryShapes
+
+    'Visual data exploration via categories, each with a color
+    'Categories will be given a unique color for ordinal values OR values within a range (for interval or ratio data)
+    'Note that the calculation of the range and breakdown into categories should be done in the data layer and passed
+    'to this method through a renderer.
+    Sub SetSymbology(ByVal shapefile As MapWinGIS.Shapefile)
+
+        Dim CurrentLocationID As Integer
+        Dim iShp As Integer
+        'generate categories based on the unique values in the LocationID field
+        shapefile.Categories.Generate(_fldIndex, tkClassificationType.ctUniqueValues, 0)
+        ' Generate makes one category per distinct location ID, named by the value as text.
+        ' ApplyExpressions assigns shapes to those categories.
+        shapefile.Categories.ApplyExpressions()
+        'Loop through the categories, get the LocationID from the category name.
+        'Set the color based on this LocationID
+        For iShp = 0 To shapefile.NumShapes - 1
+            ' The category name must convert to Integer.
+            CurrentLocationID = CType(shapefile.Categories.Item(iShp).Name, Integer)
+            Dim arrRows As DataRow() = _dt.Select(_SpatialFeaturesLocationIDFieldName & " = " & CurrentLocationID.ToString)
+            ' Only a location with exactly one data row is styled. Locations with several rows
+            ' keep the generated style.
+            If arrRows.Length = 1 Then
+                Dim oSpatialSymbology As cSpatialSymbology = _pRenderer.GetSymbology(arrRows(0))
+                ' Only line colour, transparency and width are set, since a polyline has no fill.
+                ' RGB(255, 128, 0) gives 255 + 128*256 = 33023.
+                Dim BorderColor As Integer = RGB(oSpatialSymbology.BorderRed, oSpatialSymbology.BorderGreen, oSpatialSymbology.BorderBlue)
+
+                Dim shape As MapWinGIS.Shape = shapefile.Shape(iShp)
+                shapefile.Categories.Item(iShp).DrawingOptions.LineColor = Convert.ToUInt32(BorderColor)
+                shapefile.Categories.Item(iShp).DrawingOptions.LineTransparency = Convert.ToUInt32(oSpatialSymbology.BorderAlpha)
+                ' Convert.ToUInt32 throws OverflowException on a negative alpha or size.
+                shapefile.Categories.Item(iShp).DrawingOptions.LineWidth = Convert.ToUInt32(oSpatialSymbology.SizeMin)
+            End If
+        Next
+
+        ' One refresh after all categories are styled.
+        _axMap.Refresh()
+    End Sub ' SetSymbology
+
+    Public Event SpatialVisualizationExceptionThrown As ILayer.SpatialVisualizationExceptionThrownEventHandler Implements ILayer.SpatialVisualizationExceptionThrown
+
+End Class

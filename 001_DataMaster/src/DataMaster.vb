@@ -27,6 +27,8 @@ Public Class DataMaster
   Public Enum enumOutputWriteStatus
     SUCCESS = 0
     FAILURE = 1
+    WroteOK = SUCCESS
+    FailedWrite = FAILURE
   End Enum
 
   Private m_oSQL As CDT

@@ -29,6 +29,15 @@ Public Class DataMaster
     FAILURE = 1
     WroteOK = SUCCESS
     FailedWrite = FAILURE
+    eOk = SUCCESS
+    WriteSuccess = SUCCESS
+    FINISHED_WITH_ALL_SUCCESSFULL_WRITES = SUCCESS
+    eSaveNotOk = FAILURE
+    ERR_UPDATING_DB = FAILURE
+    FINISHED_WITH_FAILED_WRITES = FAILURE
+    Fail = FAILURE
+    Undefined = FAILURE
+    Unknown = FAILURE
   End Enum
 
   Private m_oSQL As CDT
@@ -47,6 +56,34 @@ Public Class DataMaster
     ' ---and other reader which is not as human parser friendly.
     ePhysicalData = -1000
     '-- for every data kind, we'll note it in DataOut_DataKinds, but the MetaDataTypeID will not be defined in this table, but here instead. 
+
+    ' Callers' names: a data instance is an input assumption, a threshold set a hazard threshold.
+    DataInstance = eInputAssumptions
+    DataInstanceID = eInputAssumptions
+    DataInstanceDetail = eInputAssumptions
+    DataSet = eInputAssumptions
+    FS_TWSettings = eInputAssumptions
+    FS_Strata = eInputAssumptions
+    XSecInfoInstace = eInputAssumptions
+    RuleSet = eInputAssumptions
+    wua = eInputAssumptions
+    mdt_DataTable = eInputAssumptions
+    mdtDouble = eInputAssumptions
+    PM_Input = eInputAssumptions
+    Threshold = eHazardThresholds
+    ThresholdID = eHazardThresholds
+    HazardThresholdID = eHazardThresholds
+    ThresholdSetDetail = eHazardThresholds
+    FS_TWThresholds = eHazardThresholds
+    mdt_Threshold = eHazardThresholds
+    ScalarValue = eHazardThresholds
+    ThreshSeedStatus = eHazardThresholds
+    Flow = ePhysicalData
+    WaterTemperature = ePhysicalData
+    Sediment = ePhysicalData
+    MeanderMigration = ePhysicalData
+    EC = ePhysicalData
+    Stage = ePhysicalData
   End Enum
 
   Public Enum enumPMID
@@ -137,6 +174,117 @@ Public Class DataMaster
     eDATA_MatrixEC = 501
     eDATA_Sediment = 6
     eDATA_MeanderBankErosion = 502
+
+    ' Names the models and SubmodelFactory use for the IDs above.
+    Riparian = eSacFC1
+    RiparianAnnualRollup_Mortality = eSacFC2
+    pmidLwdWaterway = eSacLWD
+    PMID_TW1 = eDeltaTW1
+    PMID_TW2 = eDeltaTW2
+    PMID_TW3 = eDeltaTW3
+    FSLS1_ABUNDANCE_INDEX = eDeltaLS1
+    DS1_DeltaSmelt = eDeltaDS1
+    DS2_DeltaSmelt = eDeltaDS2
+    DS4_DeltaSmelt = eDeltaDS4
+    BankSwallow = eSacBASW1
+    BankSwallow_NoESTSafeguards = eSacBASW2
+    GreenSturgeon = eSacGS1
+    DeltaSmelt = eDeltaDS1
+    WBR_TJBR_DO = eDeltaDS2
+    DeltaSmeltExportCurve = eDeltaDS4
+    CTidalWetlands = eDeltaTW1
+    CTidalWetlands_NSS = eDeltaTW2
+    TidalWetlands = eDeltaTW3
+    LongFinSmelt = eDeltaLS1
+    ' SubmodelFactory's other PMIDs, each a value of its own.
+    DCC_Iterative = 200
+    FMWT = 201
+    CWUASpawning = 202
+    CWUASpawning_NSS = 203
+    CWUASpawning_NoESTSafeguards = 204
+    CWUASpawning_Future = 205
+    CWUASpawning_NoESTSafeguards_Future = 206
+    CWUARearing = 207
+    CWUARearing_NSS = 208
+    CWUARearing_NoESTSafeguards = 209
+    CWUARearing_Future = 210
+    CWUARearing_NoESTSafeguards_Future = 211
+    CEggSurvival = 212
+    CEggSurvival_NSS = 213
+    CEggSurvival_NoESTSafeguards = 214
+    CEggSurvival_Future = 215
+    CEggSurvival_NoESTSafeguards_Future = 216
+    CJuvStranding = 217
+    CJuvStranding_NSS = 218
+    CJuvStranding_NoESTSafeguards = 219
+    CJuvStranding_Future = 220
+    CJuvStranding_NoESTSafeguards_Future = 221
+    CReddScour = 222
+    CReddScour_NSS = 223
+    CReddScour_NoESTSafeguards = 224
+    CReddScour_Future = 225
+    CReddScour_NoESTSafeguards_Future = 226
+    CReddDewater = 227
+    CReddDewater_NSS = 228
+    CReddDewater_NoESTSafeguards = 229
+    CReddDewater_Future = 230
+    CReddDewater_NoESTSafeguards_Future = 231
+    DSM2Hydro = 232
+    DSM2QUAL = 233
+    FPTDelta = 234
+    DSM2Particle = 235
+    RiparianInitiation = 236
+    RBDDInitialConditions = 237
+    CWQMProjectedDMs = 238
+    Dayflow = 239
+    FPTDeltaExpCntrl = 240
+    FPTDeltaExpExist = 241
+    FPTDeltaExpFuture = 242
+    RBDD = 243
+    LSJRM = 244
+    SacRiverRegionalizedAspCurve = 245
+    StgIncreaseUnmetDMs = 246
+    RiparianInitiationHighPulse = 247
+    StaticSacFlow = 248
+    StaticDeltExportFlow = 249
+    StaticSanJoaquinFlow = 250
+    LSJRM_MedWY = 251
+    LSJRM_Orig_MedWY = 252
+    LSJRM_OptimApril_MedWY = 253
+    LSJRM_OptimMay_MedWY = 254
+    WBR_TJBR_Juv_DO = 255
+    SplittailSpawningHabExtent = 256
+    WBR_TJBR_SalmonSurv = 257
+    CWQMFuture = 258
+    RiparianInitiationMoveSTS = 259
+    RiparianMoveSTS = 260
+    RiparianHighPulse = 261
+    CWQMExist = 262
+    CWQMFutureMinRelease8000TAF = 263
+    CWQMFutureSWPDMIN07 = 264
+    CWQMFutureSWPDMAX07 = 265
+    CWQMExistCPPMIN07 = 266
+    CWQMFutureCPPMIN07_401 = 267
+    CWQMFutureCPPMIN07_4011500 = 268
+    CWQMFutureCPPMIN07_8000TAF = 269
+    CSDeltaSmolt = 270
+    CSDeltaSmolt_NSS = 271
+    CSDeltaSmolt_NoESTSafeguards = 272
+    CSDeltaSmolt_Future = 273
+    CSDeltaSmolt_NoESTSafeguards_Future = 274
+    CSDeltaSmolt_Iterative = 275
+    CSDeltaSmolt_NSS_Iterative = 276
+    CSDeltaSmolt_NoESTSafeguards_Iterative = 277
+    CSDeltaSmolt_Future_Iterative = 278
+    CSDeltaSmolt_NoESTSafeguards_Future_Iterative = 279
+    CSDeltaSmolt_Sens01 = 280
+    CSDeltaSmolt_Sens02 = 281
+    CSDeltaSmolt_Sens03 = 282
+    CSDeltaSmolt_Sens04 = 283
+    CSDeltaSmolt_Sens05 = 284
+    DailyTrucking = 285
+    AltWhisperMoS = 286
+    Granular = 287
   End Enum
 
   Public Sub New()

@@ -343,6 +343,11 @@ Public Module MUtilitiesGeneral
 		colorGreen = 1
 		colorYellow = 2
 		colorRed = 3
+		Good = colorGreen : enumGood = colorGreen : tcGood = colorGreen : Green = colorGreen : HIGHORSUCCESS = colorGreen
+		OK = colorYellow : enumOk = colorYellow : tcOk = colorYellow : Yellow = colorYellow : MEDIUMORPROBLEM = colorYellow : MODERATE = colorYellow : LowRisk = colorYellow
+		Bad = colorRed : enumBad = colorRed : tcBad = colorRed : Red = colorRed : LOWORFAILURE = colorRed : POOR = colorRed : HighRisk = colorRed
+		NotApplicable = colorNone_NotApplicable : NA = colorNone_NotApplicable : None = colorNone_NotApplicable : BLANK = colorNone_NotApplicable : No_Data = colorNone_NotApplicable : NoCategory = colorNone_NotApplicable
+		Undefined = colorGrey_Invalid : NotDefined = colorGrey_Invalid : NOT_SET = colorGrey_Invalid : Not_Analyzed = colorGrey_Invalid
 	End Enum
 
 	Public Enum enumTYPES As Integer
@@ -352,6 +357,7 @@ Public Module MUtilitiesGeneral
 		ty_SNG
 		ty_DBL
 		ty_SNG_NAN
+		eInteg = ty_INT : enumInteger = ty_INT : eSingle = ty_SNG : enumSingle = ty_SNG : eString = ty_STRING : eDouble = ty_DBL : DateVB = ty_DATE
 	End Enum
 
 #End Region

@@ -8,15 +8,6 @@ Imports DataMaster
 ''' </summary>
 Public Class CCSBase : Inherits CFSBase
 
-	''' <summary>
-	''' The distribution functions return -1 on an exception, matching FAILURE, and otherwise a row
-	''' count.
-	''' </summary>
-	Enum eRUN_OUTCOME
-		SUCCESS = 0
-		FAILURE = -1
-	End Enum
-
 #Region " Declarations "
 
 	Private mk_sTblATUDailyWeight As String = "ATUDailyWeight"
@@ -93,7 +84,7 @@ Public Class CCSBase : Inherits CFSBase
 			m_dtJuvenileDistMerged = New DataTable : SetupJuvenileTable(m_dtJuvenileDistMerged)
 
 		Catch ex As Exception
-			DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
+			Global.DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
 		End Try
 	End Sub
 
@@ -171,7 +162,7 @@ Public Class CCSBase : Inherits CFSBase
 			Exit Function
 		End If
 
-		oLocation = MLocation.BestLocationForFS2(MLocation.enumLookDirection.DownOnly, fRMDown, fRMUp, dtFlowLocations, fRMTolerance)
+		oLocation = MLocation.BestLocationForFS2(MLocation.enumLookDirection.DOWNSTREAM, fRMDown, fRMUp, dtFlowLocations, fRMTolerance)
 
 		If oLocation.FS_RM_Interest = 0 Then
 			GetFlowLocations = ""
@@ -275,7 +266,7 @@ Public Class CCSBase : Inherits CFSBase
 			Return dtSpawnDist.Rows.Count
 
 		Catch ex As Exception
-			DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
+			Global.DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
 			Return -1
 		End Try
 
@@ -374,7 +365,7 @@ Public Class CCSBase : Inherits CFSBase
 			Return dtIncubationDist.Rows.Count
 
 		Catch ex As Exception
-			DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
+			Global.DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
 			Return -1
 		End Try
 
@@ -449,7 +440,7 @@ Public Class CCSBase : Inherits CFSBase
 			Return dtEmergeDist.Rows.Count
 
 		Catch ex As Exception
-			DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
+			Global.DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
 			Return -1
 		End Try
 
@@ -511,7 +502,7 @@ Public Class CCSBase : Inherits CFSBase
 			Return dtEmergeDist.Rows.Count
 
 		Catch ex As Exception
-			DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
+			Global.DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
 			Return -1
 		End Try
 
@@ -629,7 +620,7 @@ Public Class CCSBase : Inherits CFSBase
 			Return dtJuvenileDist.Rows.Count
 
 		Catch ex As Exception
-			DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
+			Global.DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
 			Return -1
 		End Try
 
@@ -706,7 +697,7 @@ Public Class CCSBase : Inherits CFSBase
 			Return dtJuvenileDist.Rows.Count
 
 		Catch ex As Exception
-			DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
+			Global.DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
 			Return -1
 		End Try
 
@@ -749,7 +740,7 @@ Public Class CCSBase : Inherits CFSBase
 			Return 0
 
 		Catch ex As Exception
-			DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
+			Global.DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
 			Return -1
 		End Try
 
@@ -820,7 +811,7 @@ Public Class CCSBase : Inherits CFSBase
 			End While
 
 		Catch ex As Exception
-			DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
+			Global.DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
 		End Try
 
 	End Sub
@@ -830,7 +821,7 @@ Public Class CCSBase : Inherits CFSBase
 		Try
 			NormalizeDailyTable(mk_sTblColWaterYear, mk_sTblColWeight, dtWeights)
 		Catch ex As Exception
-			DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
+			Global.DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
 		End Try
 
 	End Sub
@@ -879,7 +870,7 @@ Public Class CCSBase : Inherits CFSBase
 			End While
 
 		Catch ex As Exception
-			DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
+			Global.DataMaster.MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
 		End Try
 
 	End Sub

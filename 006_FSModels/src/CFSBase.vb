@@ -27,6 +27,8 @@ Public Class CFSBase
     Public Enum eRUN_OUTCOME
         SUCCESS = 765 ' run was completed
         FAILURE = 234 ' run terminated without completion
+        NONE = SUCCESS ' no locations to model: nothing to do
+        NO_INPUT_TO_USE = SUCCESS
     End Enum
 
 #Region "Fields"

@@ -670,7 +670,7 @@ Public Class CInvasiveSpDeterrence : Inherits CFSBase : Implements IFSModel
             ' returned for the last location only.
             datesReturnedArray = Nothing
             locationId = locationRowView("InsideLocationID")
-            salinityGraph = Me.m_oECData.MakeSalinitygraph(locationId, firstEcDay, lastEcDay, Me.m_oECData.EC, datesReturnedArray)
+            salinityGraph = Me.m_oECData.MakeSalinitygraph(locationId, firstEcDay, lastEcDay, Me.m_oECData.ECDataSet, datesReturnedArray)
             ' A location listed twice in the view makes Add throw.
             workingSalinityDictionary.Add(locationId, salinityGraph)
         Next

@@ -707,12 +707,12 @@ Public Class DeltaSmelt
                     ' is at least as long.
                     currentTemperature = MakeThermograph(iLOCATION, iYear, StartSpawning, EndSpawning, o_WaterTemp.WaterTemperatures, tempDocumentDates)
 
-                    currentSalinity = o_EC.MakeSalinitygraph(iLOCATION, StartSpawning, EndSpawning, o_EC.EC, SalinityDocumentDates)
+                    currentSalinity = o_EC.MakeSalinitygraph(iLOCATION, StartSpawning, EndSpawning, o_EC.ECDataSet, SalinityDocumentDates)
 
 
                     ' Only values in EC units are converted, and only the non-NaN ones. Missing
                     ' days stay NaN.
-                    If o_EC.MyUnitsAre = EC.enumEC_UNITS.EC Then
+                    If o_EC.MyUnitsAre = EC.enumEC_UNITS.EC_UMHOS_CM Then
 
                         For i = 0 To currentSalinity.Length - 1
                             'find the wateryear type.

@@ -331,7 +331,7 @@ Public Class GreenSturgeon
                     If iNumEggMortallyRows < sThermographThisYear.Length Then
 
                         'Rare case specific to 2007: NOTE:  If the thermograph is all NA, skip mortality calcula!
-                        If Me.o_WaterTemp.MyUnitsAre = PhysicalModels.WaterTemperature.enumTEMPERATURE_UNITS.FAHRENHEIT Then
+                        If Me.o_WaterTemp.MyUnitsAre = PhysicalModels.WaterTemperature.enumTEMPERATURE_UNITS.F_FAHRENHEIT Then
                             For iTempCon = 0 To sThermographThisYear.Length - 1
                                 sThermographThisYear(iTempCon) = Me.o_WaterTemp.FahrenheitToCELSIUS(sThermographThisYear(iTempCon))
                             Next

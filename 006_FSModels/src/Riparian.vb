@@ -10,7 +10,7 @@ Public Class Riparian
     Const nPMID = 76
 
     Public Sub New(ByVal nRunID As Integer, ByVal dateSimStart As Date, ByVal dateSimEnd As Date, ByRef dtScenarioDetails As DataTable)
-        MyBase.New(nRunID, dateSimStart, dateSimEnd, DataMaster.enumPMID.pmidLwdWaterway, dtScenarioDetails)
+        MyBase.New(nRunID, dateSimStart, dateSimEnd, Global.DataMaster.DataMaster.enumPMID.pmidLwdWaterway, dtScenarioDetails)
 
         'get scenario overrides
         DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, nPMID, DataMaster.enumMetaDataType.mdtDouble, 107, True, False)

@@ -615,7 +615,7 @@ Public Class RiparianInitiation
                     iXSectionID = dr("CrossSectionID")
 
                     'get a list of flows based on the best location
-                    bestLocation = Global.DataMaster.MLocation.BestLocationForFS(Global.DataMaster.MLocation.enumLookDirection.enumClosest, _
+                    bestLocation = Global.DataMaster.MLocation.BestLocationForFS(Global.DataMaster.MLocation.enumLookDirection.BOTH, _
                                                                         dr("RM"), _
                                                                          dr("RM"), _
                                                                         oFlows.Flows.Tables(1), 0.5)
@@ -678,12 +678,12 @@ Public Class RiparianInitiation
                             End Try
 
                             'convert the hydrograph flows to CMS if necessary
-                            If oFlows.MyUnitsAre = PhysicalModels.Flow.enumFLOW_UNITS.cfs Then
+                            If oFlows.MyUnitsAre = PhysicalModels.Flow.enumFLOW_UNITS.CFS_IMPERIAL Then
                                 ' The rating tables are looked up in cubic metres per second, so
                                 ' cfs discharges are converted first. For example, 100 cfs becomes
                                 ' about 2.83 m³/s.
                                 Q_Actual = arrHydrograph(i) * convertCFS_to_CMetersSec
-                            ElseIf oFlows.MyUnitsAre = PhysicalModels.Flow.enumFLOW_UNITS.CMS Then
+                            ElseIf oFlows.MyUnitsAre = PhysicalModels.Flow.enumFLOW_UNITS.M3SEC_METRIC Then
                                 Q_Actual = arrHydrograph(i)
                             End If
 
@@ -916,7 +916,7 @@ PastWhileLoop:
 
             'rollup to get annual colors only
             oThresholdAnnualRollupMgr = New Threshold_RollupMgr(m_iThreshSeedlingStatusID, Me.DataMaster)
-            oThresholdAnnualRollupMgr.AnnualRollup(Me.RunID, FSModels.Threshold_RollupMgr.enumFSModelIs.enumRiparian, enumSummaryOut_ThresholdColors.BLANK, 0, yrsApplicable)
+            oThresholdAnnualRollupMgr.AnnualRollup(Me.RunID, FSModels.Threshold_RollupMgr.enumFSModelIs.Riparian, enumSummaryOut_ThresholdColors.BLANK, 0, yrsApplicable)
             thisXSection = Nothing
             thisOutput = Nothing
             oThresholdAnnualRollupMgr = Nothing

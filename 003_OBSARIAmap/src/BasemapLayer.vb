@@ -17,7 +17,7 @@ Public Class BasemapLayer
     Private Delegate Sub AddBackgroundImageAsyncDelegate(outputfile As String)
     Private _handle As Integer = -1
 
-    Public Property ReportLocationIDFieldName As String = "LocationID"
+    Public Property ReportLocationIDFieldName As String = "LocationID" Implements ILayer.ReportLocationIDFieldName
     Public Property SpatialFeaturesLocationIDFieldName As String = "LocationID" Implements ILayer.SpatialFeaturesLocationIDFieldName
     Public Property DateFieldName As String = "Date" Implements ILayer.DateFieldName
     Public Event SpatialVisualizationExceptionThrown(ByVal exception As SpatialVisualizationException) Implements ILayer.SpatialVisualizationExceptionThrown

@@ -6,6 +6,7 @@ Public Interface ILayer
     Event SpatialVisualizationExceptionThrown(ByVal exception As SpatialVisualizationException)
 
     'Databinding-only Properties
+    Property ReportLocationIDFieldName() As String
     Property SpatialFeaturesLocationIDFieldName() As String
     Property DateFieldName() As String
     Property CurrentDate() As Date

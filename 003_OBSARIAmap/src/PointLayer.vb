@@ -35,7 +35,7 @@ Public Class PointLayer
     '----------------------------------------------------------------------
     ' PROPERTIES
     '----------------------------------------------------------------------
-    Public Property ReportLocationIDFieldName() As String
+    Public Property ReportLocationIDFieldName() As String Implements ILayer.ReportLocationIDFieldName
         Get
             Return _ReportLocation
         End Get

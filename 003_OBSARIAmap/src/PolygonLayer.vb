@@ -30,12 +30,12 @@ Public Class PolygonLayer
     Private _DateFieldName As String = constDate
     Private _CurrentDate As DateTime
     Private _fldIndex As Integer
-    Private _ReprojectedShapefile As Shapefile = Nothing
+    Private _ReprojectedShapefile As MapWinGIS.Shapefile = Nothing
 
     ''' <summary>
     ''' This is the field in the data table (reported data) which defines the location
     ''' </summary>
-    Property ReportLocationIDFieldName As String
+    Property ReportLocationIDFieldName As String Implements ILayer.ReportLocationIDFieldName
         Get
             Return _ReportLocation
         End Get

@@ -22,8 +22,8 @@ Public Class PolylineLayer
     Private _DateFieldName As String = constDate
     Private _CurrentDate As DateTime
     Private _fldIndex As Integer 'the index of the field that defines a location ID
-    Private _ReprojectedShapefile As Shapefile = Nothing
-    Property ReportLocationIDFieldName As String
+    Private _ReprojectedShapefile As MapWinGIS.Shapefile = Nothing
+    Property ReportLocationIDFieldName As String Implements ILayer.ReportLocationIDFieldName
         Get
             Return _ReportLocation
         End Get

@@ -8,7 +8,7 @@ Public Class TiledBasemapLayer : Implements ILayer
     Private _map As MapControl = Nothing
     Private _axMap As AxMapWinGIS.AxMap
     Private _CacheFolder As String
-    Public Property ReportLocationIDFieldName() As String = "LocationID"
+    Public Property ReportLocationIDFieldName() As String = "LocationID" Implements ILayer.ReportLocationIDFieldName
     Public Property SpatialFeaturesLocationIDFieldName As String = "LocationID" Implements ILayer.SpatialFeaturesLocationIDFieldName
     Public Property DateFieldName As String = "Date" Implements ILayer.DateFieldName
     Private _CurrentDate As Date

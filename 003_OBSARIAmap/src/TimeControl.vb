@@ -84,7 +84,7 @@ Public Class TimeControl
 
         ' Whole days between the two dates become the slider range. For example, dates ten days
         ' apart give Maximum 10, which is eleven positions.
-        Dim days As Long = DateDiff(DateInterval.Day, _StartDate, _EndDate)
+        Dim days As Long = DateDiff(DateInterval.Day, _StartDate.Value, _EndDate.Value)
         sliderTime.Maximum = days
     End Sub
 
@@ -93,7 +93,7 @@ Public Class TimeControl
         ' The Scroll handler is detached so this programmatic Value change cannot loop back into
         ' CurrentDate. The value must lie within 0..Maximum, or TrackBar throws.
         RemoveHandler sliderTime.Scroll, AddressOf sliderTime_Scroll
-        sliderTime.Value = DateDiff(DateInterval.Day, _StartDate, _CurrentDate)
+        sliderTime.Value = DateDiff(DateInterval.Day, _StartDate.Value, _CurrentDate.Value)
         AddHandler sliderTime.Scroll, AddressOf sliderTime_Scroll
 
         ' Raised for every change, whether it comes from a property set, the slider or playback.
@@ -108,7 +108,7 @@ Public Class TimeControl
     Private Sub sliderTime_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles sliderTime.Scroll
         Try
             ' The slider value is a day offset from StartDate.
-            CurrentDate = DateAdd(DateInterval.Day, Me.sliderTime.Value, _StartDate)
+            CurrentDate = DateAdd(DateInterval.Day, Me.sliderTime.Value, _StartDate.Value)
         Catch ex As Exception
             Dim exc As New SpatialVisualizationException(ex, _
                 System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, _

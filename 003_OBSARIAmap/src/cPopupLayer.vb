@@ -53,7 +53,7 @@ Public Class cPopupLayer
     Private _dgvPopupTable As System.Windows.Forms.DataGridView = Nothing
     Private _PopupTable As PopupTable = Nothing
 
-    Public Property ReportLocationIDFieldName As String
+    Public Property ReportLocationIDFieldName As String Implements ILayer.ReportLocationIDFieldName
         Get
             Return _ReportLocation
         End Get
@@ -500,12 +500,12 @@ Public Class cPopupLayer
                 Dim xPos As Integer = CInt(_screenX - _PopupWidth / 2 + 60) 'indicates the distance from the left side of the popup
                 Dim yPos As Integer = CInt(_screenY - popupTableHeight - _PopupHeight / 2 + 10) 'indicates the distance from the top of the popup
 
-                _cbPopup.Location = New Point(xPos, yPos)
+                _cbPopup.Location = New Drawing.Point(xPos, yPos)
                 _cbPopup.Visible = True
-                _label.Location = New Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - popupTableHeight - _PopupHeight / 2 + 13))
+                _label.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - popupTableHeight - _PopupHeight / 2 + 13))
                 _label.Visible = True
 
-                _dgvPopupTable.Location = New Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - popupTableHeight - _PopupHeight / 2 + 35))
+                _dgvPopupTable.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - popupTableHeight - _PopupHeight / 2 + 35))
                 Dim chartZise As Integer
                 chartZise = _PopupWidth - 20
                 Dim chartHeight As Integer
@@ -517,7 +517,7 @@ Public Class cPopupLayer
                 Dim chart As GraphControl = _popupChart.GraphControl
 
                 chart = _popupChart.GraphControl
-                chart.Location = New Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - popupTableHeight - _PopupHeight / 2 + 35))
+                chart.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - popupTableHeight - _PopupHeight / 2 + 35))
                 chart.Size = New Size(chartZise, chartHeight)
 
                 If _SelectedPopup = My.Resources.ChartTableTitle Then

@@ -11,4 +11,9 @@ Public Enum enumChartType
     ''' Visualize the chart as one series per category
     ''' </summary>
     SCATTER = 3
+
+    ''' <summary>
+    ''' A line chart over time: the same as TIMESERIES.
+    ''' </summary>
+    eChartLine = TIMESERIES
 End Enum

@@ -1,0 +1,76 @@
+Imports NetTopologySuite.Features
+Imports NetTopologySuite.Geometries
+Imports OBSARIA.map
+
+Public Class MapTests
+    Private Const WGS84 As String = "GEOGCS[""GCS_WGS_1984"",DATUM[""D_WGS_1984"",SPHEROID[""WGS_1984"",6378137,298.257223563]],PRIMEM[""Greenwich"",0],UNIT[""Degree"",0.0174532925199433]]"
+
+    Private Shared Function MercatorX(lon As Double) As Double
+        Return 6378137.0 * lon * Math.PI / 180
+    End Function
+
+    Private Shared Function LineRule(r As Integer, g As Integer, b As Integer, maxValue As Double) As cSymbologyRule
+        Dim rule As New cSymbologyRule(New cSpatialSymbology("line") With {.BorderRed = r, .BorderGreen = g, .BorderBlue = b, .BorderAlpha = 255, .SizeMin = 6})
+        rule.AddCriteria(New cSymbologyCriteria("Value", maxValue))
+        Return rule
+    End Function
+
+    <Fact>
+    Public Sub PolylineLayerDrawsEachLocationWithTheFirstRuleItPasses()
+        ' Three north-south lines in lon/lat; location 3 has no data row and is not drawn.
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "obsaria_lines_" & Guid.NewGuid().ToString("N") & ".shp")
+        Dim features = {-121.8, -121.5, -121.2}.Select(Function(lon, i) New Feature(
+            New LineString({New Coordinate(lon, 37.0), New Coordinate(lon, 38.5)}),
+            New AttributesTable(New Dictionary(Of String, Object) From {{"LocationID", i + 1}}))).ToArray()
+        NetTopologySuite.IO.Esri.Shapefile.WriteAllFeatures(features, path, WGS84)
+
+        Dim dt As New DataTable
+        dt.Columns.Add("LocationID", GetType(Integer))
+        dt.Columns.Add("Value", GetType(Double))
+        dt.Rows.Add(1, 5.0)
+        dt.Rows.Add(2, 50.0)
+        Dim renderer As New cClassRenderer
+        renderer.AddRule(LineRule(255, 0, 0, 10))
+        renderer.AddRule(LineRule(0, 0, 255, 100))
+
+        Dim map As New MapControl With {.Size = New Size(200, 200)}
+        map.SetExtent(-122.0, 37.0, -121.0, 38.5, 4326)
+        Dim layer As ILayer = New OBSARIA.map.Shapefile(path).CreateLayer(dt, renderer)
+        Assert.IsType(Of PolylineLayer)(layer)
+        map.AddLayer(layer)
+
+        Dim bmp As New Bitmap(200, 200)
+        map.AxMap.DrawToBitmap(bmp, New Rectangle(0, 0, 200, 200))
+        Dim colours = {-121.8, -121.5, -121.2}.Select(Function(lon)
+                                                          Dim px, py As Double
+                                                          map.AxMap.ProjToPixel(MercatorX(lon), (map.Extent.MinY + map.Extent.MaxY) / 2, px, py)
+                                                          Return bmp.GetPixel(CInt(px), CInt(py)).ToArgb()
+                                                      End Function).ToArray()
+        Assert.Equal({Color.Red.ToArgb(), Color.Blue.ToArgb(), Color.White.ToArgb()}, colours)
+    End Sub
+
+    <Fact>
+    Public Sub SetExtentAndZoomChangeTheExtentAndRaiseTheEvent()
+        Dim map As New MapControl With {.Size = New Size(200, 100)}
+        Dim raised As Integer = 0
+        AddHandler map.MapControlEventExtentsChanged, Sub(s, e) raised += 1
+
+        map.SetExtent(-122.0, 37.0, -121.0, 38.0, 4326)
+        Assert.Equal(MercatorX(-121.5), (map.Extent.MinX + map.Extent.MaxX) / 2, 3)
+
+        map.SetExtent(0, 0, 2000, 1000, -1)
+        Assert.Equal({0.0, 0.0, 2000.0, 1000.0}, {map.Extent.MinX, map.Extent.MinY, map.Extent.MaxX, map.Extent.MaxY})
+
+        ' A zoom-in click at pixel (50, 50), map point (500, 500), halves the extent around it.
+        map.CursorMode = MapControl.enumCursorMode.CursorModeZoomIn
+        Dim args As New MouseEventArgs(MouseButtons.Left, 1, 50, 50, 0)
+        For Each handler In {"OnMouseDown", "OnMouseUp"}
+            GetType(Control).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(map.AxMap, {args})
+        Next
+        Assert.Equal({0.0, 250.0, 1000.0, 750.0}, {map.Extent.MinX, map.Extent.MinY, map.Extent.MaxX, map.Extent.MaxY})
+
+        map.CursorMode = MapControl.enumCursorMode.CursorModeZoomToExtent
+        Assert.Equal(MercatorX(-121.5), (map.Extent.MinX + map.Extent.MaxX) / 2, 3)
+        Assert.Equal(4, raised)
+    End Sub
+End Class

@@ -46,6 +46,7 @@ Namespace AxMapWinGIS
 
         Public Property SendOnDrawBackBuffer As Boolean
         Public Property SendMouseDown As Boolean
+        ''' <summary>Only kept: the zoom tools are MapControl's own.</summary>
         Public Property ZoomPercent As Double = 0.3
 
         Public Sub New()

@@ -2,7 +2,7 @@ Imports DataMaster
 Imports DataMaster.MUtilitiesGeneral
 Imports PhysicalModels
 Imports FSModels
-Imports RunController.Scenario
+Imports RunController.RunController
 
 ''' <summary>
 ''' Holds at most one loaded series per physical data kind for a simulation period. The CS flow data

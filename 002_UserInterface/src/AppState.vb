@@ -1667,10 +1667,10 @@ Public Class AppState
     End Sub
 
     ''' <summary>
-    ''' Called by the run controller when a report run starts. The PID and the running flag
+    ''' Called by the report generator when a report run starts. The PID and the running flag
     ''' change together under m_Lock, so ShutdownReportsThread never sees one without the other.
     ''' </summary>
-    Public Sub OnReportsThreadStarted(ByVal nXLPID As Integer, ByVal nMaxReports As Integer) Implements RunController.IRunControllerCallback.OnReportsThreadStarted
+    Public Sub OnReportsThreadStarted(ByVal nXLPID As Integer, ByVal nMaxReports As Integer)
         SyncLock m_Lock
             m_nExcelInstancePID = nXLPID
             m_bReportsRunning = True
@@ -1684,7 +1684,7 @@ Public Class AppState
     ''' Puts the PID back to -1 together with clearing the flag, so a later shutdown does not
     ''' kill a process by an old PID.
     ''' </summary>
-    Public Sub OnReportThreadEnded(ByVal sMessage As String) Implements RunController.IRunControllerCallback.OnReportThreadEnded
+    Public Sub OnReportThreadEnded(ByVal sMessage As String)
         SyncLock m_Lock
             m_nExcelInstancePID = -1
             m_bReportsRunning = False
@@ -1790,7 +1790,7 @@ Public Class AppState
 
 #Region "IRunControllerCallback Interface"
 
-    Public Sub ShowExceptionDataDialogThreadSafe(ByVal ex As Exception, ByVal sModuleName As String, ByVal sMethodName As String) Implements RunController.IRunControllerCallback.ShowExceptionDataDialogThreadSafe
+    Public Sub ShowExceptionDataDialogThreadSafe(ByVal ex As Exception, ByVal sModuleName As String, ByVal sMethodName As String)
         Dim objArray() As Object = New Object() {ex, sModuleName, sMethodName}
         ' Uses Invoke rather than BeginInvoke, so the calling worker blocks until the dialog
         ' has been shown and closed on the UI thread.
@@ -1805,7 +1805,7 @@ Public Class AppState
 
 
     ' Sets the text of the status bar label in a tread-safe manner.
-    Public Sub OnSetStatusBarLabelText(ByVal sText As String) Implements RunController.IRunControllerCallback.OnSetStatusBarLabelText
+    Public Sub OnSetStatusBarLabelText(ByVal sText As String)
         ' Uses BeginInvoke even when already on the UI thread, so a call from a UI handler
         ' changes the label only after that handler returns.
         Dim objArray() As Object = New Object() {sText}
@@ -1823,7 +1823,7 @@ Public Class AppState
 
 
     ' Notifies the window in a tread-safe manner that a batch of tasks has started.
-    Public Sub OnTaskBatchStarted(ByVal sMessage As String, ByVal nMaxTasks As Integer) Implements RunController.IRunControllerCallback.OnTaskBatchStarted
+    Public Sub OnTaskBatchStarted(ByVal sMessage As String, ByVal nMaxTasks As Integer)
         Dim objArray() As Object = New Object() {sMessage, nMaxTasks}
         MainWindow.BeginInvoke(New OnTaskBatchStartedDelegate(AddressOf OnTaskBatchStartedAsync), objArray)
     End Sub
@@ -1839,7 +1839,7 @@ Public Class AppState
 
 
     ' Notifies the window in a tread-safe manner that a batch of tasks has finished.
-    Public Sub OnTaskBatchFinished(ByVal sMessage As String) Implements RunController.IRunControllerCallback.OnTaskBatchFinished
+    Public Sub OnTaskBatchFinished(ByVal sMessage As String)
         Dim objArray() As Object = New Object() {sMessage}
         MainWindow.BeginInvoke(New OnTaskBatchFinishedDelegate(AddressOf OnTaskBatchFinishedAsync), objArray)
     End Sub
@@ -1854,7 +1854,7 @@ Public Class AppState
 
 
     ' Notifies the window in a tread-safe manner that a task has started.
-    Public Sub OnTaskStarted(ByVal sMessage As String) Implements RunController.IRunControllerCallback.OnTaskStarted
+    Public Sub OnTaskStarted(ByVal sMessage As String)
         Dim objArray() As Object = New Object() {sMessage}
         MainWindow.BeginInvoke(New OnTaskStartedDelegate(AddressOf OnTaskStartedAsync), objArray)
     End Sub
@@ -1866,7 +1866,7 @@ Public Class AppState
 
 
     ' Notifies the window in a tread-safe manner that a task has finished.
-    Public Sub OnTaskFinished(ByVal sMessage As String) Implements RunController.IRunControllerCallback.OnTaskFinished
+    Public Sub OnTaskFinished(ByVal sMessage As String)
         Dim objArray() As Object = New Object() {sMessage}
         MainWindow.BeginInvoke(New OnTaskFinishedDelegate(AddressOf OnTaskFinishedAsync), objArray)
     End Sub
@@ -1918,7 +1918,7 @@ Public Class AppState
     End Sub
 
     ' Add a spatial report to the UI.
-    Public Sub AddSpatialReportThreadSafe(ByVal SpatialReportName As String, ByVal oReportDefinition As ReportDefinition, ByVal SpatialReportInfo As DataSet) Implements RunController.IRunControllerCallback.AddSpatialReportThreadSafe
+    Public Sub AddSpatialReportThreadSafe(ByVal SpatialReportName As String, ByVal oReportDefinition As ReportDefinition, ByVal SpatialReportInfo As DataSet)
         Dim objArray() As Object = New Object() {SpatialReportName, oReportDefinition, SpatialReportInfo}
         ' Invoke blocks until the form exists, so a later SpatialReportExists call from the
         ' worker finds the new report.
@@ -1956,7 +1956,7 @@ Public Class AppState
     End Sub
 
     ' Returns true if a spatial report exists with the definition.  This stops us from creating more than one spatial report with the same definition.
-    Public Function SpatialReportExists(ByVal oReportDefinition As ReportDefinition) As Boolean Implements RunController.IRunControllerCallback.SpatialReportExists
+    Public Function SpatialReportExists(ByVal oReportDefinition As ReportDefinition) As Boolean
         ' Works with InvalidateSpatialReports and RemoveInvalidSpatialReportsThreadsafe as a
         ' mark-and-sweep. All reports are marked invalid, each report requested again is
         ' marked valid here, and the rest are closed.
@@ -1985,7 +1985,7 @@ Public Class AppState
     ''' <summary>
     ''' Only marks the forms. They are closed by RemoveInvalidSpatialReportsAsync.
     ''' </summary>
-    Public Sub InvalidateSpatialReports() Implements RunController.IRunControllerCallback.InvalidateSpatialReports
+    Public Sub InvalidateSpatialReports()
         ' Make sure spatial reports window is active.
         If MainSpatialReportsWindow Is Nothing Then Exit Sub
 
@@ -1996,7 +1996,7 @@ Public Class AppState
         Next
     End Sub
 
-    Public Sub RemoveInvalidSpatialReportsThreadsafe() Implements RunController.IRunControllerCallback.RemoveInvalidSpatialReportsThreadsafe
+    Public Sub RemoveInvalidSpatialReportsThreadsafe()
         ' Invoke waits until the invalid reports are closed on the UI thread before the worker
         ' continues.
         MainWindow.Invoke(New RemoveInvalidSpatialReportsThreadsafeDelegate(AddressOf RemoveInvalidSpatialReportsAsync), Nothing)

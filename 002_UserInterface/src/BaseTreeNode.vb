@@ -67,6 +67,21 @@ Public Class BaseTreeNode
 
 #Region "Win32 API Calls"
 
+    ' The tree view item that the set-item message reads (mask, hItem, state and stateMask are used here).
+    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Auto)> _
+    Private Structure TVITEM
+        Public mask As Integer
+        Public hItem As IntPtr
+        Public state As Integer
+        Public stateMask As Integer
+        Public pszText As IntPtr
+        Public cchTextMax As Integer
+        Public iImage As Integer
+        Public iSelectedImage As Integer
+        Public cChildren As Integer
+        Public lParam As IntPtr
+    End Structure
+
     <DllImport("User32.dll", CharSet:=CharSet.Auto, SetLastError:=True)> _
         Private Shared Function SendMessage(ByVal hwnd As IntPtr, ByVal msg As Integer, ByVal wParam As IntPtr, ByRef lParam As TVITEM) As Integer
     End Function

@@ -364,7 +364,7 @@ Partial Public Class BaseViewerGrid
         '
         ScenarioName = Me.Rows(e.RowIndex).Cells("ScenarioName").Value.ToString()
         EcoRegionDisplayID = CInt(Me.Rows(e.RowIndex).Cells("EcoRegionDisplayID").Value)
-        IconImage = g_AppState.GetRunTypeImageHeightSmall(CType(EcoRegionDisplayID, InternalGlobals.EcoRegionType))
+        IconImage = g_AppState.GetRunTypeImageHeightSmall_2(CType(EcoRegionDisplayID, InternalGlobals.EcoRegionType))
         TextWidth = CInt(e.Graphics.MeasureString(ScenarioName, Me.m_SeparatorFont).Width)
         '
         ' Default layout has the image left, the text right, separated by some empty space. We need

@@ -18,7 +18,7 @@ Friend Class GeneralIndicatorGroupTreeNode
             Dim filter As String = String.Format(
             "{0}={1} AND {2}={3}",
             "EcoRegionDisplayID", Me.EcoRegionID,
-            "IndicatorGroupCategoryID", CInt(InternalGlobals.IndicatorGroupCategory.Indicators)
+            "IndicatorGroupCategoryID", CInt(InternalGlobals.IndicatorGroupClass.Indicator)
         )
             ' Only groups in the Indicators category for this region are read, in SortOrder,
             ' which sets the order of the species groups.

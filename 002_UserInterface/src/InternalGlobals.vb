@@ -41,6 +41,7 @@ Public Module InternalGlobals
     Public Enum IndicatorGroupClass As Integer
         Species = 1
         Indicator = 2
+        Diagnostic = 3
     End Enum
 
     ''' <summary>
@@ -67,6 +68,7 @@ Public Module InternalGlobals
     Public Const ZOOM_STEP_FULLY_ZOOMED_IN As Integer = 4
     Public Const SEPARATOR_ROW_HEIGHT As Integer = 38
     Public Const HEADER_ROW_HEIGHT As Integer = 34
+    Public Const LOCALIZED_BLANK_COL_HEADER_TEXT As String = ""
 
     Public Const ASK_SAVE_SD_CHANGES As String = "Do you want to save your changes to scenario details and reviews?"
     Public Const MUST_WAIT_FOR_TRANSFER_ERROR As String = "You must cancel the current file transfer or wait for it to complete."
@@ -82,10 +84,10 @@ Public Module InternalGlobals
     ''' The negative value keeps this member apart from the positive run of 1 to 3.
     ''' </summary>
     Public Enum MetaDataType As Integer
-        PhysicalDrivingData = -1000
-        PMGeneral = 1
-        InputAssumptions = 2
-        HazardThreshold = 3
+        PhysicalDataSet = -1000
+        EFTIndicator = 1
+        InputAssumption = 2
+        HazardThresholds = 3
     End Enum
 
     ''' <summary>
@@ -208,6 +210,7 @@ Public Module InternalGlobals
     Public COLOR_ENABLED_GRID_CELL As Color = Color.Black
 
     Public Const WM_LBUTTONDBLCLK As Integer = &H203 'double click
+    Public Const WM_HSCROLL As Integer = &H114
     ''' <summary>
     ''' Extended window style that paints a window and its children bottom to top with double
     ''' buffering.

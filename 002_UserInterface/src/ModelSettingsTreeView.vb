@@ -252,7 +252,7 @@ Public Class ModelSettingsTreeView
             Dim PMID As Integer = row.Item("IndicatorID")
             If _IndicatorList.Contains(PMID) Then
                 'Need temperature data
-                _PhysicalDataList.Add(RunController.RunController.enumData.TEMP)
+                _PhysicalDataList.Add(RunController.RunController.enumData.TEMPERATURE)
                 Exit For
             End If
         Next
@@ -279,7 +279,7 @@ Public Class ModelSettingsTreeView
         chkEC.Checked = _PhysicalDataList.Contains(RunController.RunController.enumData.EC)
         chkFlow.Checked = _PhysicalDataList.Contains(RunController.RunController.enumData.FLOW)
         chkStage.Checked = _PhysicalDataList.Contains(RunController.RunController.enumData.STAGE)
-        chkTemperature.Checked = _PhysicalDataList.Contains(RunController.RunController.enumData.TEMP)
+        chkTemperature.Checked = _PhysicalDataList.Contains(RunController.RunController.enumData.TEMPERATURE)
 
     End Sub
 

@@ -37,8 +37,9 @@ Module Startup
         m_Splash.Initialize(NUM_PROGRESS_STEPS)
         m_Splash.Show()
         ' Show is modeless and no message loop runs until Application.Run, so Refresh paints the
-        ' splash now.
+        ' splash now. Under Mono the window is shown by the pending messages, which DoEvents handles.
         m_Splash.Refresh()
+        Application.DoEvents()
 
     End Sub
 

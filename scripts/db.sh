@@ -15,6 +15,7 @@ TDSPORT=${EFT_TDS_PORT:-1433}
 DBNAME=${EFT_DB_NAME:-EFT}
 DBUSER=${EFT_DB_USER:-eft}
 DBPASS=${EFT_DB_PASSWORD:-eft}
+export PGOPTIONS="-c client_min_messages=warning"
 PGBIN=$(ls -d /usr/lib/postgresql/*/bin 2>/dev/null | sort -V | tail -1)
 TDSEXE=$ROOT/stubs/SqlServer/bin/Debug/SqlServer.exe
 TDSPID=$PGDATA.tds.pid

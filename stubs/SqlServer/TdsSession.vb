@@ -33,6 +33,12 @@ Friend Class TdsSession
     ' pending "insert bulk"
     Private m_bulkTable As String
 
+    ' attention (cancel) while a request runs: a timer watches the socket and cancels the command
+    Private ReadOnly m_attnLock As New Object
+    Private m_attention As Boolean
+    Private m_watching As Boolean
+    Private m_currentCmd As NpgsqlCommand
+
     Private Const MSG_BATCH As Integer = 1
     Private Const MSG_RPC As Integer = 3
     Private Const MSG_REPLY As Integer = 4
@@ -63,10 +69,10 @@ Friend Class TdsSession
                 Select Case type
                     Case MSG_PRELOGIN : SendPrelogin()
                     Case MSG_LOGIN7 : If Not Login(msg) Then Exit Do
-                    Case MSG_BATCH : HandleBatch(msg)
-                    Case MSG_RPC : HandleRpc(msg)
+                    Case MSG_BATCH : Watched(Sub() HandleBatch(msg))
+                    Case MSG_RPC : Watched(Sub() HandleRpc(msg))
                     Case MSG_TRANSMGR : HandleTransaction(msg)
-                    Case MSG_BULK : HandleBulkLoad(msg)
+                    Case MSG_BULK : Watched(Sub() HandleBulkLoad(msg))
                     Case MSG_ATTENTION
                         Dim w As New TdsWriter
                         w.Done(TdsWriter.TOKEN_DONE, TdsWriter.DONE_ATTN, 0, 0)
@@ -88,7 +94,54 @@ Friend Class TdsSession
     End Sub
 
     Private Sub Send(w As TdsWriter)
+        SyncLock m_attnLock
+            ' from here on the main loop reads the socket again (a later attention is answered there)
+            m_watching = False
+            If m_attention Then
+                ' the client cancelled: it skips everything up to the acknowledgement
+                w = New TdsWriter
+                w.Done(TdsWriter.TOKEN_DONE, TdsWriter.DONE_ATTN, 0, 0)
+            End If
+        End SyncLock
         m_io.WriteMessage(MSG_REPLY, w.ToArray())
+    End Sub
+
+    ''' <summary>Runs a request while watching the socket for an attention packet (the client's
+    ''' Cancel or timeout); one cancels the running PostgreSQL command.</summary>
+    Private Sub Watched(handler As Action)
+        m_attention = False
+        m_watching = True
+        Dim timer As New Timer(Sub(state)
+                                   SyncLock m_attnLock
+                                       If Not m_watching OrElse m_attention OrElse m_client.Available < 8 Then Return
+                                       Dim type As Integer, status As Integer
+                                       m_io.ReadMessage(type, status)
+                                       If Config.Trace Then Log("attention (message type " & type & ")")
+                                       m_attention = True
+                                       If m_currentCmd IsNot Nothing Then
+                                           Try
+                                               m_currentCmd.Cancel()
+                                           Catch
+                                           End Try
+                                       End If
+                                   End SyncLock
+                               End Sub, Nothing, 100, 100)
+        Try
+            handler()
+        Finally
+            timer.Dispose()
+            SyncLock m_attnLock
+                m_currentCmd = Nothing
+                m_attention = False
+                m_watching = False
+            End SyncLock
+        End Try
+    End Sub
+
+    Private Sub SetCurrent(cmd As NpgsqlCommand)
+        SyncLock m_attnLock
+            m_currentCmd = cmd
+        End SyncLock
     End Sub
 
     Private Sub ResetSession(rollback As Boolean)
@@ -303,6 +356,7 @@ Friend Class TdsSession
     Private Function WriteResults(cmd As NpgsqlCommand, conn As NpgsqlConnection, w As TdsWriter, doneToken As Integer, browse As BrowseInfo) As Integer
         Dim cursors As New List(Of String)
         Dim affected As Integer
+        SetCurrent(cmd)
         Using rdr = cmd.ExecuteReader()
             Do
                 If rdr.FieldCount > 0 Then
@@ -620,6 +674,7 @@ Friend Class TdsSession
                                 AddParam(cmd, "c" & i, DBNull.Value)
                             Next
                             For Each row In rows
+                                If m_attention Then Exit For
                                 For i As Integer = 0 To names.Count - 1
                                     cmd.Parameters(i).Value = TdsTypeInfo.ToPgText(row(i))
                                 Next

@@ -1,0 +1,77 @@
+-- Shared pieces of every model's annual roll-up (FSModels.Threshold_RollupMgr and
+-- DataMasterFSModels' SummaryOut region): the threshold row, and the yearly colour per run/PM
+-- (FSOut_ARollColor, in 020_tables.sql) and per run/PM/location (FSOut_ARollColorSpatial).
+-- Colours: DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors. Conventions: stubs/SqlServer/README.md.
+
+CREATE TABLE FSOut_ARollColorSpatial (
+    RunID                int NOT NULL,
+    Year                 int NOT NULL,
+    PMID                 int NOT NULL,
+    LocationID           int NOT NULL,
+    AnnualSpatialColorID int NOT NULL,
+    LocationWeight       real
+);
+CREATE INDEX FSOut_ARollColorSpatial_Run ON FSOut_ARollColorSpatial (RunID, PMID);
+
+-- One threshold set with its PM's flags (Threshold_RollupMgr.New reads Rows(0)).
+CREATE FUNCTION spFS_GetPMThresholds(ID int)
+RETURNS TABLE ("ID" int, "PMID" int, "Name" varchar, "AlternateName" varchar, "IsFocalSpeciesPM" boolean,
+               "IsPositiveDirection" boolean, "InvalidationQ" double precision, "FSOutTableName" varchar,
+               "DayGoodOk" real, "DayOkBad" real,
+               "GoodOkTransValue" double precision, "OkBadTransValue" double precision, "TransNumStDev" real,
+               "ARollGoodOkTransValue" real, "ARollOkBadTransValue" real,
+               "ARollGoodCountAssignGood" int, "ARollGoodCountAssignOk" int, "ARollGoodCountAssignBad" int,
+               "ARollOkCountAssignGood" int, "ARollOkCountAssignOk" int, "ARollOkCountAssignBad" int,
+               "ARollBadCountAssignGood" int, "ARollBadCountAssignOk" int, "ARollBadCountAssignBad" int,
+               "ARollNumStDev" real, "PrecedenceDescr" text, "Note" text)
+LANGUAGE sql STABLE AS $$
+    SELECT t.ID, t.PMID, coalesce(t.Name, i.IndicatorName), coalesce(t.AlternateName, i.AlternateName, i.IndicatorName),
+           i.IsFocalSpeciesPM, i.IsPositiveDirection, coalesce(t.InvalidationQ, i.InvalidationQ),
+           coalesce(i.FSOutTableName, ''),
+           t.DayGoodOk, t.DayOkBad, t.GoodOkTransValue, t.OkBadTransValue, t.TransNumStDev,
+           t.ARollGoodOkTransValue, t.ARollOkBadTransValue,
+           t.ARollGoodCountAssignGood, t.ARollGoodCountAssignOK, t.ARollGoodCountAssignBad,
+           t.ARollOKCountAssignGood, t.ARollOKCountAssignOK, t.ARollOKCountAssignBad,
+           t.ARollBadCountAssignGood, t.ARollBadCountAssignOK, t.ARollBadCountAssignBad,
+           t.ARollNumStDev, t.PrecedenceDescr, t.Note
+    FROM SummaryOut_PMThresholds t JOIN Indicators i ON i.IndicatorID = t.PMID
+    WHERE t.ID = spFS_GetPMThresholds.ID
+$$;
+
+-- Empty structures the program fills and hands back as XML.
+CREATE FUNCTION spFS_CopyFSOut_ARollColor()
+RETURNS TABLE ("RunID" int, "Year" int, "PMID" int, "AnnualColorID" int)
+LANGUAGE sql STABLE AS $$
+    SELECT RunID, Year, PMID, AnnualColorID FROM FSOut_ARollColor WHERE false
+$$;
+
+CREATE FUNCTION spFS_CopyFSOut_ARollColorSpatial()
+RETURNS TABLE ("RunID" int, "Year" int, "PMID" int, "LocationID" int, "AnnualSpatialColorID" int, "LocationWeight" real)
+LANGUAGE sql STABLE AS $$
+    SELECT RunID, Year, PMID, LocationID, AnnualSpatialColorID, LocationWeight FROM FSOut_ARollColorSpatial WHERE false
+$$;
+
+-- XML bulk saves (<InsertRows><R><a>RunID</a><b>Year</b>...</R></InsertRows>, RowPattern /InsertRows/R).
+-- A run's earlier colours for the same PM and year are replaced.
+CREATE FUNCTION spFS_XMLBulkSaveFSOut_ARollColorOutput(RowPattern varchar, XMLdoc text)
+RETURNS void LANGUAGE sql AS $$
+    WITH x AS (
+        SELECT * FROM xmltable(RowPattern PASSING xmlparse(document XMLdoc)
+                               COLUMNS a int PATH 'a', b int PATH 'b', c int PATH 'c', d int PATH 'd')),
+    old AS (
+        DELETE FROM FSOut_ARollColor f USING x WHERE f.RunID = x.a AND f.Year = x.b AND f.PMID = x.c)
+    INSERT INTO FSOut_ARollColor (RunID, Year, PMID, AnnualColorID) SELECT a, b, c, d FROM x
+$$;
+
+CREATE FUNCTION spFS_XMLBulkSaveFSOut_ARollColorSpatialOutput(RowPattern varchar, XMLdoc text)
+RETURNS void LANGUAGE sql AS $$
+    WITH x AS (
+        SELECT * FROM xmltable(RowPattern PASSING xmlparse(document XMLdoc)
+                               COLUMNS a int PATH 'a', b int PATH 'b', c int PATH 'c', d int PATH 'd',
+                                       e int PATH 'e', f real PATH 'f')),
+    old AS (
+        DELETE FROM FSOut_ARollColorSpatial s USING x
+        WHERE s.RunID = x.a AND s.Year = x.b AND s.PMID = x.c AND s.LocationID = x.d)
+    INSERT INTO FSOut_ARollColorSpatial (RunID, Year, PMID, LocationID, AnnualSpatialColorID, LocationWeight)
+    SELECT a, b, c, d, e, f FROM x
+$$;

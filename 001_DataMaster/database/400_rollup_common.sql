@@ -75,3 +75,11 @@ RETURNS void LANGUAGE sql AS $$
     INSERT INTO FSOut_ARollColorSpatial (RunID, Year, PMID, LocationID, AnnualSpatialColorID, LocationWeight)
     SELECT a, b, c, d, e, f FROM x
 $$;
+
+-- Run dialog (200_run_pipeline.sql): a row when the run already has model results (every model writes its annual roll-up).
+CREATE FUNCTION spUIGetFirstFSOutDataRecord(InRunID int)
+RETURNS TABLE ("RunID" int)
+LANGUAGE sql STABLE AS $$
+    SELECT InRunID WHERE EXISTS (SELECT 1 FROM FSOut_ARollColor c WHERE c.RunID = InRunID)
+                      OR EXISTS (SELECT 1 FROM FSOut_ARollColorSpatial s WHERE s.RunID = InRunID)
+$$;

@@ -178,7 +178,12 @@ Public Class RunController
         Try
             Dim sStartMsg As String = ""
             Dim sEndMsg As String = ""
-            m_IRCCallback.ModelTaskThreadStarted("Starting Model Run...", 80)
+            ' One task per data load and per ticked indicator, so the progress bar ends full.
+            Dim nTasks As Integer = m_lIncludedData.Count
+            For Each drInd As DataRow In m_dtIndicators.Rows
+                If m_lIncludedPMs.Contains(CInt(drInd("IndicatorID"))) Then nTasks += 1
+            Next
+            m_IRCCallback.ModelTaskThreadStarted("Starting Model Run...", nTasks)
 
             ' Run timer
             Dim RunTimer As Stopwatch
@@ -340,11 +345,13 @@ Public Class RunController
 
             End Try
 
-            MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod.Name, EventLogEntryType.Error, True)
+            ErrorText = "An error occurred while running the models: " & m_iRunID.ToString
+            ' Logged, not re-thrown: on the run's own thread a re-thrown exception would end the process.
+            MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod.Name, EventLogEntryType.Error, False)
 
         Finally
 
-            ' This is always called. If an exception occurred, ErrorText is still Nothing here.
+            ' This is always called, with the outcome message.
             m_IRCCallback.ModelTaskThreadFinished(ErrorText)
 
         End Try

@@ -90,4 +90,24 @@ Public Class RunPipelineTests
         Assert.Equal(92.0F, CSng(x2.Rows(0)("FromRKI")))
         Assert.Equal(1827, CInt(Query("SELECT count(*) FROM FSOut_X2 WHERE RunID = 1").Rows(0)(0)))
     End Sub
+
+    <Fact>
+    Public Sub AModelThatFailsEndsTheRunAsNotCompletedWithoutThrowing()
+        ' A scenario without a green sturgeon data set: building the GS1 model (PM 13) fails.
+        Dim cdt = New DataMaster.DataMaster().oSQL
+        Const sClean As String = "DELETE FROM ModelRun_Runs WHERE RunID = 9011; DELETE FROM ModelRun_Scenario WHERE ScenarioID = 9011"
+        cdt.DoGeneralCommand(CommandType.Text, sClean, "", False)
+        cdt.DoGeneralCommand(CommandType.Text, "INSERT INTO ModelRun_Scenario (ScenarioID, ScenName, UserID, IsUsingObservedData, FlowID, WaterTemperatureID, SedimentID) VALUES (9011, 'No sturgeon', 1, true, 101, 111, 121);" &
+                             "INSERT INTO ModelRun_Runs (RunID, ScenarioID, IsCompleted) VALUES (9011, 9011, true)", "", False)
+        Try
+            Dim cb As New Recorder()
+            Run(9011, 9011, New List(Of Integer)({13}), {enumData.FLOW}, cb)
+            Assert.Equal("An error occurred while running the models: 9011", cb.Messages.Last())
+            Assert.False(CBool(Query("SELECT IsCompleted FROM ModelRun_Runs WHERE RunID = 9011").Rows(0)(0)))
+            ' One flow load and one model: the progress bar's range.
+            Assert.Equal(2, cb.MaxTasks)
+        Finally
+            cdt.DoGeneralCommand(CommandType.Text, sClean, "", False)
+        End Try
+    End Sub
 End Class

@@ -65,6 +65,14 @@ db_load() {
   for f in 001_DataMaster/database/*.sql; do
     as_pg "$PGBIN/psql" -X -q -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" -v ON_ERROR_STOP=1 -f - < "$f" >/dev/null || { echo "failed in $f" >&2; exit 1; }
   done
+  # --- issue 18: the example meander images, drawn now (scripts/MeanderImages) rather than kept in the repository
+  local mexe=$ROOT/scripts/MeanderImages/bin/Debug/MeanderImages.exe
+  [ -f "$mexe" ] || dotnet build scripts/MeanderImages/MeanderImages.vbproj -nologo -v q >/dev/null
+  as_pg "$PGBIN/psql" -X -q -tA -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" \
+    -c "SELECT DataInstanceID, LocationID, to_char(Date, 'YYYY-MM-DD HH24:MI:SS'), IsReferenceImage FROM MeanderImage WHERE Image IS NULL" \
+    | mono "$mexe" | as_pg "$PGBIN/psql" -X -q -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" -v ON_ERROR_STOP=1 -f - >/dev/null \
+    || { echo "failed drawing the meander images" >&2; exit 1; }
+  # --- end issue 18
   echo "$sum" > "$PGDATA.schema.md5"
 }
 

@@ -73,6 +73,17 @@ db_load() {
     | mono "$mexe" | as_pg "$PGBIN/psql" -X -q -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" -v ON_ERROR_STOP=1 -f - >/dev/null \
     || { echo "failed drawing the meander images" >&2; exit 1; }
   # --- end issue 18
+  # --- issue 16: the example report templates, drawn now (scripts/ReportTemplates) rather than kept in the repository
+  local rexe=$ROOT/scripts/ReportTemplates/bin/Debug/ReportTemplates.exe
+  [ -f "$rexe" ] || dotnet build scripts/ReportTemplates/ReportTemplates.vbproj -nologo -v q >/dev/null
+  as_pg "$PGBIN/psql" -X -q -tA -F $'\t' -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" \
+    -c "SELECT r.XLReportID, r.XLReportName, coalesce(r.XLTemplateVersion, 1), v.Version,
+               v.BinaryMajor || '.' || v.BinaryMinor || '.' || v.BinaryBuild,
+               coalesce((SELECT string_agg(DISTINCT q.XLTargetSheet, ',') FROM XLReportQueries q WHERE q.XLReportID = r.XLReportID), '')
+        FROM XLReports r CROSS JOIN VersionSchema v WHERE r.XLTemplate IS NULL AND r.XLReportTypeID NOT IN (5, 6, 7)" \
+    | mono "$rexe" | as_pg "$PGBIN/psql" -X -q -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" -v ON_ERROR_STOP=1 -f - >/dev/null \
+    || { echo "failed drawing the report templates" >&2; exit 1; }
+  # --- end issue 16
   echo "$sum" > "$PGDATA.schema.md5"
 }
 

@@ -100,19 +100,21 @@ Public Class Workbooks
             xl = New XLWorkbook()
             xl.Worksheets.Add("Sheet1")
         Else
-            Using fs As New IO.FileStream(CStr(Template), IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
-                xl = New XLWorkbook(fs)
-            End Using
+            xl = Load(CStr(Template))
         End If
         Return Register(New Workbook(m_App, xl, Nothing))
     End Function
 
     Public Function Open(ByVal Filename As String) As Workbook
-        Dim xl As XLWorkbook
-        Using fs As New IO.FileStream(Filename, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
-            xl = New XLWorkbook(fs)
-        End Using
-        Return Register(New Workbook(m_App, xl, IO.Path.GetFullPath(Filename)))
+        Return Register(New Workbook(m_App, Load(Filename), IO.Path.GetFullPath(Filename)))
+    End Function
+
+    ''' <summary>
+    ''' The file's bytes read as an Open XML package whatever its extension (the report templates
+    ''' are named .xlt). ClosedXML keeps the stream and copies it again when the workbook is saved.
+    ''' </summary>
+    Private Shared Function Load(ByVal sFile As String) As XLWorkbook
+        Return New XLWorkbook(New IO.MemoryStream(IO.File.ReadAllBytes(sFile)))
     End Function
 
     Private Function Register(ByVal wb As Workbook) As Workbook

@@ -49,13 +49,33 @@ Public Class Workbook
     End Property
 
     ''' <summary>
-    ''' Saves the workbook under Filename. The format follows the file's extension (52, xlsm, and
-    ''' the default both give an Open XML workbook).
+    ''' Saves the workbook under Filename as an Open XML workbook whose package type follows
+    ''' FileFormat 52 or the extension (.xlsm macro-enabled, .xltx/.xltm templates; anything else,
+    ''' .xls too, a plain workbook).
     ''' </summary>
     Public Sub SaveAs(ByVal Filename As Object, Optional ByVal FileFormat As Object = Nothing)
-        XL.SaveAs(CStr(Filename))
-        m_sFullName = IO.Path.GetFullPath(CStr(Filename))
+        Dim sFile As String = CStr(Filename)
+        Using ms As New IO.MemoryStream()
+            XL.SaveAs(ms)
+            Using doc As SpreadsheetDocument = SpreadsheetDocument.Open(ms, True)
+                Dim docType As SpreadsheetDocumentType = PackageType(sFile, FileFormat)
+                If doc.DocumentType <> docType Then doc.ChangeDocumentType(docType)
+            End Using
+            IO.File.WriteAllBytes(sFile, ms.ToArray())
+        End Using
+        m_sFullName = IO.Path.GetFullPath(sFile)
     End Sub
+
+    ''' <summary>52 is Excel's xlOpenXMLWorkbookMacroEnabled.</summary>
+    Private Shared Function PackageType(ByVal sFile As String, ByVal FileFormat As Object) As SpreadsheetDocumentType
+        If FileFormat IsNot Nothing AndAlso CInt(FileFormat) = 52 Then Return SpreadsheetDocumentType.MacroEnabledWorkbook
+        Select Case IO.Path.GetExtension(sFile).ToLowerInvariant()
+            Case ".xlsm" : Return SpreadsheetDocumentType.MacroEnabledWorkbook
+            Case ".xltx" : Return SpreadsheetDocumentType.Template
+            Case ".xltm" : Return SpreadsheetDocumentType.MacroEnabledTemplate
+            Case Else : Return SpreadsheetDocumentType.Workbook
+        End Select
+    End Function
 
     Public Sub Close(Optional ByVal SaveChanges As Object = Nothing)
         m_App.Workbooks.Remove(Me)

@@ -53,25 +53,39 @@ Public Class RunPipelineTests
         Return New DataMaster.DataMaster().oSQL.MakeDataTable(CommandType.Text, sql, "T", "")
     End Function
 
-    Private Shared Function Run(runID As Integer, scenarioID As Integer, pms As List(Of Integer), data As IEnumerable(Of enumData), cb As Recorder) As Global.RunController.RunController
-        Call New DataMaster.DataMaster().oSQL.DoGeneralCommand(CommandType.Text, "UPDATE ModelRun_Runs SET IsCompleted = false, DateCompleted = NULL WHERE RunID = " & runID, "", False)
-        Dim rc As New Global.RunController.RunController(runID, scenarioID, New Date(1999, 10, 1), New Date(2004, 9, 30), pms, data.ToList())
-        rc.RunEFTAll(cb)
-        Return rc
+    ''' <summary>Runs a new run of the scenario (so the example runs stay as they are), then removes it.</summary>
+    Private Shared Function Run(runID As Integer, scenarioID As Integer, pms As List(Of Integer), data As IEnumerable(Of enumData), cb As Recorder,
+                                check As Action(Of Global.RunController.RunController)) As Global.RunController.RunController
+        Dim cdt = New DataMaster.DataMaster().oSQL
+        Dim sClean As String = "DELETE FROM DataOut_MetaData_ScenDetails WHERE RunID = " & runID & "; DELETE FROM FSOut_X2 WHERE RunID = " & runID &
+                               "; DELETE FROM ModelRun_Runs WHERE RunID = " & runID
+        cdt.DoGeneralCommand(CommandType.Text, sClean, "", False)
+        cdt.DoGeneralCommand(CommandType.Text, "INSERT INTO ModelRun_Runs (RunID, ScenarioID, IsCompleted) VALUES (" & runID & ", " & scenarioID & ", false)", "", False)
+        Try
+            Dim rc As New Global.RunController.RunController(runID, scenarioID, New Date(1999, 10, 1), New Date(2004, 9, 30), pms, data.ToList())
+            rc.RunEFTAll(cb)
+            check(rc)
+            Return rc
+        Finally
+            cdt.DoGeneralCommand(CommandType.Text, sClean, "", False)
+        End Try
     End Function
 
     <Fact>
     Public Sub RunWithAllPhysicalDataCompletesAndHoldsTheExampleValues()
         Dim cb As New Recorder()
-        Dim rc = Run(1, 1, New List(Of Integer), AllData, cb)
+        Run(9012, 1, New List(Of Integer), AllData, cb, Sub(rc) CheckRun(rc, cb))
+    End Sub
 
-        Dim runRow As DataRow = Query("SELECT IsCompleted, DateCompleted FROM ModelRun_Runs WHERE RunID = 1").Rows(0)
+    Private Shared Sub CheckRun(rc As Global.RunController.RunController, cb As Recorder)
+
+        Dim runRow As DataRow = Query("SELECT IsCompleted, DateCompleted FROM ModelRun_Runs WHERE RunID = 9012").Rows(0)
         Assert.True(CBool(runRow("IsCompleted")))
         Assert.False(IsDBNull(runRow("DateCompleted")))
-        Assert.Equal("All models have finished successfully: 1", cb.Messages.Last())
+        Assert.Equal("All models have finished successfully: 9012", cb.Messages.Last())
 
         ' Scenario details: the four physical data sets of scenario 1, as data kind -> data set.
-        Dim details = Query("SELECT DataKindID, DataInst_ThreshID FROM DataOut_MetaData_ScenDetails WHERE RunID = 1 AND MetaDataTypeID = -1000 ORDER BY DataKindID")
+        Dim details = Query("SELECT DataKindID, DataInst_ThreshID FROM DataOut_MetaData_ScenDetails WHERE RunID = 9012 AND MetaDataTypeID = -1000 ORDER BY DataKindID")
         Assert.Equal({"1:101", "2:111", "500:131", "503:141"},
                      details.Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString() & ":" & r(1).ToString()).ToArray())
 
@@ -85,29 +99,42 @@ Public Class RunPipelineTests
         ' X2 on 1 October 2001: EC 3600 at Emmaton (RKI 92) and 1800 at Rio Vista (RKI 101) give
         ' salinities 2.304 and 1.152, so X2 = 92 + 9 * 0.304 / 1.152 = 94.375 km.
         Assert.Equal(94.375, rc.ScenarioData.EC.GetAverageX2(New Date(2001, 10, 1), New Date(2001, 10, 1)), 2)
-        Dim x2 = Query("SELECT X2, FromRKI, ToRKI FROM FSOut_X2 WHERE RunID = 1 AND Date = '2001-10-01'")
+        Dim x2 = Query("SELECT X2, FromRKI, ToRKI FROM FSOut_X2 WHERE RunID = 9012 AND Date = '2001-10-01'")
         Assert.Equal(94.375, CDbl(x2.Rows(0)("X2")), 2)
         Assert.Equal(92.0F, CSng(x2.Rows(0)("FromRKI")))
-        Assert.Equal(1827, CInt(Query("SELECT count(*) FROM FSOut_X2 WHERE RunID = 1").Rows(0)(0)))
+        Assert.Equal(1827, CInt(Query("SELECT count(*) FROM FSOut_X2 WHERE RunID = 9012").Rows(0)(0)))
     End Sub
 
     <Fact>
     Public Sub AModelThatFailsEndsTheRunAsNotCompletedWithoutThrowing()
         ' A scenario without a green sturgeon data set: building the GS1 model (PM 13) fails.
         Dim cdt = New DataMaster.DataMaster().oSQL
-        Const sClean As String = "DELETE FROM ModelRun_Runs WHERE RunID = 9011; DELETE FROM ModelRun_Scenario WHERE ScenarioID = 9011"
+        Const sClean As String = "DELETE FROM ModelRun_Scenario WHERE ScenarioID = 9011"
         cdt.DoGeneralCommand(CommandType.Text, sClean, "", False)
-        cdt.DoGeneralCommand(CommandType.Text, "INSERT INTO ModelRun_Scenario (ScenarioID, ScenName, UserID, IsUsingObservedData, FlowID, WaterTemperatureID, SedimentID) VALUES (9011, 'No sturgeon', 1, true, 101, 111, 121);" &
-                             "INSERT INTO ModelRun_Runs (RunID, ScenarioID, IsCompleted) VALUES (9011, 9011, true)", "", False)
+        cdt.DoGeneralCommand(CommandType.Text, "INSERT INTO ModelRun_Scenario (ScenarioID, ScenName, UserID, IsUsingObservedData, FlowID, WaterTemperatureID, SedimentID) VALUES (9011, 'No sturgeon', 1, true, 101, 111, 121)", "", False)
         Try
             Dim cb As New Recorder()
-            Run(9011, 9011, New List(Of Integer)({13}), {enumData.FLOW}, cb)
-            Assert.Equal("An error occurred while running the models: 9011", cb.Messages.Last())
-            Assert.False(CBool(Query("SELECT IsCompleted FROM ModelRun_Runs WHERE RunID = 9011").Rows(0)(0)))
-            ' One flow load and one model: the progress bar's range.
-            Assert.Equal(2, cb.MaxTasks)
+            Run(9011, 9011, New List(Of Integer)({13}), {enumData.FLOW}, cb,
+                Sub(rc)
+                    Assert.Equal("An error occurred while running the models: 9011", cb.Messages.Last())
+                    Assert.False(CBool(Query("SELECT IsCompleted FROM ModelRun_Runs WHERE RunID = 9011").Rows(0)(0)))
+                    ' One flow load and one model: the progress bar's range.
+                    Assert.Equal(2, cb.MaxTasks)
+                End Sub)
         Finally
             cdt.DoGeneralCommand(CommandType.Text, sClean, "", False)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub ACancelledRunStopsBetweenTasksAndIsNotCompleted()
+        Dim cb As New Recorder() With {.CancelAfterStarts = 1}
+        Run(9013, 2, New List(Of Integer), AllData, cb,
+            Sub(rc)
+                Assert.Equal("Model Run Cancelled: 9013", cb.Messages.Last())
+                Assert.Equal(1, cb.Finished)
+                Assert.Null(rc.ScenarioData.WaterTemperature)
+                Assert.False(CBool(Query("SELECT IsCompleted FROM ModelRun_Runs WHERE RunID = 9013").Rows(0)(0)))
+            End Sub)
     End Sub
 End Class

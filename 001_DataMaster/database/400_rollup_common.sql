@@ -1,6 +1,7 @@
--- Shared pieces of every model's annual roll-up (FSModels.Threshold_RollupMgr and
--- DataMasterFSModels' SummaryOut region): the threshold row, and the yearly colour per run/PM
--- (FSOut_ARollColor, in 020_tables.sql) and per run/PM/location (FSOut_ARollColorSpatial).
+-- Shared pieces of the models: the places each model works at (spFSLocations), and the annual
+-- roll-up (FSModels.Threshold_RollupMgr and DataMasterFSModels' SummaryOut region): the threshold
+-- row, and the yearly colour per run/PM (FSOut_ARollColor, in 020_tables.sql) and per
+-- run/PM/location (FSOut_ARollColorSpatial).
 -- Colours: DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors. Conventions: stubs/SqlServer/README.md.
 
 CREATE TABLE FSOut_ARollColorSpatial (
@@ -12,6 +13,25 @@ CREATE TABLE FSOut_ARollColorSpatial (
     LocationWeight       real
 );
 CREATE INDEX FSOut_ARollColorSpatial_Run ON FSOut_ARollColorSpatial (RunID, PMID);
+
+-- The places each model works at (CFSBase loads them for its PMID; CCSFlowData asks for PMID -1):
+-- a river-mile reach RMUp-RMDown with a point and a tolerance. Each model family adds its rows.
+CREATE TABLE FS_Locations (
+    PMID        int NOT NULL,
+    LocationID  int NOT NULL,
+    RMUp        real,
+    RMDown      real,
+    RMPoint     real,
+    RMTolerance real,
+    PRIMARY KEY (PMID, LocationID)
+);
+
+CREATE FUNCTION spFSLocations(PMID int)
+RETURNS TABLE ("PMID" int, "LocationID" int, "RMUp" real, "RMDown" real, "RMPoint" real, "RMTolerance" real)
+LANGUAGE sql STABLE AS $$
+    SELECT l.PMID, l.LocationID, l.RMUp, l.RMDown, l.RMPoint, l.RMTolerance FROM FS_Locations l
+    WHERE l.PMID = spFSLocations.PMID ORDER BY l.RMUp DESC, l.LocationID
+$$;
 
 -- One threshold set with its PM's flags (Threshold_RollupMgr.New reads Rows(0)).
 CREATE FUNCTION spFS_GetPMThresholds(ID int)

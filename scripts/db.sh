@@ -84,6 +84,16 @@ db_load() {
     | mono "$rexe" | as_pg "$PGBIN/psql" -X -q -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" -v ON_ERROR_STOP=1 -f - >/dev/null \
     || { echo "failed drawing the report templates" >&2; exit 1; }
   # --- end issue 16
+  # --- issue 17: the example spatial reports' zipped shapefiles, written now (scripts/SpatialShapefiles) from Spatial_Features
+  local sexe=$ROOT/scripts/SpatialShapefiles/bin/Debug/SpatialShapefiles.exe
+  [ -f "$sexe" ] || dotnet build scripts/SpatialShapefiles/SpatialShapefiles.vbproj -nologo -v q >/dev/null
+  as_pg "$PGBIN/psql" -X -q -tA -F $'\t' -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" \
+    -c "SELECT r.SpatialReportID, r.SpatialShapefileName, r.ShapefileVersion, f.LocationID, f.LocationName, f.Geometry
+        FROM Spatial_Report r JOIN Spatial_Features f ON f.SpatialReportID = r.SpatialReportID
+        WHERE r.Shapefile IS NULL ORDER BY r.SpatialReportID, f.LocationID" \
+    | mono "$sexe" | as_pg "$PGBIN/psql" -X -q -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" -v ON_ERROR_STOP=1 -f - >/dev/null \
+    || { echo "failed writing the spatial reports' shapefiles" >&2; exit 1; }
+  # --- end issue 17
   echo "$sum" > "$PGDATA.schema.md5"
 }
 

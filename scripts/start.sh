@@ -16,4 +16,8 @@ tile_pid=$!
 trap 'kill "$tile_pid" 2>/dev/null' EXIT
 [ -f "$exe.config" ] && sed -i "s#http://[^<\"]*/ArcGIS/rest/services/#http://127.0.0.1:$tile_port/ArcGIS/rest/services/#g" "$exe.config"
 # --- end issue 8
+# --- issue 16: Windows Explorer stand-in for Reports > Finished Reports (explorer.exe on PATH)
+dotnet build stubs/Explorer/Explorer.vbproj -nologo -v q
+export PATH="$(pwd)/stubs/Explorer:$PATH"
+# --- end issue 16
 if [ -n "${DISPLAY:-}" ]; then mono "$exe"; else xvfb-run -a mono "$exe"; fi

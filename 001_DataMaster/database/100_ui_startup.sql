@@ -68,11 +68,13 @@ $$;
 
 CREATE FUNCTION spUIGetIndicatorReports()
 RETURNS TABLE ("XLReportID" int, "XLReportName" varchar, "XLReportDescription" text, "XLReportTypeID" int,
-               "IndicatorID" int, "IndicatorGroupID" int, "EcoRegionDisplayID" int)
+               "IndicatorID" int, "IndicatorGroupID" int, "EcoRegionDisplayID" int, "IndicatorName" varchar)
 LANGUAGE sql STABLE AS $$
-    SELECT XLReportID, XLReportName, XLReportDescription, XLReportTypeID, IndicatorID, IndicatorGroupID, EcoRegionDisplayID
-    FROM XLReports WHERE IndicatorID IS NOT NULL OR IndicatorGroupID IS NOT NULL
-    ORDER BY XLReportID
+    SELECT r.XLReportID, r.XLReportName, r.XLReportDescription, r.XLReportTypeID, r.IndicatorID, r.IndicatorGroupID,
+           r.EcoRegionDisplayID, i.IndicatorName
+    FROM XLReports r LEFT JOIN Indicators i ON i.IndicatorID = r.IndicatorID
+    WHERE r.IndicatorID IS NOT NULL OR r.IndicatorGroupID IS NOT NULL
+    ORDER BY r.XLReportID
 $$;
 
 CREATE FUNCTION spUIGetAllReports()

@@ -1479,12 +1479,13 @@ Public Class AppState
         Dim ads As DataColumn = New DataColumn("AllDataShown", GetType(Boolean))
         ads.DefaultValue = False
 
-        Dim adsi As DataColumn = New DataColumn("AllDataShownImage", GetType(Image))
+        ' The image columns are typed Bitmap: Mono's DataGridView generates an image column only for Bitmap.
+        Dim adsi As DataColumn = New DataColumn("AllDataShownImage", GetType(Bitmap))
 
         ads.DefaultValue = False
 
         t.Columns.Add(rs)
-        t.Columns.Add("EcoRegionDisplayImage", GetType(Image))
+        t.Columns.Add("EcoRegionDisplayImage", GetType(Bitmap))
         t.Columns.Add(ss)
         t.Columns.Add("RunID", GetType(Integer))
         t.Columns.Add("ScenarioID", GetType(Integer))

@@ -337,6 +337,15 @@ Partial Public Class BaseViewerGrid
         Me.OnGridCellPainting(e)
     End Sub
 
+    Private Sub BaseViewerGrid_CellFormatting(ByVal sender As Object, ByVal e As DataGridViewCellFormattingEventArgs) Handles Me.CellFormatting
+        ' An image not set yet (separator rows, rows not recalculated) is DBNull, which Mono's
+        ' image cells can't format: it shows as no image.
+        If TypeOf e.Value Is DBNull AndAlso TypeOf Columns(e.ColumnIndex) Is DataGridViewImageColumn Then
+            e.Value = Nothing
+            e.FormattingApplied = True
+        End If
+    End Sub
+
     Public Overridable Sub PaintRegularRowCell(ByVal e As DataGridViewCellPaintingEventArgs)
         e.Handled = False
     End Sub

@@ -121,11 +121,6 @@ FROM ModelRun_Runs r CROSS JOIN (VALUES (1), (3)) AS k(Kind)
 JOIN LATERAL (SELECT min(ID) AS ID FROM SummaryOut_PMThresholds WHERE PMID = 76) t ON t.ID IS NOT NULL
 WHERE r.RunID IN (1, 2)
   AND NOT EXISTS (SELECT 1 FROM DataOut_MetaData_ScenDetails d WHERE d.RunID = r.RunID AND d.DataKindID = 76 AND d.MetaDataTypeID = k.Kind);
--- The run's scenario details list a PM with stored colours (the viewers' rows are built from them).
-INSERT INTO DataOut_MetaData_ScenDetails (RunID, DataKindID, MetaDataTypeID, DataInst_ThreshID)
-SELECT DISTINCT c.RunID, c.PMID, 1, -1 FROM FSOut_ARollColor c
-WHERE c.PMID = 76 AND NOT EXISTS (SELECT 1 FROM DataOut_MetaData_ScenDetails d
-                                  WHERE d.RunID = c.RunID AND d.DataKindID = 76 AND d.MetaDataTypeID = 1);
 
 -- Green sturgeon by day, April-June, at the two spawning sites: the water temperature of the
 -- nearest station upstream (Bend Bridge for Red Bluff, Hamilton City) in C plus 2 C of warming

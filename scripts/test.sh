@@ -10,7 +10,7 @@ bash scripts/db.sh start || { echo "database start failed"; echo "0 passed, 1 fa
 trap 'bash scripts/db.sh stop' EXIT
 # --- end issue 3
 log=$(mktemp)
-xvfb-run -a dotnet test EFT.sln --no-build -nologo 2>&1 | tee "$log"
+xvfb-run -a dotnet test EFT.sln --no-build -nologo -m:1 2>&1 | tee "$log"
 rc=${PIPESTATUS[0]}
 passed=$(grep -oE "Passed: +[0-9]+" "$log" | awk '{s+=$2} END {print s+0}')
 failed=$(grep -oE "Failed: +[0-9]+" "$log" | awk '{s+=$2} END {print s+0}')

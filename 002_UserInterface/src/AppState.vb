@@ -1689,6 +1689,8 @@ Public Class AppState
         SyncLock m_Lock
             m_nExcelInstancePID = -1
             m_bReportsRunning = False
+            ' Cleared as the run ends, so the next report run does not start already cancelled.
+            m_bReportRunCancelled = False
         End SyncLock
 
         ' Send a message to indicate that the report run has ended.

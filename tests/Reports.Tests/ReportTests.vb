@@ -132,6 +132,59 @@ Public Class ReportTests
         End Using
     End Sub
 
+    ''' <summary>Pumps the window's messages (the report thread's status calls) until done() or 60 s.</summary>
+    Private Sub WaitFor(ByVal done As Func(Of Boolean))
+        Dim t0 As Date = Date.Now
+        Do Until done()
+            Assert.True(Date.Now - t0 < TimeSpan.FromSeconds(60), "timed out")
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+    <Fact>
+    Public Sub ACancelledRunWritesNoReportAndTheNextRunDoes()
+        g_AppState.ShowRepsInXL = False
+        Dim sOut As String = g_AppState.ReportsOutputFolder
+        Dim lst = Function() New List(Of ReportDefinition) From {
+            New ReportDefinition(XLReportType.AnnualDiagnostic, 4, 2, 2, "Example alternative", -1, "N/A", 2003, 2003)}
+        Assert.Empty(Dialogs(
+            Sub()
+                g_AppState.ReportRunCancelled = True
+                Call New ReportGenerator().CreateReports(lst())
+                WaitFor(Function() Not g_AppState.ReportRunCancelled)
+                WaitFor(Function() Not g_AppState.ReportsStillRunning)
+                Assert.Empty(Directory.GetFiles(sOut))
+
+                Call New ReportGenerator().CreateReports(lst())
+                WaitFor(Function() Directory.GetFiles(sOut).Length = 1)
+                WaitFor(Function() Not g_AppState.ReportsStillRunning)
+            End Sub))
+        Using wb As New XLWorkbook(New MemoryStream(File.ReadAllBytes(Directory.GetFiles(sOut)(0))))
+            ' Report 4 writes spRptSacramentoColorSummary to its Summary sheet: run 2's Sacramento River PMs in 2003.
+            Dim ws As IXLWorksheet = wb.Worksheet("Summary")
+            Assert.Equal({"PM", "GS1 green sturgeon", "1"}, {ws.Cell("A1").GetString(), ws.Cell("A2").GetString(), ws.Cell("B2").GetString()})
+            Assert.Equal("Example alternative", wb.Worksheet("Report").Cell("B4").GetString())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AutocleanDeletesReportsOlderThanTheSetDaysOnlyWhenOn()
+        Dim sOut As String = g_AppState.ReportsOutputFolder
+        Dim sOld As String = Path.Combine(sOut, "old.xlsm"), sNew As String = Path.Combine(sOut, "new.xlsm")
+        File.WriteAllText(sOld, "") : File.WriteAllText(sNew, "")
+        File.SetCreationTime(sOld, Date.Now.AddDays(-10)) : File.SetLastWriteTime(sOld, Date.Now.AddDays(-10))
+        g_AppState.AutoDeleteDays = 7
+        g_AppState.AutoDeleteReps = False
+        ReportGenerator.AutocleanOldReports()
+        Assert.True(File.Exists(sOld))
+        g_AppState.AutoDeleteReps = True
+        ReportGenerator.AutocleanOldReports()
+        Assert.False(File.Exists(sOld))
+        Assert.True(File.Exists(sNew))
+        g_AppState.AutoDeleteReps = False
+    End Sub
+
     ''' <summary>The preview dialog's Continue with n of the rows ticked: the dialog result and any messages.</summary>
     Private Function Continue_(ByVal nRows As Integer, ByVal nTicked As Integer, ByRef result As DialogResult) As List(Of String)
         Dim dt As DataTable = ReportsPreviewDialog.CreateReportPreviewDataTable()

@@ -166,9 +166,9 @@ Public Class SpatialReportForm
             ' Only "Imagery" and "National Geographic" assign a tile server URL.
             Select Case sBasemapType
                 Case "Imagery"
-                    sTileServerURL = "http://services.arcgisonline.com/ArcGIS/rest/services/World_Imagery/MapServer/"
+                    sTileServerURL = My.Settings.BasemapServiceUrl & "World_Imagery/MapServer/"
                 Case "National Geographic"
-                    sTileServerURL = "http://services.arcgisonline.com/ArcGIS/rest/services/NatGeo_World_Map/MapServer/"
+                    sTileServerURL = My.Settings.BasemapServiceUrl & "NatGeo_World_Map/MapServer/"
             End Select
             ' Each basemap type gets its own cache subfolder, so tiles from different services are
             ' not mixed.

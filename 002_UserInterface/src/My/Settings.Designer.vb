@@ -498,6 +498,15 @@ Namespace My
                 Me("ColorGridBackground") = value
             End Set
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://services.arcgisonline.com/ArcGIS/rest/services/")>  _
+        Public ReadOnly Property BasemapServiceUrl() As String
+            Get
+                Return CType(Me("BasemapServiceUrl"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 

@@ -1,6 +1,6 @@
 -- Example spatial reports (issue 17), one of each shape and renderer, made-up features in the
 -- example area (WGS 84 longitude/latitude):
---   1 eSacLWD (PM 76) on the Sacramento River reaches: lines, class renderer, annual; popup table
+--   1 CH1 fall-run Chinook (PM 14) on the Sacramento River reaches: lines, class renderer, annual; popup table
 --     and the scenario's daily flows as a chart.
 --   2 InvD1 (PM 80) on Delta regions: polygons, class renderer, annual; popup table.
 --   3 GS1 (PM 13) at the green sturgeon spawning sites: points, class renderer by date (TimeControl),
@@ -73,7 +73,7 @@ INSERT INTO Spatial_Popup (PopupID, SpatialReportID, PopupType, PopupDateFieldNa
     (31, 3, 2, NULL, 1302), (32, 3, 2, 'Date', 1301),
     (41, 4, 2, NULL, 1401);
 INSERT INTO Spatial_PopupFields (PopupID, PopupValueFieldName, PopupDataLabel, SortOrder) VALUES
-    (11, 'LocationName', 'Location Name:', 1), (11, 'Year', 'Water year', 2), (11, 'Colour', 'Large woody debris', 3),
+    (11, 'LocationName', 'Location Name:', 1), (11, 'Year', 'Water year', 2), (11, 'Colour', 'Fall-run Chinook', 3),
     (12, 'Discharge', 'Daily flow (cfs)', 1),
     (21, 'LocationName', 'Location Name:', 1), (21, 'Year', 'Water year', 2), (21, 'Colour', 'Invasive species deterrence', 3),
     (31, 'LocationName', 'Location Name:', 1), (31, 'GoodDays', 'Good days', 2), (31, 'WorrisomeDays', 'Worrisome days', 3),
@@ -85,7 +85,7 @@ INSERT INTO Spatial_PopupFields (PopupID, PopupValueFieldName, PopupDataLabel, S
 -- The reports (XLReportTypeID 5 annual spatial, 6 rollup spatial) and their queries.
 INSERT INTO XLReports (XLReportID, XLReportName, XLReportDescription, XLReportTypeID, IndicatorID, IndicatorGroupID,
                        EcoRegionDisplayID, XLMacroToPerform, XLTemplateVersion, SpatialReportID) VALUES
-    (11, 'eSacLWD map', 'The year''s large woody debris colour of each Sacramento River reach', 5, 76, 2, 1, NULL, NULL, 1),
+    (11, 'CH1 reach map', 'The year''s fall-run Chinook colour of each Sacramento River reach', 5, 14, 1, 1, NULL, NULL, 1),
     (12, 'InvD1 map', 'The year''s invasive species deterrence colour of each Delta region', 5, 80, 8, 2, NULL, NULL, 2),
     (13, 'GS1 daily map', 'Green sturgeon egg hazard day by day at the spawning sites', 5, 13, 3, 1, NULL, NULL, 3),
     (14, 'DS1 station map', 'Years of each Delta smelt spawning colour at the X2 stations', 6, 65, 5, 2, NULL, NULL, 4);
@@ -99,28 +99,16 @@ INSERT INTO XLReportQueries (QueryID, XLReportID, StoredProcName, UsesParameters
     (1401, 14, 'spRptSpatialColorSummary',  true, false, '', 1, 1, 1);
 
 -- Example results where the models have not stored any (the models replace them when run):
--- colours per location for eSacLWD at its wood-recruiting reaches, InvD1 per region, DS1 per
--- station, water years 2000-2004, and the eSacLWD year from its reaches' mean.
+-- colours per location for CH1 fall-run Chinook per reach, InvD1 per region and DS1 per station,
+-- water years 2000-2004.
 INSERT INTO FSOut_ARollColorSpatial (RunID, Year, PMID, LocationID, AnnualSpatialColorID, LocationWeight)
 SELECT r.RunID, y, p.PMID, l, 1 + (r.RunID * 5 + l + y * 2 + p.PMID) % 3, NULL
 FROM ModelRun_Runs r
 CROSS JOIN generate_series(2000, 2004) AS y
-CROSS JOIN (VALUES (76, ARRAY[12, 13, 14]), (80, ARRAY[501, 502, 503, 504, 505]), (65, ARRAY[401, 402, 403, 404, 405, 406])) AS p(PMID, Locs)
+CROSS JOIN (VALUES (14, ARRAY[11, 12, 13, 14, 15, 16]), (80, ARRAY[501, 502, 503, 504, 505]), (65, ARRAY[401, 402, 403, 404, 405, 406])) AS p(PMID, Locs)
 CROSS JOIN LATERAL unnest(p.Locs) AS l
 WHERE r.RunID IN (1, 2)
   AND NOT EXISTS (SELECT 1 FROM FSOut_ARollColorSpatial s WHERE s.RunID = r.RunID AND s.PMID = p.PMID);
-INSERT INTO FSOut_ARollColor (RunID, Year, PMID, AnnualColorID)
-SELECT s.RunID, s.Year, s.PMID, round(avg(s.AnnualSpatialColorID))::int
-FROM FSOut_ARollColorSpatial s
-WHERE s.PMID = 76 AND NOT EXISTS (SELECT 1 FROM FSOut_ARollColor c WHERE c.RunID = s.RunID AND c.PMID = 76)
-GROUP BY s.RunID, s.Year, s.PMID;
--- ... and eSacLWD among the example runs' PMs (indicator 1, thresholds 3) with its threshold set.
-INSERT INTO DataOut_MetaData_ScenDetails (RunID, DataKindID, MetaDataTypeID, DataInst_ThreshID, IsDefinedByDataInstanceID, IsDefinedByThresholdID)
-SELECT r.RunID, 76, k.Kind, t.ID, false, true
-FROM ModelRun_Runs r CROSS JOIN (VALUES (1), (3)) AS k(Kind)
-JOIN LATERAL (SELECT min(ID) AS ID FROM SummaryOut_PMThresholds WHERE PMID = 76) t ON t.ID IS NOT NULL
-WHERE r.RunID IN (1, 2)
-  AND NOT EXISTS (SELECT 1 FROM DataOut_MetaData_ScenDetails d WHERE d.RunID = r.RunID AND d.DataKindID = 76 AND d.MetaDataTypeID = k.Kind);
 
 -- Green sturgeon by day, April-June, at the two spawning sites: the water temperature of the
 -- nearest station upstream (Bend Bridge for Red Bluff, Hamilton City) in C plus 2 C of warming

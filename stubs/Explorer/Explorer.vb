@@ -1,6 +1,5 @@
 ' Stands in for Windows Explorer started as "explorer.exe <folder>": a window titled with the
-' folder that lists its files (name, size, last change), newest first; double-clicking a row
-' opens that file with the desktop's handler when there is one.
+' folder that lists its files (name, size, last change), newest first.
 Public Module Program
 
     Public Sub Main(ByVal args() As String)
@@ -11,21 +10,12 @@ Public Module Program
         lv.Columns.Add("Modified", 150)
         If Directory.Exists(sFolder) Then
             For Each fi As FileInfo In New DirectoryInfo(sFolder).GetFiles().OrderByDescending(Function(x) x.LastWriteTime)
-                Dim item As New ListViewItem(fi.Name) With {.Tag = fi.FullName}
+                Dim item As New ListViewItem(fi.Name)
                 item.SubItems.Add(fi.Length.ToString("N0"))
                 item.SubItems.Add(fi.LastWriteTime.ToString("yyyy-MM-dd HH:mm"))
                 lv.Items.Add(item)
             Next
         End If
-        AddHandler lv.ItemActivate,
-            Sub()
-                If lv.SelectedItems.Count = 0 Then Return
-                Try
-                    Process.Start(CStr(lv.SelectedItems(0).Tag))
-                Catch ex As ComponentModel.Win32Exception
-                    MessageBox.Show(ex.Message, sFolder)
-                End Try
-            End Sub
         Dim f As New Form() With {.Text = sFolder, .Width = 700, .Height = 400}
         f.Controls.Add(lv)
         Application.Run(f)

@@ -205,6 +205,9 @@ Public Class ReportTests
     <Fact>
     Public Sub PreviewRefusesNoReportAndTooManyReports()
         Dim res As New Resources.ResourceManager("UserInterface.Resources", GetType(AppState).Assembly)
+        ' Reports > Create... with no viewer's reports selected stops before the preview.
+        Assert.Equal({res.GetString("S_UI_AT_LEAST_ONE_INDICATOR")}, Dialogs(
+            Sub() m_Main.GetType().GetMethod("OnCreateReports", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m_Main, Nothing)))
         Dim result As DialogResult
         Assert.Equal({res.GetString("S_UI_MUST_SELECT_ONE_REPORT")}, Continue_(3, 0, result))
         Assert.NotEqual(DialogResult.OK, result)

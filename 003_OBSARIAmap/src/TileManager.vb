@@ -88,6 +88,9 @@ Public Class TileManager
         resp = req.GetResponse()
         sr = New StreamReader(resp.GetResponseStream)
         Dim s As String = sr.ReadToEnd
+        ' Closing the response hands its connection back; an open one holds one of the few
+        ' connections allowed to the tile server, and later requests wait for it.
+        resp.Close()
         Return s
     End Function
 

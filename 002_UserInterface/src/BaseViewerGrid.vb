@@ -51,6 +51,10 @@ Partial Public Class BaseViewerGrid
         MyBase.ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
         MyBase.ColumnHeadersDefaultCellStyle.WrapMode = DataGridViewTriState.[False]
 
+        ' Mono's grid binds its data source again, with new columns, when its handle is created;
+        ' making the handle here keeps the column settings made before the grid is first shown.
+        If Not Me.IsHandleCreated Then Me.CreateHandle()
+
     End Sub
 
     Public ReadOnly Property Document() As EFTDocument

@@ -8,13 +8,13 @@ UPDATE ModelRun_Scenario SET GSturgeonID = 1301, FreemontCottonID = 4901, LWDID 
 WHERE ScenarioID IN (1, 2);
 
 -- Threshold sets of these models (SummaryOut_PMThresholds.ID; the PMID takes the colours).
---   4901 FC1: live seedlings on the minimum viability date, green at 3 or more, red below 1.
+--   4901 FC1: live seedlings on the minimum viability date, green at 6 or more, red below 4.
 --   7601 LWD: days at the wood-recruiting flow, green at 30 or more, red below 5.
 --   901 BASW1: days at the bank-cutting flow, green at 30 or more, red below 10.
 --   1001 BASW2: share of colonies not flooded while nesting, green at 0.75, red below 0.4.
 INSERT INTO SummaryOut_PMThresholds (ID, PMID, Name, AlternateName, ARollGoodCountAssignGood, ARollGoodCountAssignBad,
                                      ARollGoodOkTransValue, ARollOkBadTransValue, Note) VALUES
-    (4901, 49, 'FC1 live seedlings', 'FC1', 3, 1, NULL, NULL, 'Count of nodes with a live seedling on the minimum viability date'),
+    (4901, 49, 'FC1 live seedlings', 'FC1', 6, 4, NULL, NULL, 'Count of nodes with a live seedling on the minimum viability date'),
     (7601, 76, 'eSacLWD recruiting days', 'eSacLWD', 30, 5, NULL, NULL, 'Days with flow at the wood-recruiting flow'),
     (901, 9, 'BASW1 bank-cutting days', 'BASW1', 30, 10, NULL, NULL, 'Days in October-March with flow at the bank-cutting flow'),
     (1001, 10, 'BASW2 colonies kept', 'BASW2', NULL, NULL, 0.75, 0.4, 'Share of colonies not flooded in April-July');

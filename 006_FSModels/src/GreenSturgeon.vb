@@ -349,7 +349,7 @@ Public Class GreenSturgeon
                         For iModelDay = 0 To iNumModelDays - 1
                             oItem.Date = arrTempTimes(iModelDay)
                             oItem.WaterTemperature = sThermographThisYear(iModelDay)
-                            oItem.ColorID = Me.AssignDailyCategory(arrMortality_Annual(iModelDay, iCol2))
+                            oItem.ColorID = Me.AssignDailyCategory(1 - arrMortality_Annual(iModelDay, iCol2))
                             oItem.Weight = arrDayWeights(iModelDay)
                             oItem.DailyMortality = arrMortality_Annual(iModelDay, iCol2)
                             ' This is a running sum of daily mortality times day weight, starting

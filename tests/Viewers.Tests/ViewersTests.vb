@@ -1,0 +1,219 @@
+' Viewers, viewer sets and preferences (issue 15) through the program's own classes, on the example
+' data behind the SQL Server stand-in (scripts/db.sh start; EFT_TDS_PORT as there).
+Imports System.Reflection
+Imports UserInterface
+Imports UserInterface.InternalGlobals
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class ViewersTests
+
+    Private Shared Function Env(name As String, def As String) As String
+        Dim v As String = Environment.GetEnvironmentVariable(name)
+        Return If(String.IsNullOrEmpty(v), def, v)
+    End Function
+
+    ''' <summary>What Startup does before the main window opens: settings, connection, the data sets.</summary>
+    Private Shared Function StartProgram() As MainWindowForm
+        Dim settings = CType(GetType(AppState).Assembly.GetType("UserInterface.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        settings("DB_UseHosted") = False
+        settings("DB_FullMode_Server") = "127.0.0.1," & Env("EFT_TDS_PORT", "1433")
+        settings("DB_FullMode_Database") = Env("EFT_DB_NAME", "EFT")
+        settings("DB_FullMode_UserName") = Env("EFT_DB_USER", "eft")
+        settings("DB_FullMode_Password") = Env("EFT_DB_PASSWORD", "eft")
+        g_AppState = New AppState()
+        GetType(AppState).GetMethod("InitializeColorProvider", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g_AppState, Nothing)
+        g_AppState.ConnectToDatabase()
+        g_AppState.ConnectedToDatabase = True
+        g_AppState.EXEDBCompatible = True
+        With g_AppState
+            .QueryEcoRegionData() : .QueryDataInstances() : .QueryScenarioDetails() : .QueryIndicators()
+            .QueryIndicatorGroupInfo() : .QueryIndicatorGroupMembershipInfo() : .QueryIndicatorReports()
+            .QueryAllReports() : .QueryAnnualRawData() : .QueryRuns() : .QueryDateRanges() : .CreateBaseAnnualDataTable()
+        End With
+        Dim main As New MainWindowForm()
+        main.Initialize()
+        Return main
+    End Function
+
+    Private Shared Sub Choose(v As EFTViewer, nRunID As Integer, nIndicatorID As Integer, years As Integer())
+        v.RunsTable.Select("RunID=" & nRunID)(0)("RunSelected") = True
+        v.IndicatorsTable.Select("IndicatorID=" & nIndicatorID)(0)("IndicatorSelected") = True
+        For Each y In years
+            v.YearsTable.Select("YearValue=" & y)(0)("YearSelected") = True
+        Next
+    End Sub
+
+    ''' <summary>Closes every message box the program shows while it runs, keeping their texts.</summary>
+    Private Shared Function DismissBoxes(texts As List(Of String)) As Timer
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                   texts.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                                   f.Close()
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    Private Shared Function Resource(name As String) As String
+        Return New Resources.ResourceManager("UserInterface.Resources", GetType(AppState).Assembly).GetString(name)
+    End Function
+
+    <Fact>
+    Public Sub ASavedViewerSetOpensWithItsViewersModesSelectionsAndNames()
+        Dim main = StartProgram()
+        Dim sFile As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".eft")
+        Try
+            Dim doc As New EFTDocument()
+            Dim v1 = doc.CreateViewer() : v1.CreateViewerForm(main)
+            Dim v2 = doc.CreateViewer() : v2.CreateViewerForm(main)
+            v2.Name = "Delta view"
+            Choose(v1, 2, 14, {2001, 2003})
+            Assert.True(v1.ViewerForm.SetRollupViewerMode())
+            doc.SetReportSelected(XLReportType.AnnualIndicator, 14, 1, True)
+            Assert.True(doc.Save(sFile))
+
+            Dim loaded As New EFTDocument()
+            Assert.True(loaded.Load(sFile))
+            Assert.Equal({v1.Name, "Delta view"}, loaded.Viewers.Select(Function(v) v.Name).ToArray())
+            Assert.Equal({EFTViewerMode.Rollup, EFTViewerMode.Criteria}, loaded.Viewers.Select(Function(v) v.ViewerMode).ToArray())
+            Assert.Equal({2}, loaded.Viewers(0).GetRunChoices().Keys.ToArray())
+            Assert.Equal({14}, loaded.Viewers(0).GetIndicatorChoices().Keys.ToArray())
+            Assert.Equal({2001, 2003}, loaded.Viewers(0).YearsTable.Select("YearSelected=True").Select(Function(r) CInt(r("YearValue"))).ToArray())
+            Assert.Empty(loaded.Viewers(1).GetRunChoices())
+            Assert.True(loaded.IsReportSelected(XLReportType.AnnualIndicator, 14, 1))
+        Finally
+            IO.File.Delete(sFile)
+            main.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>Good is the share of green years, bad of red ones, worrisome the rest; only selected years count.</summary>
+    <Fact>
+    Public Sub RollupPercentagesComeFromTheSelectedYearsColours()
+        Dim main = StartProgram()
+        Try
+            Dim v = New EFTDocument().CreateViewer()
+            v.CreateViewerForm(main)
+            Dim row = v.ColorDataTable.Select("RunID=1 AND IndicatorID=14 AND ScenarioSeparator=False")(0)
+            row("RunSelected") = True
+            For Each c In {(2000, 1), (2001, 1), (2002, 2), (2003, 3), (2004, -1111)}
+                row(c.Item1.ToString()) = c.Item2
+            Next
+            Choose(v, 1, 14, {2000, 2001, 2002, 2003})
+            v.ViewerForm.RecalculateForNewData()
+            Assert.Equal({50.0, 25.0, 25.0}, {row("ThresholdGood"), row("ThresholdBad"), row("ThresholdWorrisome")})
+            Assert.True(CBool(row("AllDataShown")))
+
+            v.YearsTable.Select("YearValue=2003")(0)("YearSelected") = False
+            v.ViewerForm.RecalculateForNewData()
+            Assert.Equal({67.0, 0.0, 33.0}, {row("ThresholdGood"), row("ThresholdBad"), row("ThresholdWorrisome")})
+            Assert.False(CBool(row("AllDataShown")))
+        Finally
+            main.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheAnnualGridPaintsAStoredColourInThePreferenceColour()
+        Dim main = StartProgram()
+        Try
+            g_AppState.Colors.ColorThresholdGood = Color.Orange
+            main.Show()
+            Dim doc As New EFTDocument()
+            Dim v = doc.CreateViewer()
+            v.CreateViewerForm(main)
+            Choose(v, 1, 14, {2000, 2001, 2002, 2003, 2004})
+            v.ViewerForm.Show()
+            v.ViewerForm.SetCriteriaChanged()
+            Assert.True(v.ViewerForm.SetAnnualViewerMode())
+            Application.DoEvents()
+            ' The example colour of run 1, PM 14 is green (1) in every year.
+            Dim grid = CType(v.ViewerForm.Controls.Find("AnnualViewerGrid", True)(0), DataGridView)
+            Dim nRow = grid.Rows.Cast(Of DataGridViewRow)().First(Function(r) Not CBool(r.Cells("ScenarioSeparator").Value)).Index
+            Assert.Equal(1, CInt(grid.Rows(nRow).Cells("2002").Value))
+            Dim rc = grid.GetCellDisplayRectangle(grid.Columns("2002").Index, nRow, False)
+            Using bmp As New Bitmap(grid.Width, grid.Height)
+                grid.DrawToBitmap(bmp, New Rectangle(0, 0, grid.Width, grid.Height))
+                Assert.Equal(Color.Orange.ToArgb(), bmp.GetPixel(rc.X + rc.Width \ 2, rc.Y + rc.Height \ 2).ToArgb())
+            End Using
+        Finally
+            main.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PreferencesOkPutsTheChosenColoursAndViewerLimitIntoTheProgramState()
+        Dim main = StartProgram()
+        Try
+            Using dlg As New Preferences()
+                dlg.Initialize()
+                dlg.Show()
+                CType(dlg.Controls.Find("ThreshBadCmb", True)(0), ComboBox).SelectedItem = "Orange"
+                CType(dlg.Controls.Find("HeadersCmb", True)(0), ComboBox).SelectedItem = "Khaki"
+                CType(dlg.Controls.Find("udMaxNumViewers", True)(0), NumericUpDown).Value = 3
+                CType(dlg.Controls.Find("OKBtn", True)(0), Button).PerformClick()
+                Assert.False(dlg.DBChanged)
+            End Using
+            Assert.Equal(Color.Orange, g_AppState.Colors.ColorThresholdBad)
+            Assert.Equal(Color.Khaki, g_AppState.Colors.ColorHeaderCellBackground)
+            Assert.Equal(3, g_AppState.MaxNumViewers)
+        Finally
+            main.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AddViewerPastTheMaximumIsRefused()
+        Dim main = StartProgram()
+        Dim texts As New List(Of String)
+        Dim t = DismissBoxes(texts)
+        Try
+            g_AppState.MaxNumViewers = 2
+            main.Show()
+            Dim addViewer = CType(main.MainMenuStrip.Items("MenuEdit"), ToolStripMenuItem).DropDownItems("MenuEditAddViewer")
+            CType(main.MainMenuStrip.Items("MenuFile"), ToolStripMenuItem).DropDownItems("MenuFileNew").PerformClick()
+            addViewer.PerformClick()
+            Assert.Empty(texts)
+            addViewer.PerformClick()
+            Assert.Equal({Resource("S_UI_MAX_VIEWERS_ERROR")}, texts.ToArray())
+            Assert.Equal(2, main.MdiChildren.OfType(Of EFTViewerForm)().Count())
+        Finally
+            t.Stop()
+            g_AppState.SystemClosingViewers = True
+            main.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RenamingAViewerToANameInUseIsRefused()
+        Dim main = StartProgram()
+        Dim texts As New List(Of String)
+        Dim t = DismissBoxes(texts)
+        Try
+            Dim doc As New EFTDocument()
+            Dim v1 = doc.CreateViewer()
+            Dim v2 = doc.CreateViewer()
+            Using dlg As New RenameViewerDialog()
+                dlg.Initialize(v2.Name, doc)
+                dlg.Show()
+                Dim txt = dlg.Controls.Find("txtViewerName", True)(0)
+                Dim ok = CType(dlg.Controls.Find("btnOK", True)(0), Button)
+                txt.Text = "  " & v1.Name.ToUpper() & " "
+                ok.PerformClick()
+                Assert.Equal({Resource("S_UI_VIEWER_NAME_EXISTS")}, texts.ToArray())
+                Assert.NotEqual(DialogResult.OK, dlg.DialogResult)
+                txt.Text = "Delta view"
+                ok.PerformClick()
+                Assert.Equal(DialogResult.OK, dlg.DialogResult)
+                Assert.Equal("Delta view", dlg.ViewerName)
+            End Using
+        Finally
+            t.Stop()
+            main.Dispose()
+        End Try
+    End Sub
+
+End Class

@@ -540,6 +540,15 @@ Public Class SpatialReportForm
 
     End Sub
     ''' <summary>
+    ''' Under Mono the time line, set visible while the window loads, is not painted until it is
+    ''' raised once the window shows.
+    ''' </summary>
+    Private Sub SpatialReportForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+        Me.TimeControl.SendToBack()
+        Me.TimeControl.BringToFront()
+    End Sub
+
+    ''' <summary>
     ''' Runs for every close, and unhooks this window from the shared application events.
     ''' </summary>
     Private Sub SpatialReportForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing

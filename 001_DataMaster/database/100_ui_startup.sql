@@ -19,18 +19,20 @@ LANGUAGE sql STABLE AS $$
 $$;
 
 -- Run x PM x metadata type: DataKindID is the PMID for model rows; physical-data rows
--- (-1000) carry the data kind's name.
+-- (-1000) carry the data kind's name and the scenario's eco region (the tree lists them under it).
 CREATE FUNCTION spUIGetScenarioDetails()
 RETURNS TABLE ("RunID" int, "IndicatorID" int, "MetaDataTypeID" int, "EcoRegionDisplayID" int,
                "IndicatorName" varchar, "IndicatorDescription" text, "IndicatorSortOrder" int,
                "DataInst_ThreshID" int)
 LANGUAGE sql STABLE AS $$
-    SELECT sd.RunID, sd.DataKindID, sd.MetaDataTypeID, i.EcoRegionDisplayID,
-           coalesce(i.IndicatorName, k.Name), i.IndicatorDescription, coalesce(i.IndicatorSortOrder, 0),
+    SELECT sd.RunID, sd.DataKindID, sd.MetaDataTypeID, coalesce(i.EcoRegionDisplayID, s.EcoRegionDisplayID),
+           coalesce(i.IndicatorName, k.Name), coalesce(i.IndicatorDescription, k.Name), coalesce(i.IndicatorSortOrder, 0),
            sd.DataInst_ThreshID
     FROM DataOut_MetaData_ScenDetails sd
     LEFT JOIN Indicators i ON i.IndicatorID = sd.DataKindID
     LEFT JOIN DataKinds k ON k.DataKindID = sd.DataKindID
+    LEFT JOIN ModelRun_Runs r ON r.RunID = sd.RunID
+    LEFT JOIN ModelRun_Scenario s ON s.ScenarioID = r.ScenarioID
     ORDER BY sd.RunID, i.IndicatorSortOrder, sd.DataKindID, sd.MetaDataTypeID
 $$;
 

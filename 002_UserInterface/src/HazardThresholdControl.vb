@@ -186,8 +186,9 @@ Public Class HazardThresholdControl
     End Sub
 
     ''' <summary>
-    ''' Skips checks during loading. It also skips them when the current row has no uncommitted
-    ''' edit, so tabbing through an unedited cell never shows a message.
+    ''' Skips checks during loading. It also skips them when the proposed text is the cell's value
+    ''' (no edit), so tabbing through an unedited cell never shows a message. (Mono's grid reports
+    ''' the row as clean by the time it validates, so the edit is told from the value.)
     ''' </summary>
     Private Function ShouldAttemptValidation(ByVal grid As DataGridView, _
                                              ByVal e As DataGridViewCellValidatingEventArgs) As Boolean
@@ -195,11 +196,11 @@ Public Class HazardThresholdControl
             Return False
         End If
 
-        If (grid.IsCurrentRowDirty = False) Then
+        If (e.FormattedValue Is Nothing) Then
             Return False
         End If
 
-        If (e.FormattedValue Is Nothing) Then
+        If (CStr(e.FormattedValue) = CStr(grid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)) Then
             Return False
         End If
 
@@ -269,6 +270,8 @@ Public Class HazardThresholdControl
         ElseIf (dbColumnName = "TransNumStDev") Then
             e.Cancel = Not ValidateSingle(value)
         End If
+        ' An accepted edit is a change here: under Mono the row no longer reads dirty in CellValidated.
+        If Not e.Cancel Then m_HasChanges = True
     End Sub
 
     Private Sub OnTransitionInfoCellValidated()
@@ -317,6 +320,8 @@ Public Class HazardThresholdControl
         ElseIf (dbColumnName = "ARollNumStDev") Then
             e.Cancel = Not ValidateSingle(value)
         End If
+        ' An accepted edit is a change here: under Mono the row no longer reads dirty in CellValidated.
+        If Not e.Cancel Then m_HasChanges = True
     End Sub
 
     Private Sub OnAnnualRollupCellValidated()

@@ -198,8 +198,8 @@ Public Class DeltaSmelt
 
             Me.X2HabitatIndexRelationshipDI = Convert.ToInt16(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("X2HabitatIndexRelationShipDI"))
 
-            Me.DS2ARollGoodOkTransValue = Convert.ToInt16(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("ARollGoodOkTransValue"))
-            Me.DS2ARollOkBadTransValue = Convert.ToInt16(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("ARollOkBadTransValue"))
+            Me.DS2ARollGoodOkTransValue = Convert.ToSingle(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("ARollGoodOkTransValue"))
+            Me.DS2ARollOkBadTransValue = Convert.ToSingle(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("ARollOkBadTransValue"))
 
             Select Case iPMID
                 Case DS2_DeltaSmelt ' 66

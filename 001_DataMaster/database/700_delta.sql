@@ -695,3 +695,118 @@ RETURNS void LANGUAGE sql AS $$
     DELETE FROM FSOut_SS1SpawningHabitatExtent o WHERE o.RunID = spSplittailDelete.RunID;
     SELECT eft_DeltaColoursDelete(spSplittailDelete.RunID, spSplittailDelete.PMID);
 $$;
+
+-- ---------------------------------------------------------------------------------------------
+-- Chinook delta smolt (CSDeltaSmolt, PMIDs 270-284): three measures per model PMID, rearing
+-- (CH7), predation (CH9) and thermal (CH10), each with a threshold set whose PMID takes its
+-- colours; routes through the Delta with their flow and temperature places, rearing data, and
+-- per flow place the velocity (152) and warming (252) curves. The smolt timing is the Chinook
+-- time definition of life history 4 (spCSTimeDefs, with the Chinook models).
+-- ---------------------------------------------------------------------------------------------
+CREATE TABLE FS_CSSmoltDeltaMeasures (
+    PMID        int NOT NULL,     -- the model's PMID
+    MeasureNum  int NOT NULL,     -- 7 rearing, 9 predation, 10 thermal
+    ThresholdID int NOT NULL,     -- SummaryOut_PMThresholds.ID: Day*, ARoll* limits, PMID of the measure
+    PRIMARY KEY (PMID, MeasureNum)
+);
+
+CREATE TABLE FS_CSSmoltDeltaRoutes (
+    PMID           int NOT NULL,
+    RouteID        int NOT NULL,
+    LocationID     int NOT NULL,   -- flow place (and key of its curves)
+    TempLocationID int NOT NULL,   -- water temperature place
+    Proportion     real NOT NULL,  -- share of smolts taking the route
+    PRIMARY KEY (PMID, RouteID)
+);
+
+CREATE TABLE FS_CSSmoltDeltaRearingData (
+    PMID               int NOT NULL,
+    RouteID            int NOT NULL,
+    RearingAcres       real NOT NULL,
+    MaxRearingVelocity real NOT NULL,   -- ft/s
+    LengthMiles        real NOT NULL,
+    PredationRate      real NOT NULL,   -- share lost per day of travel
+    ThermalLimitC      real NOT NULL,
+    ThermalRate        real NOT NULL,   -- share lost per day and degree above the limit
+    PRIMARY KEY (PMID, RouteID)
+);
+
+CREATE TABLE Physical_RearingArea (
+    DataInstanceID int NOT NULL,    -- 152 velocity (ft/s), 252 warming along the route (deg C)
+    LocationID     int NOT NULL,
+    Flow           real NOT NULL,   -- cfs
+    Value          real NOT NULL,
+    PRIMARY KEY (DataInstanceID, LocationID, Flow)
+);
+
+-- Filled by SqlBulkCopy from the structure below, column by column in this order.
+CREATE TABLE FSOut_CSSmoltDeltaPMs (
+    RunID            int NOT NULL,
+    PMID             int NOT NULL,
+    MeasurePMID      int NOT NULL,
+    Date             timestamp NOT NULL,
+    WaterYear        int NOT NULL,
+    IsLifeHistRollup boolean NOT NULL,
+    Weight           double precision,
+    Value            double precision,
+    ColorID          int
+);
+CREATE INDEX FSOut_CSSmoltDeltaPMs_Run ON FSOut_CSSmoltDeltaPMs (RunID, PMID);
+
+CREATE FUNCTION eft_SmoltThresholds(nPMID int, nMeasure int)
+RETURNS TABLE ("ThresholdID" int, "PMID" int, "DayGoodOk" real, "DayOkBad" real, "AnnualGoodOk" real, "AnnualOkBad" real)
+LANGUAGE sql STABLE AS $$
+    SELECT t.ID, t.PMID, t.DayGoodOk, t.DayOkBad, t.ARollGoodOkTransValue, t.ARollOkBadTransValue
+    FROM FS_CSSmoltDeltaMeasures m JOIN SummaryOut_PMThresholds t ON t.ID = m.ThresholdID
+    WHERE m.PMID = nPMID AND m.MeasureNum = nMeasure
+$$;
+
+CREATE FUNCTION spCSSmoltDeltaRearingThresholds(RunID int, PMID int)
+RETURNS TABLE ("ThresholdID" int, "PMID" int, "DayGoodOk" real, "DayOkBad" real, "AnnualGoodOk" real, "AnnualOkBad" real)
+LANGUAGE sql STABLE AS $$ SELECT * FROM eft_SmoltThresholds(spCSSmoltDeltaRearingThresholds.PMID, 7) $$;
+
+CREATE FUNCTION spCSSmoltDeltaPredationThresholds(RunID int, PMID int)
+RETURNS TABLE ("ThresholdID" int, "PMID" int, "DayGoodOk" real, "DayOkBad" real, "AnnualGoodOk" real, "AnnualOkBad" real)
+LANGUAGE sql STABLE AS $$ SELECT * FROM eft_SmoltThresholds(spCSSmoltDeltaPredationThresholds.PMID, 9) $$;
+
+CREATE FUNCTION spCSSmoltDeltaThermalThresholds(RunID int, PMID int)
+RETURNS TABLE ("ThresholdID" int, "PMID" int, "DayGoodOk" real, "DayOkBad" real, "AnnualGoodOk" real, "AnnualOkBad" real)
+LANGUAGE sql STABLE AS $$ SELECT * FROM eft_SmoltThresholds(spCSSmoltDeltaThermalThresholds.PMID, 10) $$;
+
+CREATE FUNCTION spCSSmoltDeltaRoutes(RunID int, PMID int)
+RETURNS TABLE ("RouteID" int, "LocationID" int, "TempLocationID" int, "Proportion" real)
+LANGUAGE sql STABLE AS $$
+    SELECT RouteID, LocationID, TempLocationID, Proportion FROM FS_CSSmoltDeltaRoutes r
+    WHERE r.PMID = spCSSmoltDeltaRoutes.PMID ORDER BY RouteID
+$$;
+
+CREATE FUNCTION spCSSmoltDeltaRearingData(RunID int, PMID int)
+RETURNS TABLE ("RouteID" int, "RearingAcres" real, "MaxRearingVelocity" real, "LengthMiles" real, "PredationRate" real,
+               "ThermalLimitC" real, "ThermalRate" real)
+LANGUAGE sql STABLE AS $$
+    SELECT RouteID, RearingAcres, MaxRearingVelocity, LengthMiles, PredationRate, ThermalLimitC, ThermalRate
+    FROM FS_CSSmoltDeltaRearingData d WHERE d.PMID = spCSSmoltDeltaRearingData.PMID ORDER BY RouteID
+$$;
+
+CREATE FUNCTION spPhysical_LoadRearingArea(DataInstanceID int)
+RETURNS TABLE ("LocationID" int, "Flow" real, "Value" real)
+LANGUAGE sql STABLE AS $$
+    SELECT LocationID, Flow, Value FROM Physical_RearingArea a
+    WHERE a.DataInstanceID = spPhysical_LoadRearingArea.DataInstanceID ORDER BY LocationID, Flow
+$$;
+
+CREATE FUNCTION spFS_CopyFSOut_CSSmoltDeltaPMs()
+RETURNS TABLE ("RunID" int, "PMID" int, "MeasurePMID" int, "Date" timestamp, "WaterYear" int, "IsLifeHistRollup" boolean,
+               "Weight" double precision, "Value" double precision, "ColorID" int)
+LANGUAGE sql STABLE AS $$
+    SELECT RunID, PMID, MeasurePMID, Date, WaterYear, IsLifeHistRollup, Weight, Value, ColorID FROM FSOut_CSSmoltDeltaPMs WHERE false
+$$;
+
+-- The run's rows of the model PMID and the annual colours of its measures.
+CREATE FUNCTION spCSSmoltDeltaPMsDelete(RunID int, PMID int)
+RETURNS void LANGUAGE sql AS $$
+    DELETE FROM FSOut_CSSmoltDeltaPMs o WHERE o.RunID = spCSSmoltDeltaPMsDelete.RunID AND o.PMID = spCSSmoltDeltaPMsDelete.PMID;
+    SELECT eft_DeltaColoursDelete(spCSSmoltDeltaPMsDelete.RunID, t.PMID)
+    FROM FS_CSSmoltDeltaMeasures m JOIN SummaryOut_PMThresholds t ON t.ID = m.ThresholdID
+    WHERE m.PMID = spCSSmoltDeltaPMsDelete.PMID;
+$$;

@@ -46,7 +46,7 @@ Public Class DeltaModelTests
 
     Private Shared ReadOnly Outputs() As String = {"DataOut_MetaData_ScenDetails", "FSOut_ARollColor", "FSOut_ARollColorSpatial", "FSOut_X2",
         "FSOut_DS1Spawning", "FSOut_DS2Habitat", "FSOut_OMRFlow", "FSOut_DS4Entrainment", "FSOut_LS1AbundanceIndex", "FSOut_TWArea",
-        "FSOut_TWInundation", "FSOut_InvasiveDeterrence", "FSOut_SS1SpawningHabitatExtent", "ModelRun_Runs"}
+        "FSOut_TWInundation", "FSOut_InvasiveDeterrence", "FSOut_SS1SpawningHabitatExtent", "FSOut_CSSmoltDeltaPMs", "ModelRun_Runs"}
 
     ''' <summary>
     ''' Runs a run of its own (water years 2000-2004) on scenario scen with only PM ticked and all
@@ -140,5 +140,17 @@ Public Class DeltaModelTests
         Check(9147, 1, 256, "2000:1 2001:2 2002:1 2003:1 2004:1",
               "SELECT count(*), round(max(SS1)::numeric, 2) FROM FSOut_SS1SpawningHabitatExtent WHERE RunID = {0} AND Date < '2001-01-01' AND LocationID = 317",
               "121:0.92")
+    End Sub
+
+    ' Delta smolt: faster water in the wet years 2000 and 2003 leaves less rearing area (CH7 yellow);
+    ' predation and thermal losses stay small (green).
+    <Fact>
+    Public Sub DeltaSmoltCH7CH9CH10()
+        RunPM(9148, 1, 270, Sub(r)
+                                Assert.Equal("2000:2 2001:1 2002:1 2003:2 2004:1|2000:1 2001:1 2002:1 2003:1 2004:1|2000:1 2001:1 2002:1 2003:1 2004:1",
+                                             Colours(r, 86) & "|" & Colours(r, 91) & "|" & Colours(r, 96))
+                                Assert.Equal("86:602:5 91:602:5 96:602:5", Rows("SELECT MeasurePMID, count(*) FILTER (WHERE NOT IsLifeHistRollup), " &
+                                             "count(*) FILTER (WHERE IsLifeHistRollup) FROM FSOut_CSSmoltDeltaPMs WHERE RunID = " & r & " AND PMID = 270 GROUP BY 1 ORDER BY 1"))
+                            End Sub)
     End Sub
 End Class

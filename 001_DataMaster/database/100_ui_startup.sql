@@ -25,15 +25,26 @@ RETURNS TABLE ("RunID" int, "IndicatorID" int, "MetaDataTypeID" int, "EcoRegionD
                "IndicatorName" varchar, "IndicatorDescription" text, "IndicatorSortOrder" int,
                "DataInst_ThreshID" int)
 LANGUAGE sql STABLE AS $$
-    SELECT sd.RunID, sd.DataKindID, sd.MetaDataTypeID, coalesce(i.EcoRegionDisplayID, s.EcoRegionDisplayID),
-           coalesce(i.IndicatorName, k.Name), coalesce(i.IndicatorDescription, k.Name), coalesce(i.IndicatorSortOrder, 0),
-           sd.DataInst_ThreshID
+    SELECT q.RunID, q.DataKindID, q.MetaDataTypeID, q.EcoRegionDisplayID, q.IndicatorName, q.IndicatorDescription,
+           q.IndicatorSortOrder, q.DataInst_ThreshID
+    FROM (
+    SELECT sd.RunID, sd.DataKindID, sd.MetaDataTypeID, coalesce(i.EcoRegionDisplayID, s.EcoRegionDisplayID) AS EcoRegionDisplayID,
+           coalesce(i.IndicatorName, k.Name) AS IndicatorName, coalesce(i.IndicatorDescription, k.Name) AS IndicatorDescription,
+           coalesce(i.IndicatorSortOrder, 0) AS IndicatorSortOrder, sd.DataInst_ThreshID, i.IndicatorSortOrder AS SortKey
     FROM DataOut_MetaData_ScenDetails sd
     LEFT JOIN Indicators i ON i.IndicatorID = sd.DataKindID
     LEFT JOIN DataKinds k ON k.DataKindID = sd.DataKindID
     LEFT JOIN ModelRun_Runs r ON r.RunID = sd.RunID
     LEFT JOIN ModelRun_Scenario s ON s.ScenarioID = r.ScenarioID
-    ORDER BY sd.RunID, i.IndicatorSortOrder, sd.DataKindID, sd.MetaDataTypeID
+    UNION ALL
+    -- A PM the run has annual colours for is one of its indicators (1), documented or not.
+    SELECT c.RunID, c.PMID, 1, i.EcoRegionDisplayID, i.IndicatorName, i.IndicatorDescription, i.IndicatorSortOrder, c.PMID,
+           i.IndicatorSortOrder
+    FROM (SELECT DISTINCT RunID, PMID FROM FSOut_ARollColor) c JOIN Indicators i ON i.IndicatorID = c.PMID
+    WHERE NOT EXISTS (SELECT 1 FROM DataOut_MetaData_ScenDetails d
+                      WHERE d.RunID = c.RunID AND d.DataKindID = c.PMID AND d.MetaDataTypeID = 1)
+    ) q
+    ORDER BY q.RunID, q.SortKey, q.DataKindID, q.MetaDataTypeID
 $$;
 
 -- The PM list; RunController runs the models in this order.

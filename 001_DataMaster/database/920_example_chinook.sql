@@ -14,12 +14,12 @@
 -- scour's Good/OkTransValue are the scouring flows (cfs).
 INSERT INTO SummaryOut_PMThresholds (ID, PMID, Name, AlternateName, DayGoodOk, DayOkBad, GoodOkTransValue, OkBadTransValue,
                                      ARollGoodOkTransValue, ARollOkBadTransValue, Note) VALUES
-    (202, 202, 'CWUASpawning WUA', 'CWUASpawning', 200000, 150000, NULL, NULL, 2000, 1800, 'Spawning WUA (ft2): a day, and the year''s mean of WUA x daily spawning share'),
-    (207, 207, 'CWUARearing WUA', 'CWUARearing', 4000, 2000, NULL, NULL, 390000, 360000, 'Rearing WUA (ft2) weighted by the juveniles present: a day, and the year''s sum'),
-    (212, 212, 'CEggSurvival survival', 'CEggSurvival', 0.8, 0.6, 0.75, 0.6, NULL, NULL, 'Egg-to-fry survival of a spawn day, and the year''s weighted mean'),
-    (217, 217, 'CJuvStranding share stranded', 'CJuvStranding', 0.001, 0.002, NULL, NULL, 0.05, 0.08, 'Share of the juveniles stranded: a day, and the year''s total'),
-    (222, 222, 'CReddScour weighted scouring flow', 'CReddScour', 400, 700, 14000, 17000, 1500, 3000, 'Weight x flow on days at the scouring flow: a day, and the year''s sum; scouring flows 14 000 / 17 000 cfs'),
-    (227, 227, 'CReddDewater share dewatered', 'CReddDewater', 0.005, 0.01, NULL, NULL, 0.1, 0.2, 'Share of the redds left dry: a day, and the year''s total');
+    (202, 202, 'CWUASpawning WUA', 'CWUASpawning', 250000, 200000, NULL, NULL, 2700, 2600, 'Spawning WUA (ft2): a day, and the year''s mean of WUA x daily spawning share'),
+    (207, 207, 'CWUARearing WUA', 'CWUARearing', 400000, 250000, NULL, NULL, 41000000, 40000000, 'Rearing WUA (ft2) weighted by the juveniles present: a day, and the year''s sum'),
+    (212, 212, 'CEggSurvival survival', 'CEggSurvival', 0.85, 0.75, 0.825, 0.8, NULL, NULL, 'Egg-to-fry survival of a spawn day, and the year''s weighted mean'),
+    (217, 217, 'CJuvStranding share stranded', 'CJuvStranding', 0.0005, 0.001, NULL, NULL, 0.19, 0.22, 'Share of the juveniles stranded: a day, and the year''s total'),
+    (222, 222, 'CReddScour weighted scouring flow', 'CReddScour', 8000, 12000, 14000, 17000, 300000, 600000, 'Weight x flow on days at the scouring flow: a day, and the year''s sum; scouring flows 14 000 / 17 000 cfs'),
+    (227, 227, 'CReddDewater share dewatered', 'CReddDewater', 0.004, 0.008, NULL, NULL, 0.38, 0.41, 'Share of the redds left dry: a day, and the year''s total');
 
 INSERT INTO FS_CSSettings (PMID, SpeciesID, ThresholdID, TimeDefDataInstanceID, ATUDataInstanceID, ATUsToEmergence, WUADataInstanceID, DataInstanceID) VALUES
     (202, 1, 202, 601, 621, 950, 611, NULL),
@@ -65,7 +65,7 @@ INSERT INTO FS_CSEggDef (DataInstanceID, SpeciesID, Temperature, SurvivingPropor
     (631, 1, 4, 0.998), (631, 1, 12, 0.999), (631, 1, 13, 0.995), (631, 1, 14, 0.985), (631, 1, 16, 0.95), (631, 1, 20, 0.8);
 
 -- Juvenile stranding: a day-to-day drop of this many cfs strands every juvenile of the reach.
-INSERT INTO FS_CSStranding (ReachLocationID, FullStrandingDrop) VALUES (11, 4000), (12, 5000), (13, 6000);
+INSERT INTO FS_CSStranding (ReachLocationID, FullStrandingDrop) VALUES (11, 15000), (12, 20000), (13, 25000);
 
 -- Redd dewatering grid 651: spawning flows 4 000 - 20 000 cfs, minimum flows from 2 000 cfs up
 -- to the next lower spawning flow; the share dewatered grows with the drop (1 for 8 000 cfs).

@@ -395,7 +395,8 @@ Public Class UserManager
         OnOKButtonClicked()
     End Sub
 
-    Private Sub UsersDataGrid_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles UsersDataGrid.CurrentCellDirtyStateChanged
+    ' A committed cell value counts too: Mono's grid raises no dirty-state change for typed text.
+    Private Sub UsersDataGrid_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles UsersDataGrid.CurrentCellDirtyStateChanged, UsersDataGrid.CellValueChanged
         OnCurrentCellDSChanged()
     End Sub
 

@@ -87,6 +87,8 @@ SELECT 7103, 502, n, 0.7 + 0.1 * n, 0.8 + 0.1 * n, 15000 + 4000 * (n % 5) FROM g
 -- (Chipps Island and Collinsville) and 602 (Emmaton and Rio Vista). A region is high risk when its
 -- 30-day running mean leaves the good tolerances, low risk when its 14-day mean leaves the OK
 -- ones; the three PMs differ in how wide the tolerances are.
+-- The three PMs join the invasive species group of the model settings dialog (900 lists 80-82 there).
+INSERT INTO IndicatorGroupMembers (IndicatorGroupID, IndicatorID, SortOrder) VALUES (8, 263, 126), (8, 264, 127), (8, 265, 128);
 INSERT INTO FS_PeriodOfInterest (PMID, StartDate, EndDate) VALUES
     (263, '2000-04-01', '2000-09-30'), (264, '2000-04-01', '2000-09-30'), (265, '2000-04-01', '2000-09-30');
 INSERT INTO FS_InvasiveRegions (PMID, RegionID, InsideLocationID)
@@ -105,7 +107,7 @@ INSERT INTO FS_SplittailRuleSet VALUES (256, '2000-03-15', 15, 30, 0.6, 0.4, 256
 INSERT INTO FS_SplittailRearingArea (PMID, X, Y) VALUES
     (256, 0, 0), (256, 1000, 2000), (256, 1500, 4000), (256, 2000, 6000), (256, 2500, 8000), (256, 3000, 9000), (256, 4000, 10000);
 
--- Chinook delta smolt (CSDeltaSmolt, PMID 270): the fall-run measures CH7 (86, rearing acres,
+-- Chinook delta smolt (CSDeltaSmolt, PMIDs 270-284): the fall-run measures CH7 (86, rearing acres,
 -- green from 1100, yellow from 900), CH9 (91, share lost to predators, green to 0.05, yellow to
 -- 0.08) and CH10 (96, share lost to warm water, green to 0.02, yellow to 0.05); day and year
 -- use the same limits. Two routes: 70 % down the Sacramento past Freeport (flow and temperature
@@ -114,12 +116,14 @@ INSERT INTO SummaryOut_PMThresholds (ID, PMID, Name, AlternateName, DayGoodOk, D
     (8601, 86, 'CH7 delta rearing', 'CH7', 1100, 900, 1100, 900, 'Suitable rearing acres along the smolt routes'),
     (9101, 91, 'CH9 delta predation', 'CH9', 0.05, 0.08, 0.05, 0.08, 'Share of smolts lost to predators on the way'),
     (9601, 96, 'CH10 delta thermal', 'CH10', 0.02, 0.05, 0.02, 0.05, 'Share of smolts lost to warm water on the way');
-INSERT INTO FS_CSSmoltDeltaMeasures (PMID, MeasureNum, ThresholdID) VALUES (270, 7, 8601), (270, 9, 9101), (270, 10, 9601);
-INSERT INTO FS_CSSmoltDeltaRoutes (PMID, RouteID, LocationID, TempLocationID, Proportion) VALUES
-    (270, 1, 16, 16, 0.7), (270, 2, 317, 403, 0.3);
-INSERT INTO FS_CSSmoltDeltaRearingData (PMID, RouteID, RearingAcres, MaxRearingVelocity, LengthMiles, PredationRate, ThermalLimitC, ThermalRate) VALUES
-    (270, 1, 500, 1.5, 60, 0.02, 18, 0.01),
-    (270, 2, 3000, 1.0, 40, 0.01, 18, 0.01);
+-- The same settings serve every smolt PMID (270-284), so the whole Delta Chinook group can be ticked.
+INSERT INTO FS_CSSmoltDeltaMeasures (PMID, MeasureNum, ThresholdID)
+SELECT p, m, t FROM generate_series(270, 284) AS p CROSS JOIN (VALUES (7, 8601), (9, 9101), (10, 9601)) AS x(m, t);
+INSERT INTO FS_CSSmoltDeltaRoutes (PMID, RouteID, LocationID, TempLocationID, Proportion)
+SELECT p, r, l, t, s FROM generate_series(270, 284) AS p CROSS JOIN (VALUES (1, 16, 16, 0.7), (2, 317, 403, 0.3)) AS x(r, l, t, s);
+INSERT INTO FS_CSSmoltDeltaRearingData (PMID, RouteID, RearingAcres, MaxRearingVelocity, LengthMiles, PredationRate, ThermalLimitC, ThermalRate)
+SELECT p, x.* FROM generate_series(270, 284) AS p
+CROSS JOIN (VALUES (1, 500, 1.5, 60, 0.02, 18, 0.01), (2, 3000, 1.0, 40, 0.01, 18, 0.01)) AS x;
 INSERT INTO Physical_RearingArea (DataInstanceID, LocationID, Flow, Value) VALUES
     (152, 16, 5000, 0.8), (152, 16, 15000, 1.5), (152, 16, 30000, 2.5), (152, 16, 60000, 4.0),
     (152, 317, 500, 0.3), (152, 317, 2000, 0.8), (152, 317, 5000, 1.5), (152, 317, 20000, 3.0),
@@ -127,8 +131,8 @@ INSERT INTO Physical_RearingArea (DataInstanceID, LocationID, Flow, Value) VALUE
     (252, 317, 500, 3.0), (252, 317, 2000, 2.0), (252, 317, 5000, 1.2), (252, 317, 20000, 0.5);
 -- The smolt timing (Chinook time definition 2701, life history 4 smolt, 500_chinook.sql):
 -- 60 % of the smolts leave in February-March, 40 % in April-May.
-INSERT INTO FS_CSSettings (PMID, SpeciesID, ThresholdID, TimeDefDataInstanceID, ATUDataInstanceID, ATUsToEmergence) VALUES
-    (270, 1, 8601, 2701, 621, 950);
+INSERT INTO FS_CSSettings (PMID, SpeciesID, ThresholdID, TimeDefDataInstanceID, ATUDataInstanceID, ATUsToEmergence)
+SELECT p, 1, 8601, 2701, 621, 950 FROM generate_series(270, 284) AS p;
 INSERT INTO FS_CSTimeDef (DataInstanceID, LifeHistoryID, SortOrder, StartDate, EndDate, Proportion, WaterYearAdd) VALUES
     (2701, 4, 1, '1901-02-01', '1901-03-31', 0.6, 0),
     (2701, 4, 2, '1901-04-01', '1901-05-31', 0.4, 0);

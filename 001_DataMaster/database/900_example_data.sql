@@ -7,7 +7,9 @@ INSERT INTO EcoRegions VALUES
     (2, 'Delta', 'Sacramento-San Joaquin Delta', true, 2),
     (3, 'Sacramento River and Delta', 'Both eco regions', true, 3);
 
-INSERT INTO IndicatorGroupCategories VALUES (1, 'Sacramento River'), (2, 'Delta');
+-- Categories are InternalGlobals.IndicatorGroupClass (Species 1, Indicator 2); the scenario-details
+-- tree lists a region's groups of category 2, so the per-region groups below are all in it.
+INSERT INTO IndicatorGroupCategories VALUES (1, 'Species'), (2, 'Indicators');
 
 INSERT INTO Indicators (IndicatorID, IndicatorName, AlternateName, IndicatorDescription, EcoRegionDisplayID, IndicatorSortOrder, IsFocalSpeciesPM) VALUES
     (9, 'BASW1 bank swallow', 'BASW1', 'BASW1 bank swallow (Sacramento River)', 1, 1, true),
@@ -162,10 +164,10 @@ INSERT INTO Indicators (IndicatorID, IndicatorName, AlternateName, IndicatorDesc
     (287, 'Granular', 'Granular', 'Granular (Sacramento River)', 1, 150, false);
 
 INSERT INTO IndicatorGroups VALUES
-    (1, 'Chinook salmon', 1, 1, 1),
-    (2, 'Riparian vegetation', 1, 1, 2),
-    (3, 'Green sturgeon', 1, 1, 3),
-    (4, 'Bank swallow', 1, 1, 4),
+    (1, 'Chinook salmon', 2, 1, 1),
+    (2, 'Riparian vegetation', 2, 1, 2),
+    (3, 'Green sturgeon', 2, 1, 3),
+    (4, 'Bank swallow', 2, 1, 4),
     (5, 'Delta smelt', 2, 2, 5),
     (6, 'Longfin smelt', 2, 2, 6),
     (7, 'Tidal wetlands', 2, 2, 7),

@@ -1,5 +1,5 @@
--- Example Excel reports (issue 16), one or more of each category of the Select Reports dialog:
--- Species tab (indicator groups of category 1), Indicator tab (category 2), Diagnostic tab (no
+-- Example Excel reports (issue 16) of the Select Reports dialog: Indicator tab (indicator groups of
+-- category 2; the example data has no group of category 1, the Species tab), Diagnostic tab (no
 -- indicator, by eco region). Their templates are drawn at load time (scripts/ReportTemplates).
 -- XLReportTypeID: 1 rollup indicator, 2 annual indicator, 3 rollup diagnostic, 4 annual diagnostic.
 

@@ -229,4 +229,15 @@ Public Class ScenarioDetailsTests
         Assert.Equal(1, Sql("SELECT ID FROM User_Users WHERE UserName = 'example.reviewer'").Rows.Count)
     End Sub
 
+    <Fact>
+    Public Sub TheScenarioTreeListsTheIndicatorsOfBothEcoRegions()
+        g_AppState.QueryIndicatorGroupInfo() : g_AppState.QueryIndicatorGroupMembershipInfo()
+        For Each r In {New With {.ID = 1, .Group = "Chinook salmon", .PM = "CH1 fall-run Chinook"}, New With {.ID = 2, .Group = "Delta smelt", .PM = "DS1 Delta smelt"}}
+            Dim region = CType(Activator.CreateInstance(GetType(AppState).Assembly.GetType("UserInterface.EcoRegionTreeNode"), 1, 1, r.ID, "Region", ""), TreeNode)
+            CallByName(region, "RefreshChildren", CallType.Method)
+            Dim group = region.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Indicators").Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = r.Group)
+            Assert.Contains(r.PM, group.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+        Next
+    End Sub
+
 End Class

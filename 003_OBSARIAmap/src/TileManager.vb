@@ -135,40 +135,45 @@ Public Class TileManager
     ''' the order level, row (Y), column (X).
     ''' </summary>
     Public Sub RequestAllTiles(ByVal TileList As List(Of cTile))
+        ' Download threads mark tiles and complete lists under the same lock, so none finishes
+        ' unheard between its start and its list's registration below.
+        SyncLock _TileListRequests
 
-        For Each tile As cTile In TileList
+            For Each tile As cTile In TileList
 
-            Dim turl As String = _ServerURL & "tile/" &
-                CType(tile.ZoomLevel, String) & "/" & CType(tile.TileY, String) & "/" & CType(tile.TileX, String)
+                Dim turl As String = _ServerURL & "tile/" &
+                    CType(tile.ZoomLevel, String) & "/" & CType(tile.TileY, String) & "/" & CType(tile.TileX, String)
 
-            Dim ttilef As String = Path.Combine(_CacheFolder,
-                                                CType(tile.ZoomLevel, String) & "_" & CType(tile.TileY, String) & "_" & CType(tile.TileX, String) & ".png")
+                Dim ttilef As String = Path.Combine(_CacheFolder,
+                                                    CType(tile.ZoomLevel, String) & "_" & CType(tile.TileY, String) & "_" & CType(tile.TileX, String) & ".png")
 
-            Dim twf As String = Path.Combine(_CacheFolder,
-                                             CType(tile.ZoomLevel, String) & "_" & CType(tile.TileY, String) & "_" & CType(tile.TileX, String) & ".pgw")
+                Dim twf As String = Path.Combine(_CacheFolder,
+                                                 CType(tile.ZoomLevel, String) & "_" & CType(tile.TileY, String) & "_" & CType(tile.TileX, String) & ".pgw")
 
-            tile.ImageFile = ttilef
-            tile.WorldFile = twf
-            tile.TileRequest = turl
+                tile.ImageFile = ttilef
+                tile.WorldFile = twf
+                tile.TileRequest = turl
 
-            ' Tiles already cached are reported at once and marked available. Their sender is the
-            ' tile, the same as for downloaded tiles.
-            If File.Exists(tile.ImageFile) And File.Exists(tile.WorldFile) Then
-                RaiseEvent TileDownloaded(tile, Nothing)
-                tile.Available = True
-            Else
-                _TileServer.DownloadTileAsync(tile)
-                ' The world file depends only on the tile's grid position, so it is written
-                ' without waiting for the image.
-                WriteWorldFile(tile)
-            End If
+                ' Tiles already cached are reported at once and marked available. Their sender is the
+                ' tile, the same as for downloaded tiles.
+                If File.Exists(tile.ImageFile) And File.Exists(tile.WorldFile) Then
+                    RaiseEvent TileDownloaded(tile, Nothing)
+                    tile.Available = True
+                Else
+                    _TileServer.DownloadTileAsync(tile)
+                    ' The world file depends only on the tile's grid position, so it is written
+                    ' without waiting for the image.
+                    WriteWorldFile(tile)
+                End If
 
-        Next
+            Next
 
-        ' Registered after the loop. A list whose tiles were all cached, or an empty list,
-        ' completes in the check that follows.
-        _TileListRequests.Add(TileList)
-        CheckForCompletedTileRequests()
+            ' Registered after the loop. A list whose tiles were all cached, or an empty list,
+            ' completes in the check that follows.
+            _TileListRequests.Add(TileList)
+            CheckForCompletedTileRequests()
+
+        End SyncLock
 
     End Sub
 
@@ -318,19 +323,21 @@ Public Class TileManager
         Try
             Dim Tile As cTile = CType(sender, cTile)
 
-            For Each ff In _TileListRequests
-                For Each t In ff
-                    ' Matches by position and level, not by reference, because each request list
-                    ' holds its own tile objects. One download marks every list that wants that
-                    ' tile.
-                    If t.TileX = Tile.TileX And t.TileY = Tile.TileY And t.ZoomLevel = Tile.ZoomLevel Then
-                        t.Available = True
-                    End If
+            SyncLock _TileListRequests
+                For Each ff In _TileListRequests
+                    For Each t In ff
+                        ' Matches by position and level, not by reference, because each request list
+                        ' holds its own tile objects. One download marks every list that wants that
+                        ' tile.
+                        If t.TileX = Tile.TileX And t.TileY = Tile.TileY And t.ZoomLevel = Tile.ZoomLevel Then
+                            t.Available = True
+                        End If
+                    Next
                 Next
-            Next
 
-            RaiseEvent TileDownloaded(Tile, Nothing)
-            CheckForCompletedTileRequests()
+                RaiseEvent TileDownloaded(Tile, Nothing)
+                CheckForCompletedTileRequests()
+            End SyncLock
 
         Catch ex As Exception
             Dim spatialVisEx As New SpatialVisualizationException(ex, MethodBase.GetCurrentMethod().DeclaringType.FullName, MethodBase.GetCurrentMethod().Name)
@@ -490,20 +497,22 @@ Public Class TileDownloadRequest
         End Get
     End Property
 
-    ''' <summary>
-    ''' Starts the download thread straight away. It is a background thread, so it does not keep the
-    ''' process alive.
-    ''' </summary>
     Public Sub New(ByVal oTile As cTile)
 
         Me._outputfile = oTile.ImageFile
         Me._url = oTile.TileRequest
         Me._Tile = oTile
 
+    End Sub
+
+    ''' <summary>
+    ''' Starts the download thread, once the caller has attached its handlers (a download started
+    ''' earlier could finish unheard). It is a background thread, so it does not keep the process alive.
+    ''' </summary>
+    Public Sub Start()
         Dim oThread As New Thread(AddressOf DownloadThread)
         oThread.IsBackground = True
         oThread.Start()
-
     End Sub
 
     Private Sub OnDownloadFinished()
@@ -517,6 +526,7 @@ Public Class TileDownloadRequest
         Try
             Dim responseStream As System.IO.Stream = Nothing
             Dim outStream As FileStream = Nothing
+            Dim partFile As String = Nothing
             Dim response As WebResponse = Nothing
 
             Const BUFFER_SIZE As Long = 128 * 1024 'Max size
@@ -532,7 +542,10 @@ Public Class TileDownloadRequest
                 'Check if file exists (if not: download)
                 If File.Exists(_Tile.ImageFile) = False Then
 
-                    outStream = New FileStream(_Tile.ImageFile, FileMode.Create)
+                    ' Written under a name of its own and renamed when complete, so another
+                    ' window's manager sharing the cache never takes a half-written image as cached.
+                    partFile = _Tile.ImageFile & "." & Guid.NewGuid().ToString("N") & ".part"
+                    outStream = New FileStream(partFile, FileMode.Create)
 
                     If outStream IsNot Nothing Then
 
@@ -560,7 +573,9 @@ Public Class TileDownloadRequest
             If outStream IsNot Nothing = True Then
                 Try
                     outStream.Close()
+                    File.Move(partFile, _Tile.ImageFile)
                 Catch ex As Exception
+                    File.Delete(partFile)
                 End Try
             End If
             If response IsNot Nothing = True Then
@@ -623,18 +638,22 @@ Public Class TileServer
     Public Sub DownloadTileAsync(ByRef oTile As cTile)
 
         ' While a tile with the same position and level is in progress, no second download starts.
-        ' The caller's copy is marked when the first one finishes.
-        For i As Integer = _TilesProcessing.Count - 1 To 0 Step -1
-            Dim cT As cTile = _TilesProcessing(i)
-            If cT.TileX = oTile.TileX And cT.TileY = oTile.TileY And cT.ZoomLevel = oTile.ZoomLevel Then
-                Exit Sub
-            End If
-        Next
+        ' The caller's copy is marked when the first one finishes. The list is shared with the
+        ' download threads, hence the lock.
+        SyncLock _TilesProcessing
+            For i As Integer = _TilesProcessing.Count - 1 To 0 Step -1
+                Dim cT As cTile = _TilesProcessing(i)
+                If cT.TileX = oTile.TileX And cT.TileY = oTile.TileY And cT.ZoomLevel = oTile.ZoomLevel Then
+                    Exit Sub
+                End If
+            Next
 
-        _TilesProcessing.Add(oTile)
+            _TilesProcessing.Add(oTile)
+        End SyncLock
         Dim cr As New TileDownloadRequest(oTile)
         AddHandler cr.SpatialVisualizationExceptionThrown, AddressOf OnSpatialVisualizationExceptionThrown
         AddHandler cr.TileDownloadDone, AddressOf OnTileDownloaded
+        cr.Start()
 
     End Sub
 
@@ -647,15 +666,17 @@ Public Class TileServer
             Dim Tile = cr.Tile
 
             ' Runs backwards so Remove does not shift unvisited entries.
-            For cTiled As Integer = _TilesProcessing.Count - 1 To 0 Step -1
+            SyncLock _TilesProcessing
+                For cTiled As Integer = _TilesProcessing.Count - 1 To 0 Step -1
 
-                Dim t As cTile = _TilesProcessing(cTiled)
+                    Dim t As cTile = _TilesProcessing(cTiled)
 
-                If t.TileX = Tile.TileX And t.TileY = Tile.TileY And t.ZoomLevel = Tile.ZoomLevel Then
-                    _TilesProcessing.Remove(t)
-                End If
+                    If t.TileX = Tile.TileX And t.TileY = Tile.TileY And t.ZoomLevel = Tile.ZoomLevel Then
+                        _TilesProcessing.Remove(t)
+                    End If
 
-            Next
+                Next
+            End SyncLock
 
             RaiseEvent TileDownloaded(Tile, Nothing)
 

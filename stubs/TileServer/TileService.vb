@@ -11,6 +11,7 @@ Public Class TileService
     Public Const OriginX As Double = -OriginY
 
     Private ReadOnly _listener As New HttpListener()
+    Private Shared ReadOnly _drawing As New Object()
     Private _thread As Thread
 
     Public Sub New(port As Integer)
@@ -44,8 +45,12 @@ Public Class TileService
             Dim path As String = ctx.Request.Url.AbsolutePath
             Dim m As Match = Regex.Match(path, "^(.*/)tile/(\d+)/(\d+)/(\d+)/?$")
             If m.Success Then
-                Dim png As Byte() = TilePng(m.Groups(1).Value, Integer.Parse(m.Groups(2).Value),
-                                            Integer.Parse(m.Groups(3).Value), Integer.Parse(m.Groups(4).Value))
+                Dim png As Byte()
+                ' One tile drawn at a time: Mono's GDI+ (libgdiplus) aborts the process when requests draw at once.
+                SyncLock _drawing
+                    png = TilePng(m.Groups(1).Value, Integer.Parse(m.Groups(2).Value),
+                                  Integer.Parse(m.Groups(3).Value), Integer.Parse(m.Groups(4).Value))
+                End SyncLock
                 If png Is Nothing Then
                     Reply(ctx, 404, "text/plain", Encoding.UTF8.GetBytes("no such tile"))
                 Else

@@ -8,7 +8,8 @@ INSERT INTO EcoRegions VALUES
     (3, 'Sacramento River and Delta', 'Both eco regions', true, 3);
 
 -- Categories are InternalGlobals.IndicatorGroupClass (Species 1, Indicator 2); the scenario-details
--- tree lists a region's groups of category 2, so the per-region groups below are all in it.
+-- tree lists a region's groups of category 2, so the per-region groups below are all in it; group 11
+-- (category 1, both regions) is the Species tab's (Reports > Select, Models > Run... > Settings).
 INSERT INTO IndicatorGroupCategories VALUES (1, 'Species'), (2, 'Indicators');
 
 INSERT INTO Indicators (IndicatorID, IndicatorName, AlternateName, IndicatorDescription, EcoRegionDisplayID, IndicatorSortOrder, IsFocalSpeciesPM) VALUES
@@ -173,7 +174,8 @@ INSERT INTO IndicatorGroups VALUES
     (7, 'Tidal wetlands', 2, 2, 7),
     (8, 'Invasive species', 2, 2, 8),
     (9, 'Sacramento splittail', 2, 2, 9),
-    (10, 'Chinook salmon (Delta)', 2, 2, 10);
+    (10, 'Chinook salmon (Delta)', 2, 2, 10),
+    (11, 'Chinook salmon', 1, 3, 11);
 
 INSERT INTO IndicatorGroupMembers (IndicatorGroupID, IndicatorID, SortOrder)
 SELECT CASE
@@ -190,6 +192,8 @@ SELECT CASE
        END, IndicatorID, IndicatorSortOrder
 FROM Indicators
 WHERE IndicatorID < 200 OR IndicatorID BETWEEN 202 AND 231 OR IndicatorID IN (236, 256) OR IndicatorID BETWEEN 270 AND 284;
+INSERT INTO IndicatorGroupMembers (IndicatorGroupID, IndicatorID, SortOrder)
+SELECT 11, IndicatorID, SortOrder FROM IndicatorGroupMembers WHERE IndicatorGroupID IN (1, 10);
 
 INSERT INTO DataKinds VALUES
     (1, 'Flow (observed)'), (3, 'Flow (estimated)'),

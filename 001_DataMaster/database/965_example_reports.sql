@@ -1,12 +1,12 @@
--- Example Excel reports (issue 16) of the Select Reports dialog: Indicator tab (indicator groups of
--- category 2; the example data has no group of category 1, the Species tab), Diagnostic tab (no
--- indicator, by eco region). Their templates are drawn at load time (scripts/ReportTemplates).
+-- Example Excel reports (issue 16), one or more of each tab of the Select Reports dialog: Species tab
+-- (indicator groups of category 1: report 2, group 11 of both regions), Indicator tab (category 2),
+-- Diagnostic tab (no indicator, by eco region). Their templates are drawn at load time (scripts/ReportTemplates).
 -- XLReportTypeID: 1 rollup indicator, 2 annual indicator, 3 rollup diagnostic, 4 annual diagnostic.
 
 INSERT INTO XLReports (XLReportID, XLReportName, XLReportDescription, XLReportTypeID, IndicatorID, IndicatorGroupID,
                        EcoRegionDisplayID, XLMacroToPerform, XLTemplateVersion, SpatialReportID) VALUES
     (1, 'CH1 fall-run Chinook annual colours', 'The year''s colour of CH1 fall-run Chinook, with its thresholds', 2, 14, 1, 1, 'FormatReport', 2, NULL),
-    (2, 'CH1 fall-run Chinook rollup', 'Colours of CH1 fall-run Chinook over the chosen years', 1, 14, 1, 1, NULL, 1, NULL),
+    (2, 'CH1 fall-run Chinook rollup', 'Colours of CH1 fall-run Chinook over the chosen years', 1, 14, 11, 3, NULL, 1, NULL),
     (3, 'DS1 Delta smelt annual colours', 'The year''s colour of DS1 Delta smelt, with its thresholds', 2, 65, 5, 2, NULL, 1, NULL),
     (4, 'Sacramento River run summary', 'Years of each colour per Sacramento River PM in the year', 4, NULL, NULL, 1, 'FormatReport', 1, NULL),
     (5, 'Delta run summary', 'Years of each colour per Delta PM over the chosen years', 3, NULL, NULL, 2, NULL, 1, NULL);

@@ -363,8 +363,8 @@ Public Class RollupViewerGrid
         If IsReportSelectedColumn(Me.CurrentCell.ColumnIndex) Then      'Following logic is ONLY if reports column is clicked.
 
             ' Committing below raises this event again as the cell turns clean; this return stops
-            ' that second pass from repeating the work.
-            If Me.IsCurrentCellDirty = False Then Exit Sub
+            ' that second pass (nothing left to commit) from repeating the work.
+            If Object.Equals(Me.CurrentCell.EditedFormattedValue, Me.CurrentCell.Value) Then Exit Sub
 
             nRow = Me.CurrentCell.RowIndex
             nCol = Me.CurrentCell.ColumnIndex
@@ -444,6 +444,12 @@ Public Class RollupViewerGrid
 
 
     Private Sub RollupViewerGrid_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.CurrentCellDirtyStateChanged
+        Me.OnGridCellDirtyStateChanged()
+    End Sub
+
+    ' Mono raises no CurrentCellDirtyStateChanged for a check box click (its IsCurrentCellDirty stays
+    ' False), so the click's change is handled here; where the event came first, nothing is left to commit.
+    Private Sub RollupViewerGrid_CellContentClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles Me.CellContentClick
         Me.OnGridCellDirtyStateChanged()
     End Sub
 #End Region 'Event Handlers

@@ -47,6 +47,13 @@ Public Class SRTreeView
 
     End Sub
 
+    ' Mono draws a checkbox on every node (HideUnwantedCheckboxes' state-image message does nothing
+    ' there): a node without a report can't be ticked, as where its checkbox is hidden.
+    Protected Overrides Sub OnBeforeCheck(ByVal e As TreeViewCancelEventArgs)
+        If Not TypeOf e.Node Is CheckboxTreeNode Then e.Cancel = True
+        MyBase.OnBeforeCheck(e)
+    End Sub
+
     Public Sub ClearEmptyTopLevelNodes()
 
         If (Me.Nodes.Count = 0) Then

@@ -30,5 +30,11 @@ Public Class RowSelectDataGrid
         MyBase.OnMouseDown(e)
     End Sub
 
+    ' Mono commits a check box click only when the current cell moves: commit it at once, as the tick shows.
+    Protected Overrides Sub OnCellContentClick(ByVal e As DataGridViewCellEventArgs)
+        MyBase.OnCellContentClick(e)
+        If TypeOf Me.CurrentCell Is DataGridViewCheckBoxCell Then Me.CommitEdit(DataGridViewDataErrorContexts.Commit)
+    End Sub
+
 #End Region 'Public Methods
 End Class

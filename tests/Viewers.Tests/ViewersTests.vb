@@ -216,4 +216,56 @@ Public Class ViewersTests
         End Try
     End Sub
 
+    ''' <summary>Mono shows a box on every node of Reports > Select: only a report node takes a tick.</summary>
+    <Fact>
+    Public Sub InReportsSelectOnlyAReportNodeTakesATick()
+        Dim main = StartProgram()
+        Try
+            Using f As New SelectReportsForm()
+                GetType(SelectReportsForm).GetField("m_Document", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, New EFTDocument())
+                f.InitializeTrees()
+                Dim nodes = CType(f.Controls.Find("TreeViewSpeciesReports", True)(0), SRTreeView).GetAllNodesCollection()
+                Dim typeNode = nodes.First(Function(n) n.Text = "Rollup Reports")
+                typeNode.Checked = True
+                Assert.False(typeNode.Checked)
+                Dim report = nodes.OfType(Of SRReportNode)().First()
+                report.Checked = True
+                Assert.True(report.Checked)
+            End Using
+        Finally
+            main.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>Mono raises no dirty-state change for a check box: a click in the years grid and in the
+    ''' roll-up's Create Report column counts at once, without the current cell moving.</summary>
+    <Fact>
+    Public Sub ACheckBoxClickCountsWithoutLeavingTheCell()
+        Dim main = StartProgram()
+        Try
+            main.Show()
+            Dim v = New EFTDocument().CreateViewer()
+            v.CreateViewerForm(main)
+            v.ViewerForm.Show()
+            v.Document.SetReportSelected(XLReportType.RollupIndicator, 14, 2, True)
+            Choose(v, 2, 14, {2000, 2001})
+            Dim click = Sub(g As DataGridView, sCol As String, nRow As Integer)
+                            g.CurrentCell = g.Rows(nRow).Cells(sCol)
+                            GetType(DataGridView).GetMethod("OnCellContentClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {New DataGridViewCellEventArgs(g.Columns(sCol).Index, nRow)})
+                        End Sub
+            Dim years = CType(v.ViewerForm.Controls.Find("YearsDataGrid", True)(0), DataGridView)
+            click(years, "YearSelected", years.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("YearValue").Value) = "2004").Index)
+            Assert.True(CBool(v.YearsTable.Select("YearValue=2004")(0)("YearSelected")))
+            v.ViewerForm.SetCriteriaChanged()
+            Assert.True(v.ViewerForm.SetRollupViewerMode())
+            Dim grid = CType(v.ViewerForm.Controls.Find("RollupViewerGrid", True)(0), RollupViewerGrid)
+            click(grid, "RollupReportSelected", grid.Rows.Cast(Of DataGridViewRow)().First(Function(r) Not CBool(r.Cells("ScenarioSeparator").Value)).Index)
+            Dim reports As New List(Of ReportDefinition)
+            grid.GetSelectedReports(reports)
+            Assert.Equal({2000, 2004}, {reports.Single().YearStart, reports.Single().YearEnd})
+        Finally
+            main.Dispose()
+        End Try
+    End Sub
+
 End Class

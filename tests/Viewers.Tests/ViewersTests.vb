@@ -268,4 +268,34 @@ Public Class ViewersTests
         End Try
     End Sub
 
+    ''' <summary>A viewer brought to the front among maximized viewers (Mono raises no Activated there)
+    ''' sets the toolbar's mode buttons to its own mode.</summary>
+    <Fact>
+    Public Sub AViewerBroughtToTheFrontAmongMaximizedViewersSetsTheModeButtons()
+        Dim main = StartProgram()
+        Try
+            main.Show()
+            CType(main.MainMenuStrip.Items("MenuFile"), ToolStripMenuItem).DropDownItems("MenuFileNew").PerformClick()
+            CType(main.MainMenuStrip.Items("MenuEdit"), ToolStripMenuItem).DropDownItems("MenuEditAddViewer").PerformClick()
+            Dim forms = main.MdiChildren.OfType(Of EFTViewerForm)().ToArray()
+            Choose(forms(1).Viewer, 1, 14, {2000, 2001})
+            forms(1).SetCriteriaChanged()
+            Assert.True(forms(1).SetAnnualViewerMode())
+            forms(1).WindowState = FormWindowState.Maximized
+            Dim buttons = CType(main.Controls.Find("MainToolStrip", True)(0), ToolStrip).Items
+            For Each f In {forms(0), forms(1), forms(0)}
+                ' On a desktop the focus reaches the viewer first (no window here has it), and then
+                ' Mono's activation raises no Activated, as through the Window menu.
+                main.ActiveControl = f
+                f.Activate()
+                Application.DoEvents()
+                Assert.Equal(f.ViewerMode = EFTViewerMode.Criteria, CType(buttons("TBBtnCriteriaView"), ToolStripButton).Checked)
+                Assert.Equal(f.ViewerMode = EFTViewerMode.Annual, CType(buttons("TBBtnAnnualView"), ToolStripButton).Checked)
+            Next
+        Finally
+            g_AppState.SystemClosingViewers = True
+            main.Dispose()
+        End Try
+    End Sub
+
 End Class

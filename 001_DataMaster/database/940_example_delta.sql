@@ -136,3 +136,28 @@ SELECT p, 1, 8601, 2701, 621, 950 FROM generate_series(270, 284) AS p;
 INSERT INTO FS_CSTimeDef (DataInstanceID, LifeHistoryID, SortOrder, StartDate, EndDate, Proportion, WaterYearAdd) VALUES
     (2701, 4, 1, '1901-02-01', '1901-03-31', 0.6, 0),
     (2701, 4, 2, '1901-04-01', '1901-05-31', 0.4, 0);
+
+-- The settings data sets above as data instances (a run documents them as its input assumptions,
+-- which the scenario-details tree lists and opens by data instance): the PM's data kind, with metadata.
+INSERT INTO DataKinds (DataKindID, Name)
+SELECT IndicatorID, IndicatorName FROM Indicators WHERE IndicatorID IN (65, 66, 68, 71, 105, 256, 263, 264, 265, 270)
+ON CONFLICT DO NOTHING;
+DO $$
+DECLARE
+    r record;
+    md int;
+BEGIN
+    FOR r IN SELECT * FROM (VALUES (6502, 65, 'DS1 spawning settings'), (6602, 66, 'DS2 habitat settings'),
+                                   (6802, 68, 'DS4 entrainment settings'), (10502, 105, 'LS1 abundance index settings'),
+                                   (7102, 71, 'Tidal wetlands settings'), (7103, 71, 'Tidal wetland strata areas'),
+                                   (26302, 263, 'Invasive deterrence rule set'), (26402, 264, 'Invasive deterrence rule set'),
+                                   (26502, 265, 'Invasive deterrence rule set'), (25602, 256, 'SS1 splittail rule set'),
+                                   (2701, 270, 'Delta smolt timing')) AS d(ID, PMID, Title)
+    LOOP
+        INSERT INTO MetaData (Title, Abstract, Keywords, IsDraft, LeadAgency, ContactName)
+        VALUES (r.Title, 'Example settings of the Delta models (' || r.Title || ').', 'example, model settings', 0,
+                'Example agency', 'Example Analyst')
+        RETURNING MetaDataID INTO md;
+        INSERT INTO DataInstances (DataInstanceID, DataKindID, IndicatorID, MetaDataID) VALUES (r.ID, r.PMID, r.PMID, md);
+    END LOOP;
+END $$;

@@ -1,10 +1,9 @@
 -- Example scenario details: what the scenario-details tree shows under the example runs.
 -- Each PM row of a run (MetaDataTypeID 1) names the data set that describes the PM; the example
--- runs name ID = PMID, so each such PM gets its data set here (data kind = the PMID), with metadata.
+-- runs name ID = PMID, and so does spUIGetScenarioDetails for a PM a run coloured (any PM the
+-- models run), so each PM gets its data set here (data kind = the PMID), with metadata.
 INSERT INTO DataKinds (DataKindID, Name)
-SELECT DISTINCT i.IndicatorID, i.IndicatorName
-FROM DataOut_MetaData_ScenDetails sd JOIN Indicators i ON i.IndicatorID = sd.DataKindID
-WHERE sd.MetaDataTypeID = 1
+SELECT IndicatorID, IndicatorName FROM Indicators
 ON CONFLICT DO NOTHING;
 
 DO $$
@@ -12,10 +11,9 @@ DECLARE
     r record;
     md int;
 BEGIN
-    FOR r IN SELECT DISTINCT sd.DataInst_ThreshID AS id, i.IndicatorID, i.IndicatorName, i.IndicatorDescription
-             FROM DataOut_MetaData_ScenDetails sd JOIN Indicators i ON i.IndicatorID = sd.DataKindID
-             WHERE sd.MetaDataTypeID = 1
-               AND NOT EXISTS (SELECT 1 FROM DataInstances d WHERE d.DataInstanceID = sd.DataInst_ThreshID)
+    FOR r IN SELECT i.IndicatorID AS id, i.IndicatorID, i.IndicatorName, i.IndicatorDescription
+             FROM Indicators i
+             WHERE NOT EXISTS (SELECT 1 FROM DataInstances d WHERE d.DataInstanceID = i.IndicatorID)
              ORDER BY 1
     LOOP
         INSERT INTO MetaData (Title, Abstract, Keywords, IsDraft, StudyPurpose, KeyAssumptions, PrincipalInvestigator,

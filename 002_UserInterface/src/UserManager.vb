@@ -268,9 +268,10 @@ Public Class UserManager
         '/ add new user button
         '========================================================
 
-        '// Set the current cell to the user name in the last row - this will have
-        '// the effect of starting edit
-        Me.UsersDataGrid.CurrentCell = UsersDataGrid.Rows(Me.UsersDataGrid.Rows.Count - 1).Cells("UserName")
+        '// Add the user's row to the table, then set the current cell to its user name (the row
+        '// before the new-row placeholder) - this will have the effect of starting edit
+        m_dtUsers.Rows.Add(m_dtUsers.NewRow())
+        Me.UsersDataGrid.CurrentCell = UsersDataGrid.Rows(Me.UsersDataGrid.Rows.Count - 2).Cells("UserName")
         Me.UsersDataGrid.BeginEdit(False)
 
     End Sub
@@ -280,8 +281,8 @@ Public Class UserManager
         '/ delete user button
         '======================================================
 
-        '// Remove the selected row
-        Me.UsersDataGrid.Rows.Remove(Me.UsersDataGrid.SelectedRows(0))
+        '// Delete the selected row's user from the table; the grid drops the row
+        CType(Me.UsersDataGrid.SelectedRows(0).DataBoundItem, DataRowView).Delete()
 
         '// Clear any "not-unique" indicators
         Me.ClearNonUniqueColors()

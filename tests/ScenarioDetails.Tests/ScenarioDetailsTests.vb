@@ -221,12 +221,31 @@ Public Class ScenarioDetailsTests
     Public Sub DeletingAReviewerIsRefusedWithError547AndTheFormStaysOpen()
         Using um = OpenUserManager()
             Dim grid = CType(M(um, "UsersDataGrid"), DataGridView)
-            ' What the grid does with a removed bound row (Mono's grid leaves the row in the table).
-            CType(grid.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("UserName").Value) = "example.reviewer").DataBoundItem, DataRowView).Delete()
+            grid.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("UserName").Value) = "example.reviewer").Selected = True
+            CallPrivate(um, "OnDeleteButtonClicked")
             Assert.Equal(1, AnsweringMessageBoxes(Sub() CallPrivate(um, "OnOKButtonClicked")))
             Assert.True(um.Visible)
         End Using
         Assert.Equal(1, Sql("SELECT ID FROM User_Users WHERE UserName = 'example.reviewer'").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ANewUserIsSavedAndThenDeleted()
+        Using um = OpenUserManager()
+            Dim grid = CType(M(um, "UsersDataGrid"), DataGridView)
+            CallPrivate(um, "OnNewButtonClicked")
+            grid.EndEdit()
+            grid.Rows(grid.Rows.Count - 2).Cells("UserName").Value = "test.user"
+            CallPrivate(um, "OnOKButtonClicked")
+        End Using
+        Assert.Equal(1, Sql("SELECT ID FROM User_Users WHERE UserName = 'test.user'").Rows.Count)
+        Using um = OpenUserManager()
+            Dim grid = CType(M(um, "UsersDataGrid"), DataGridView)
+            grid.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("UserName").Value) = "test.user").Selected = True
+            CallPrivate(um, "OnDeleteButtonClicked")
+            CallPrivate(um, "OnOKButtonClicked")
+        End Using
+        Assert.Equal(0, Sql("SELECT ID FROM User_Users WHERE UserName = 'test.user'").Rows.Count)
     End Sub
 
     <Fact>
@@ -237,6 +256,19 @@ Public Class ScenarioDetailsTests
             CallByName(region, "RefreshChildren", CallType.Method)
             Dim group = region.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Indicators").Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = r.Group)
             Assert.Contains(r.PM, group.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+        Next
+    End Sub
+
+    ''' <summary>What a Delta smelt run lists opens in the metadata editor: DS1's settings (the run's input
+    ''' assumption) and DS2 (a PM listed from its colours, data set ID = PMID).</summary>
+    <Fact>
+    Public Sub TheDataSetsADeltaSmeltRunListsOpenInTheMetadataEditor()
+        Dim nSettings As Integer = CInt(g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "spFS_GetDS1_SpawningSettings", "S", "@DS1_SpawningID^1").Rows(0)("DataInstanceID"))
+        For Each nID In {nSettings, 66}
+            Dim c As New MetaDataControl()
+            c.Initialize()
+            c.LoadData(nID, g_AppState.GetMetaDataIDForDataInstanceID(nID))
+            Assert.Equal("Example Analyst", CType(M(c, "TextBoxContactsContactName"), TextBox).Text)
         Next
     End Sub
 

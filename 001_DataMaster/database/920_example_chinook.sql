@@ -75,3 +75,25 @@ FROM (VALUES (11), (12), (13)) AS r(LocationID)
 CROSS JOIN (VALUES (1, 4000), (2, 6000), (3, 8000), (4, 10000), (5, 12000), (6, 14000), (7, 16000), (8, 20000)) AS s(k, Q)
 CROSS JOIN (VALUES (1, 2000), (2, 4000), (3, 6000), (4, 8000), (5, 10000), (6, 12000), (7, 14000), (8, 16000)) AS m(k, Q)
 WHERE m.k <= s.k;
+
+-- The settings data sets above as data instances (a run documents them as its input assumptions,
+-- which the scenario-details tree lists and opens by data instance): the PM's data kind, with metadata.
+INSERT INTO DataKinds (DataKindID, Name)
+SELECT IndicatorID, IndicatorName FROM Indicators WHERE IndicatorID IN (202, 212, 217, 227)
+ON CONFLICT DO NOTHING;
+DO $$
+DECLARE
+    r record;
+    md int;
+BEGIN
+    FOR r IN SELECT * FROM (VALUES (601, 202, 'Fall-run Chinook timing'), (611, 202, 'Chinook WUA curves'),
+                                   (621, 202, 'Fall-run Chinook ATU settings'), (631, 212, 'Fall-run egg survival by temperature'),
+                                   (641, 217, 'Juvenile stranding settings'), (651, 227, 'Redd dewatering grid')) AS d(ID, PMID, Title)
+    LOOP
+        INSERT INTO MetaData (Title, Abstract, Keywords, IsDraft, LeadAgency, ContactName)
+        VALUES (r.Title, 'Example settings of the Chinook salmon models (' || r.Title || ').', 'example, model settings', 0,
+                'Example agency', 'Example Analyst')
+        RETURNING MetaDataID INTO md;
+        INSERT INTO DataInstances (DataInstanceID, DataKindID, IndicatorID, MetaDataID) VALUES (r.ID, r.PMID, r.PMID, md);
+    END LOOP;
+END $$;

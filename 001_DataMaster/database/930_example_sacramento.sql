@@ -71,3 +71,25 @@ INSERT INTO FS_BASWColonies (BASWID, LocationID, Name, RM, RMTolerance) VALUES
     (901, 32, 'Colony at Hamilton City', 199.2, 1),
     (901, 33, 'Colony near Ord Ferry', 184, 1),
     (901, 34, 'Colony near Princeton', 160, 1);
+
+-- The settings data sets above as data instances (a run documents them in its scenario details,
+-- which the scenario-details tree lists and opens by data instance): the PM's data kind, with metadata.
+INSERT INTO DataKinds (DataKindID, Name)
+SELECT IndicatorID, IndicatorName FROM Indicators WHERE IndicatorID IN (13, 49, 76, 77)
+ON CONFLICT DO NOTHING;
+DO $$
+DECLARE
+    r record;
+    md int;
+BEGIN
+    FOR r IN SELECT * FROM (VALUES (1302, 13, 'Green sturgeon spawning timing'), (4901, 49, 'Fremont cottonwood settings'),
+                                   (4902, 49, 'Riparian cross sections'), (7701, 77, 'FC2 Fremont cottonwood settings'),
+                                   (107, 76, 'Large woody debris settings')) AS d(ID, PMID, Title)
+    LOOP
+        INSERT INTO MetaData (Title, Abstract, Keywords, IsDraft, LeadAgency, ContactName)
+        VALUES (r.Title, 'Example settings of the Sacramento River models (' || r.Title || ').', 'example, model settings', 0,
+                'Example agency', 'Example Analyst')
+        RETURNING MetaDataID INTO md;
+        INSERT INTO DataInstances (DataInstanceID, DataKindID, IndicatorID, MetaDataID) VALUES (r.ID, r.PMID, r.PMID, md);
+    END LOOP;
+END $$;

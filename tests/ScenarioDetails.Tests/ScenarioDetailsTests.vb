@@ -259,12 +259,13 @@ Public Class ScenarioDetailsTests
         Next
     End Sub
 
-    ''' <summary>What a Delta smelt run lists opens in the metadata editor: DS1's settings (the run's input
-    ''' assumption) and DS2 (a PM listed from its colours, data set ID = PMID).</summary>
+    ''' <summary>What a model run lists opens in the metadata editor: DS1's settings (the Delta smelt run's input
+    ''' assumption), DS2 (a PM listed from its colours, data set ID = PMID) and the settings data sets the
+    ''' Chinook salmon and Sacramento River models document (920/930_example_*.sql).</summary>
     <Fact>
-    Public Sub TheDataSetsADeltaSmeltRunListsOpenInTheMetadataEditor()
+    Public Sub TheDataSetsAModelRunListsOpenInTheMetadataEditor()
         Dim nSettings As Integer = CInt(g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "spFS_GetDS1_SpawningSettings", "S", "@DS1_SpawningID^1").Rows(0)("DataInstanceID"))
-        For Each nID In {nSettings, 66}
+        For Each nID In {nSettings, 66, 601, 611, 621, 631, 641, 651, 1302, 4901, 4902, 7701, 107}
             Dim c As New MetaDataControl()
             c.Initialize()
             c.LoadData(nID, g_AppState.GetMetaDataIDForDataInstanceID(nID))

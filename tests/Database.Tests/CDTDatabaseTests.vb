@@ -5,17 +5,12 @@
 
 Public Class CDTDatabaseTests
 
-    Private Shared Function Env(name As String, def As String) As String
-        Dim v As String = Environment.GetEnvironmentVariable(name)
-        Return If(String.IsNullOrEmpty(v), def, v)
-    End Function
-
     ''' <summary>As DataMaster.New builds it from the program's DB_FullMode_* settings.</summary>
     Private Shared Function NewCDT() As DataMaster.CDT
         Return New DataMaster.CDT(DataMaster.CDT.enumSQLConnectionForced.NO_PassInfoDynamic, "",
                                   DataMaster.CDT.enumSQLConnectionType.StandardLogin,
                                   Env("EFT_DB_NAME", "EFT"), Env("EFT_DB_USER", "eft"), Env("EFT_DB_PASSWORD", "eft"),
-                                  "127.0.0.1," & Env("EFT_TDS_PORT", "1433"), "SSPI", "False")
+                                  DbServer(), "SSPI", "False")
     End Function
 
     <Fact>

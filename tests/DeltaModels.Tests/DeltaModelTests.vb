@@ -5,40 +5,9 @@ Imports RunController.RunController
 
 Public Class DeltaModelTests
 
-    Private Class Recorder
-        Implements Global.RunController.IRunControllerCallback
-        Public LastMessage As String
-        Public Sub ModelTaskThreadStarted(sMessage As String, nMaxTasks As Integer) Implements Global.RunController.IRunControllerCallback.ModelTaskThreadStarted
-        End Sub
-        Public Sub ModelTaskThreadFinished(sMessage As String) Implements Global.RunController.IRunControllerCallback.ModelTaskThreadFinished
-            LastMessage = sMessage
-        End Sub
-        Public Sub ModelTaskStarted(sMessage As String) Implements Global.RunController.IRunControllerCallback.ModelTaskStarted
-        End Sub
-        Public Sub ModelTaskFinished(sMessage As String) Implements Global.RunController.IRunControllerCallback.ModelTaskFinished
-        End Sub
-        Public Function IsModelRunCancelled() As Boolean Implements Global.RunController.IRunControllerCallback.IsModelRunCancelled
-            Return False
-        End Function
-        Public Sub SetStatusMessage(sMessage As String) Implements Global.RunController.IRunControllerCallback.SetStatusMessage
-        End Sub
-    End Class
-
-    Private Shared Function Env(name As String, def As String) As String
-        Dim v As String = Environment.GetEnvironmentVariable(name)
-        Return If(String.IsNullOrEmpty(v), def, v)
-    End Function
-
     Public Sub New()
-        DataMaster.MDataConstants.sDB_SERVER = "127.0.0.1," & Env("EFT_TDS_PORT", "1433")
-        DataMaster.MDataConstants.sDB_DBNAME = Env("EFT_DB_NAME", "EFT")
-        DataMaster.MDataConstants.sDB_USERNAME = Env("EFT_DB_USER", "eft")
-        DataMaster.MDataConstants.sDB_PASSWORD = Env("EFT_DB_PASSWORD", "eft")
+        UseTestDatabase()
     End Sub
-
-    Private Shared Function Query(sql As String) As DataTable
-        Return New DataMaster.DataMaster().oSQL.MakeDataTable(CommandType.Text, sql, "T", "")
-    End Function
 
     Private Shared Function Rows(sql As String) As String
         Return String.Join(" ", Query(sql).Rows.Cast(Of DataRow).Select(Function(r) String.Join(":", r.ItemArray)))

@@ -12,9 +12,7 @@ Public Class MeanderMovieMakerTests
 
     ''' <summary>The program's state, connected as AppState.ConnectToDatabase does from the settings.</summary>
     Public Sub New()
-        Dim settings As Object = GetType(AppState).Assembly.GetType("UserInterface.My.MySettings").GetProperty("Default").GetValue(Nothing)
-        Dim port As String = Environment.GetEnvironmentVariable("EFT_TDS_PORT")
-        settings.DB_FullMode_Server = "127.0.0.1," & If(String.IsNullOrEmpty(port), "1433", port)
+        UseTestSettings()
         g_AppState = New AppState()
         g_AppState.ConnectToDatabase()
         Directory.CreateDirectory(m_sFolder)

@@ -14,11 +14,7 @@ Public Class ReportTests
     Private ReadOnly m_Main As MainWindowForm
 
     Public Sub New()
-        Dim sPort As String = Environment.GetEnvironmentVariable("EFT_TDS_PORT")
-        DataMaster.MDataConstants.sDB_SERVER = "127.0.0.1," & If(String.IsNullOrEmpty(sPort), "1433", sPort)
-        DataMaster.MDataConstants.sDB_DBNAME = "EFT"
-        DataMaster.MDataConstants.sDB_USERNAME = "eft"
-        DataMaster.MDataConstants.sDB_PASSWORD = "eft"
+        UseTestDatabase()
         m_sDir = Path.Combine(Path.GetTempPath(), "eft-reports-" & Guid.NewGuid().ToString("N"))
         g_AppState = New AppState()
         m_Main = New MainWindowForm()

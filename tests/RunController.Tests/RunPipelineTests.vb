@@ -34,24 +34,11 @@ Public Class RunPipelineTests
         End Sub
     End Class
 
-    Private Shared Function Env(name As String, def As String) As String
-        Dim v As String = Environment.GetEnvironmentVariable(name)
-        Return If(String.IsNullOrEmpty(v), def, v)
-    End Function
-
     Private Shared ReadOnly AllData As enumData() = {enumData.FLOW, enumData.TEMPERATURE, enumData.EC, enumData.STAGE}
 
     Public Sub New()
-        ' As the program sets them from its DB_FullMode_* settings.
-        DataMaster.MDataConstants.sDB_SERVER = "127.0.0.1," & Env("EFT_TDS_PORT", "1433")
-        DataMaster.MDataConstants.sDB_DBNAME = Env("EFT_DB_NAME", "EFT")
-        DataMaster.MDataConstants.sDB_USERNAME = Env("EFT_DB_USER", "eft")
-        DataMaster.MDataConstants.sDB_PASSWORD = Env("EFT_DB_PASSWORD", "eft")
+        UseTestDatabase()
     End Sub
-
-    Private Shared Function Query(sql As String) As DataTable
-        Return New DataMaster.DataMaster().oSQL.MakeDataTable(CommandType.Text, sql, "T", "")
-    End Function
 
     ''' <summary>Runs a new run of the scenario (so the example runs stay as they are), then removes it.</summary>
     Private Shared Function Run(runID As Integer, scenarioID As Integer, pms As List(Of Integer), data As IEnumerable(Of enumData), cb As Recorder,

@@ -11,10 +11,7 @@ Public Class ScenarioDetailsTests
     Private Const NP As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
 
     Public Sub New()
-        Dim settings = CType(GetType(AppState).Assembly.GetType("UserInterface.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
-        Dim port As String = Environment.GetEnvironmentVariable("EFT_TDS_PORT")
-        settings("DB_UseHosted") = False
-        settings("DB_FullMode_Server") = "127.0.0.1," & If(String.IsNullOrEmpty(port), "1433", port)
+        UseTestSettings()
         g_AppState = New AppState()
         GetType(AppState).GetMethod("InitializeColorProvider", NP).Invoke(g_AppState, Nothing)
         g_AppState.ConnectToDatabase()

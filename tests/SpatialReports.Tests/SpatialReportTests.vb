@@ -38,10 +38,7 @@ Public Class SpatialReportTests
 
     ''' <summary>Opens report nReportID (run 1, 2002) as Reports > Create does; returns its window.</summary>
     Private Function OpenReport(ByVal nReportID As Integer, ByVal nPMID As Integer, ByVal sPM As String) As SpatialReportForm
-        Dim sPort As String = Environment.GetEnvironmentVariable("EFT_TDS_PORT")
-        Dim settings = CType(Type.GetType("UserInterface.My.MySettings, UserInterface").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
-        settings("DB_FullMode_Server") = "127.0.0.1," & If(String.IsNullOrEmpty(sPort), "1433", sPort)
-        settings("BasemapServiceUrl") = m_sTileUrl
+        UseTestSettings()("BasemapServiceUrl") = m_sTileUrl
         g_AppState = New AppState()
         m_Main = New MainWindowForm()
         g_AppState.MainWindow = m_Main

@@ -8,19 +8,9 @@ Imports UserInterface.InternalGlobals
 
 Public Class ViewersTests
 
-    Private Shared Function Env(name As String, def As String) As String
-        Dim v As String = Environment.GetEnvironmentVariable(name)
-        Return If(String.IsNullOrEmpty(v), def, v)
-    End Function
-
     ''' <summary>What Startup does before the main window opens: settings, connection, the data sets.</summary>
     Private Shared Function StartProgram() As MainWindowForm
-        Dim settings = CType(GetType(AppState).Assembly.GetType("UserInterface.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
-        settings("DB_UseHosted") = False
-        settings("DB_FullMode_Server") = "127.0.0.1," & Env("EFT_TDS_PORT", "1433")
-        settings("DB_FullMode_Database") = Env("EFT_DB_NAME", "EFT")
-        settings("DB_FullMode_UserName") = Env("EFT_DB_USER", "eft")
-        settings("DB_FullMode_Password") = Env("EFT_DB_PASSWORD", "eft")
+        UseTestSettings()
         g_AppState = New AppState()
         GetType(AppState).GetMethod("InitializeColorProvider", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g_AppState, Nothing)
         g_AppState.ConnectToDatabase()

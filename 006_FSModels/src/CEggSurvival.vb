@@ -288,41 +288,41 @@ Partial Public Class CEggSurvival
         ' location's last year is written under its own ID (and the last location's too).
         Dim CloseWaterYear As Action =
             Sub()
-                        If Not EMath.IsEqual(1.0, fAverageStrtegctWYA, 0.00001) Then
-                            fEggtoFrySurvivalWYA = fEggtoFrySurvivalWYA / fAverageStrtegctWYA
-                            fAveWUAWtd = fAveWUAWtd / fAverageStrtegctWYA
-                            fAverageTemp = fAverageTemp / fAverageStrtegctWYA
-                        End If
-                        ' nWY_Check is 0 until the first weighted spawn row, so no rollup
-                        ' is written before a year has been accumulated. A year with no
-                        ' WUA proportions writes no rollup row. Neither does a year with
-                        ' zero total weight, because 0/0 gives NaN and NaN fails the
-                        ' comparison.
-                        If (nWY_Check > 0 AndAlso fAveWUAWtd > 0.0) Then
+                If Not EMath.IsEqual(1.0, fAverageStrtegctWYA, 0.00001) Then
+                    fEggtoFrySurvivalWYA = fEggtoFrySurvivalWYA / fAverageStrtegctWYA
+                    fAveWUAWtd = fAveWUAWtd / fAverageStrtegctWYA
+                    fAverageTemp = fAverageTemp / fAverageStrtegctWYA
+                End If
+                ' nWY_Check is 0 until the first weighted spawn row, so no rollup
+                ' is written before a year has been accumulated. A year with no
+                ' WUA proportions writes no rollup row. Neither does a year with
+                ' zero total weight, because 0/0 gives NaN and NaN fails the
+                ' comparison.
+                If (nWY_Check > 0 AndAlso fAveWUAWtd > 0.0) Then
 
 
-                            fsRow.WaterYear = nWY_Check
-                            ' Rollup rows are dated 1 October of the preceding calendar
-                            ' year, so water year N is stored under 1 October of year N −
-                            ' 1.
-                            fsRow.Date = DateSerial((nWY_Check - 1), 10, 1)
-                            fsRow.IsLifeHistoryRollup = True
-                            fsRow.Weight = fAveWUAWtd
-                            fsRow.WaterTempC = fAverageTemp
+                    fsRow.WaterYear = nWY_Check
+                    ' Rollup rows are dated 1 October of the preceding calendar
+                    ' year, so water year N is stored under 1 October of year N −
+                    ' 1.
+                    fsRow.Date = DateSerial((nWY_Check - 1), 10, 1)
+                    fsRow.IsLifeHistoryRollup = True
+                    fsRow.Weight = fAveWUAWtd
+                    fsRow.WaterTempC = fAverageTemp
 
-                            fsRow.Survival = fEggtoFrySurvivalWYA
+                    fsRow.Survival = fEggtoFrySurvivalWYA
 
-                            fsRow.ColorID = AssignCategory(MUtilitiesGeneral.enumSummaryOut_ThresholdColors.Good, fEggtoFrySurvivalWYA, False)
-                            fsRow.EmergenceDate = Nothing
+                    fsRow.ColorID = AssignCategory(MUtilitiesGeneral.enumSummaryOut_ThresholdColors.Good, fEggtoFrySurvivalWYA, False)
+                    fsRow.EmergenceDate = Nothing
 
-                            output.Add(fsRow)
+                    output.Add(fsRow)
 
-                        End If
-                        fEggtoFrySurvivalWYA = 0.0
-                        fAverageStrtegctWYA = 0.0
-                        fAverageTemp = 0.0
-                        fAveWUAWtd = 0.0
-        End Sub
+                End If
+                fEggtoFrySurvivalWYA = 0.0
+                fAverageStrtegctWYA = 0.0
+                fAverageTemp = 0.0
+                fAveWUAWtd = 0.0
+            End Sub
         Try
             'Delete any existing survival model outputs
             MyBase.m_DataMaster.EggSurvivalDelete(RunID, PMID, SpeciesID)

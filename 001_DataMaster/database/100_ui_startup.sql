@@ -146,14 +146,16 @@ LANGUAGE sql STABLE AS $$
     ORDER BY a.ThresholdID, a.ReviewID
 $$;
 
--- Annual colours of completed runs. In hosted mode (DB_UseHosted) the run list leaves out
--- archived runs, so their colours are left out too (every colour row must have its run).
+-- Annual colours of the runs that the program's run list keeps (UIUtils.CreateRunsUIFilter):
+-- completed runs with scenario details, in hosted mode (DB_UseHosted) not archived. Every colour
+-- row must have its run there, so a cancelled or failed run's colours are left out.
 CREATE FUNCTION spUIGetColorData(DB_UseHosted boolean DEFAULT false)
 RETURNS TABLE ("RunID" int, "PMID" int, "Year" int, "AnnualColorID" int)
 LANGUAGE sql STABLE AS $$
     SELECT c.RunID, c.PMID, c.Year, c.AnnualColorID
     FROM FSOut_ARollColor c JOIN ModelRun_Runs r ON r.RunID = c.RunID
-    WHERE NOT (DB_UseHosted AND r.IsArchive)
+    WHERE r.IsCompleted AND NOT (DB_UseHosted AND r.IsArchive)
+      AND r.RunID IN (SELECT "RunID" FROM spUIGetScenarioDetails())
     ORDER BY c.RunID, c.PMID, c.Year
 $$;
 

@@ -80,6 +80,27 @@ Public Class ViewersTests
         End Try
     End Sub
 
+    ''' <summary>A cancelled or failed run is not completed but may have stored colours: the start leaves it
+    ''' out and keeps the other runs' colours.</summary>
+    <Fact>
+    Public Sub ARunNotCompletedWithColoursLeavesTheStartWhole()
+        UseTestDatabase()
+        Const sClean As String = "DELETE FROM FSOut_ARollColor WHERE RunID = 9022; DELETE FROM ModelRun_Runs WHERE RunID = 9022"
+        Dim cdt = New DataMaster.DataMaster().oSQL
+        cdt.DoGeneralCommand(CommandType.Text, sClean, "", False)
+        cdt.DoGeneralCommand(CommandType.Text, "INSERT INTO ModelRun_Runs (RunID, ScenarioID, SimStart, SimEnd, IsCompleted) SELECT 9022, ScenarioID, SimStart, SimEnd, false FROM ModelRun_Runs WHERE RunID = 2; " &
+                             "INSERT INTO FSOut_ARollColor (RunID, Year, PMID, AnnualColorID) VALUES (9022, 2001, 65, 3)", "", False)
+        Dim main As MainWindowForm = Nothing
+        Try
+            main = StartProgram()
+            Assert.Empty(g_AppState.BaseAnnualData.Select("RunID=9022"))
+            Assert.Equal(1, CInt(g_AppState.BaseAnnualData.Select("RunID=1 AND IndicatorID=14")(0)("2002")))
+        Finally
+            cdt.DoGeneralCommand(CommandType.Text, sClean, "", False)
+            If main IsNot Nothing Then main.Dispose()
+        End Try
+    End Sub
+
     ''' <summary>Good is the share of green years, bad of red ones, worrisome the rest; only selected years count.</summary>
     <Fact>
     Public Sub RollupPercentagesComeFromTheSelectedYearsColours()

@@ -10,6 +10,10 @@ INSERT INTO EcoRegions VALUES
 -- Categories are InternalGlobals.IndicatorGroupClass (Species 1, Indicator 2); the scenario-details
 -- tree lists a region's groups of category 2, so the per-region groups below are all in it; group 11
 -- (category 1, both regions) is the Species tab's (Reports > Select, Models > Run... > Settings).
+-- The model settings dialog offers each Chinook salmon model by its base PM (202, 207, 212, 217, 222,
+-- 227): the variants (_NSS, _NoESTSafeguards, _Future) have no example settings. The Delta smolt PMs
+-- (270-284) are no focal-species PMs: their model stores its colours under CH7/CH9/CH10 (86/91/96),
+-- so the viewers list those instead.
 INSERT INTO IndicatorGroupCategories VALUES (1, 'Species'), (2, 'Indicators');
 
 INSERT INTO Indicators (IndicatorID, IndicatorName, AlternateName, IndicatorDescription, EcoRegionDisplayID, IndicatorSortOrder, IsFocalSpeciesPM) VALUES
@@ -145,21 +149,21 @@ INSERT INTO Indicators (IndicatorID, IndicatorName, AlternateName, IndicatorDesc
     (267, 'CWQMFutureCPPMIN07 401', 'CWQMFutureCPPMIN07_401', 'CWQMFutureCPPMIN07 401 (Sacramento River)', 1, 130, false),
     (268, 'CWQMFutureCPPMIN07 4011500', 'CWQMFutureCPPMIN07_4011500', 'CWQMFutureCPPMIN07 4011500 (Sacramento River)', 1, 131, false),
     (269, 'CWQMFutureCPPMIN07 8000TAF', 'CWQMFutureCPPMIN07_8000TAF', 'CWQMFutureCPPMIN07 8000TAF (Sacramento River)', 1, 132, false),
-    (270, 'CSDeltaSmolt', 'CSDeltaSmolt', 'CSDeltaSmolt (Delta)', 2, 133, true),
-    (271, 'CSDeltaSmolt NSS', 'CSDeltaSmolt_NSS', 'CSDeltaSmolt NSS (Delta)', 2, 134, true),
-    (272, 'CSDeltaSmolt NoESTSafeguards', 'CSDeltaSmolt_NoESTSafeguards', 'CSDeltaSmolt NoESTSafeguards (Delta)', 2, 135, true),
-    (273, 'CSDeltaSmolt Future', 'CSDeltaSmolt_Future', 'CSDeltaSmolt Future (Delta)', 2, 136, true),
-    (274, 'CSDeltaSmolt NoESTSafeguards Future', 'CSDeltaSmolt_NoESTSafeguards_Future', 'CSDeltaSmolt NoESTSafeguards Future (Delta)', 2, 137, true),
-    (275, 'CSDeltaSmolt Iterative', 'CSDeltaSmolt_Iterative', 'CSDeltaSmolt Iterative (Delta)', 2, 138, true),
-    (276, 'CSDeltaSmolt NSS Iterative', 'CSDeltaSmolt_NSS_Iterative', 'CSDeltaSmolt NSS Iterative (Delta)', 2, 139, true),
-    (277, 'CSDeltaSmolt NoESTSafeguards Iterative', 'CSDeltaSmolt_NoESTSafeguards_Iterative', 'CSDeltaSmolt NoESTSafeguards Iterative (Delta)', 2, 140, true),
-    (278, 'CSDeltaSmolt Future Iterative', 'CSDeltaSmolt_Future_Iterative', 'CSDeltaSmolt Future Iterative (Delta)', 2, 141, true),
-    (279, 'CSDeltaSmolt NoESTSafeguards Future Iterative', 'CSDeltaSmolt_NoESTSafeguards_Future_Iterative', 'CSDeltaSmolt NoESTSafeguards Future Iterative (Delta)', 2, 142, true),
-    (280, 'CSDeltaSmolt Sens01', 'CSDeltaSmolt_Sens01', 'CSDeltaSmolt Sens01 (Delta)', 2, 143, true),
-    (281, 'CSDeltaSmolt Sens02', 'CSDeltaSmolt_Sens02', 'CSDeltaSmolt Sens02 (Delta)', 2, 144, true),
-    (282, 'CSDeltaSmolt Sens03', 'CSDeltaSmolt_Sens03', 'CSDeltaSmolt Sens03 (Delta)', 2, 145, true),
-    (283, 'CSDeltaSmolt Sens04', 'CSDeltaSmolt_Sens04', 'CSDeltaSmolt Sens04 (Delta)', 2, 146, true),
-    (284, 'CSDeltaSmolt Sens05', 'CSDeltaSmolt_Sens05', 'CSDeltaSmolt Sens05 (Delta)', 2, 147, true),
+    (270, 'CSDeltaSmolt', 'CSDeltaSmolt', 'CSDeltaSmolt (Delta)', 2, 133, false),
+    (271, 'CSDeltaSmolt NSS', 'CSDeltaSmolt_NSS', 'CSDeltaSmolt NSS (Delta)', 2, 134, false),
+    (272, 'CSDeltaSmolt NoESTSafeguards', 'CSDeltaSmolt_NoESTSafeguards', 'CSDeltaSmolt NoESTSafeguards (Delta)', 2, 135, false),
+    (273, 'CSDeltaSmolt Future', 'CSDeltaSmolt_Future', 'CSDeltaSmolt Future (Delta)', 2, 136, false),
+    (274, 'CSDeltaSmolt NoESTSafeguards Future', 'CSDeltaSmolt_NoESTSafeguards_Future', 'CSDeltaSmolt NoESTSafeguards Future (Delta)', 2, 137, false),
+    (275, 'CSDeltaSmolt Iterative', 'CSDeltaSmolt_Iterative', 'CSDeltaSmolt Iterative (Delta)', 2, 138, false),
+    (276, 'CSDeltaSmolt NSS Iterative', 'CSDeltaSmolt_NSS_Iterative', 'CSDeltaSmolt NSS Iterative (Delta)', 2, 139, false),
+    (277, 'CSDeltaSmolt NoESTSafeguards Iterative', 'CSDeltaSmolt_NoESTSafeguards_Iterative', 'CSDeltaSmolt NoESTSafeguards Iterative (Delta)', 2, 140, false),
+    (278, 'CSDeltaSmolt Future Iterative', 'CSDeltaSmolt_Future_Iterative', 'CSDeltaSmolt Future Iterative (Delta)', 2, 141, false),
+    (279, 'CSDeltaSmolt NoESTSafeguards Future Iterative', 'CSDeltaSmolt_NoESTSafeguards_Future_Iterative', 'CSDeltaSmolt NoESTSafeguards Future Iterative (Delta)', 2, 142, false),
+    (280, 'CSDeltaSmolt Sens01', 'CSDeltaSmolt_Sens01', 'CSDeltaSmolt Sens01 (Delta)', 2, 143, false),
+    (281, 'CSDeltaSmolt Sens02', 'CSDeltaSmolt_Sens02', 'CSDeltaSmolt Sens02 (Delta)', 2, 144, false),
+    (282, 'CSDeltaSmolt Sens03', 'CSDeltaSmolt_Sens03', 'CSDeltaSmolt Sens03 (Delta)', 2, 145, false),
+    (283, 'CSDeltaSmolt Sens04', 'CSDeltaSmolt_Sens04', 'CSDeltaSmolt Sens04 (Delta)', 2, 146, false),
+    (284, 'CSDeltaSmolt Sens05', 'CSDeltaSmolt_Sens05', 'CSDeltaSmolt Sens05 (Delta)', 2, 147, false),
     (285, 'DailyTrucking', 'DailyTrucking', 'DailyTrucking (Sacramento River)', 1, 148, false),
     (286, 'AltWhisperMoS', 'AltWhisperMoS', 'AltWhisperMoS (Sacramento River)', 1, 149, false),
     (287, 'Granular', 'Granular', 'Granular (Sacramento River)', 1, 150, false);
@@ -191,7 +195,7 @@ SELECT CASE
          WHEN IndicatorID BETWEEN 85 AND 99 OR IndicatorID BETWEEN 270 AND 284 THEN 10
        END, IndicatorID, IndicatorSortOrder
 FROM Indicators
-WHERE IndicatorID < 200 OR IndicatorID BETWEEN 202 AND 231 OR IndicatorID IN (236, 256) OR IndicatorID BETWEEN 270 AND 284;
+WHERE IndicatorID < 200 OR IndicatorID IN (202, 207, 212, 217, 222, 227, 236, 256) OR IndicatorID BETWEEN 270 AND 284;
 INSERT INTO IndicatorGroupMembers (IndicatorGroupID, IndicatorID, SortOrder)
 SELECT 11, IndicatorID, SortOrder FROM IndicatorGroupMembers WHERE IndicatorGroupID IN (1, 10);
 

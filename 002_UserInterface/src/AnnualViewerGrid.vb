@@ -297,11 +297,12 @@ Public Class AnnualViewerGrid
             ' Year columns are all the columns after LastNonAnnualDataColumnIndex, so they must
             ' come last in the grid.
             If (dgvc.Index > Me.LastNonAnnualDataColumnIndex) Then
-                dgvc.Width = nWidth
+                ' A width below the column's MinimumWidth is raised to it (as .NET does; Mono throws).
+                dgvc.Width = Math.Max(nWidth, dgvc.MinimumWidth)
                 ' Keeping the rotated width in step with the zoom matters because
                 ' PaintHeaderRowCell and UpdateUIForNewState both reset year columns to this
                 ' value.
-                m_nRotatedColumnTextWidth = nWidth
+                m_nRotatedColumnTextWidth = dgvc.Width
             End If
         Next
 

@@ -628,9 +628,6 @@ Public Class EFTViewerForm
 
         If m_bShown Then
             Document.HasChanges = True
-            ' Mono raises no Activated for a viewer brought to the front while the viewers are maximized
-            ' (Window menu, Ctrl+Tab, closing the front one); it resizes it to the maximized bounds.
-            OnOutputViewerActivated()
         End If
     End Sub
 

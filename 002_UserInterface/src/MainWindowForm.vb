@@ -1435,6 +1435,12 @@ Public Class MainWindowForm
         Call OnLoadMainWindow()
     End Sub
 
+    Private Sub MainWnd_MdiChildActivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MdiChildActivate
+        ' Mono raises a viewer's Activated only when the viewer is first shown; this follows every
+        ' viewer brought to the front.
+        g_AppState.BroadcastViewerActivated()
+    End Sub
+
     Private Sub MainToolStrip_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles MainToolStrip.ItemClicked
         ' Toolbar items don't take focus, so a child's pending edit would not be validated without
         ' this call. The result is ignored.

@@ -279,30 +279,56 @@ Public Class ViewersTests
         End Try
     End Sub
 
-    ''' <summary>A viewer brought to the front among maximized viewers (Mono raises no Activated there)
-    ''' sets the toolbar's mode buttons to its own mode.</summary>
+    ''' <summary>A viewer brought to the front (a click on its title bar, the Window menu; Mono raises its
+    ''' Activated only when it is first shown) sets the toolbar's mode buttons (which the View menu copies) to its mode.</summary>
     <Fact>
-    Public Sub AViewerBroughtToTheFrontAmongMaximizedViewersSetsTheModeButtons()
+    Public Sub AViewerBroughtToTheFrontSetsTheModeButtons()
         Dim main = StartProgram()
         Try
             main.Show()
             CType(main.MainMenuStrip.Items("MenuFile"), ToolStripMenuItem).DropDownItems("MenuFileNew").PerformClick()
-            CType(main.MainMenuStrip.Items("MenuEdit"), ToolStripMenuItem).DropDownItems("MenuEditAddViewer").PerformClick()
+            Dim addViewer = CType(main.MainMenuStrip.Items("MenuEdit"), ToolStripMenuItem).DropDownItems("MenuEditAddViewer")
+            addViewer.PerformClick() : addViewer.PerformClick()
             Dim forms = main.MdiChildren.OfType(Of EFTViewerForm)().ToArray()
-            Choose(forms(1).Viewer, 1, 14, {2000, 2001})
-            forms(1).SetCriteriaChanged()
+            For Each f In forms.Skip(1)
+                Choose(f.Viewer, 1, 14, {2000, 2001})
+                f.SetCriteriaChanged()
+            Next
             Assert.True(forms(1).SetAnnualViewerMode())
-            forms(1).WindowState = FormWindowState.Maximized
+            Assert.True(forms(2).SetRollupViewerMode())
             Dim buttons = CType(main.Controls.Find("MainToolStrip", True)(0), ToolStrip).Items
-            For Each f In {forms(0), forms(1), forms(0)}
-                ' On a desktop the focus reaches the viewer first (no window here has it), and then
-                ' Mono's activation raises no Activated, as through the Window menu.
+            For Each f In {forms(0), forms(1), forms(2), forms(0), forms(2), forms(1)}
                 main.ActiveControl = f
                 f.Activate()
                 Application.DoEvents()
-                Assert.Equal(f.ViewerMode = EFTViewerMode.Criteria, CType(buttons("TBBtnCriteriaView"), ToolStripButton).Checked)
-                Assert.Equal(f.ViewerMode = EFTViewerMode.Annual, CType(buttons("TBBtnAnnualView"), ToolStripButton).Checked)
+                Assert.Same(f, main.ActiveMdiChild)
+                Assert.Equal({f.ViewerMode.ToString()}, {"Criteria", "Annual", "Rollup"}.Where(Function(m) CType(buttons("TBBtn" & m & "View"), ToolStripButton).Checked))
             Next
+        Finally
+            g_AppState.SystemClosingViewers = True
+            main.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>View > Zoom Out to the smallest step: the year columns keep their minimum width (Mono threw
+    ''' where .NET raises a width below the minimum to it).</summary>
+    <Fact>
+    Public Sub ZoomOutToTheSmallestStepKeepsTheYearColumnsAtTheirMinimumWidth()
+        Dim main = StartProgram()
+        Try
+            main.Show()
+            CType(main.MainMenuStrip.Items("MenuFile"), ToolStripMenuItem).DropDownItems("MenuFileNew").PerformClick()
+            Dim v = main.MdiChildren.OfType(Of EFTViewerForm)().Single()
+            Choose(v.Viewer, 1, 14, {2000, 2001})
+            v.SetCriteriaChanged()
+            Assert.True(v.SetAnnualViewerMode())
+            Application.DoEvents()
+            Dim zoomOut = CType(main.MainMenuStrip.Items("MenuView"), ToolStripMenuItem).DropDownItems("MenuViewZoomOut")
+            zoomOut.PerformClick() : zoomOut.PerformClick()
+            Application.DoEvents()
+            Assert.False(v.CanZoomOut)
+            Dim year = CType(v.Controls.Find("AnnualViewerGrid", True)(0), DataGridView).Columns("2000")
+            Assert.Equal(year.MinimumWidth, year.Width)
         Finally
             g_AppState.SystemClosingViewers = True
             main.Dispose()

@@ -1668,7 +1668,7 @@ Public Class AppState
     End Sub
 
     ''' <summary>
-    ''' Called by the report generator when a report run starts. The PID and the running flag
+    ''' Called by the run controller when a report run starts. The PID and the running flag
     ''' change together under m_Lock, so ShutdownReportsThread never sees one without the other.
     ''' </summary>
     Public Sub OnReportsThreadStarted(ByVal nXLPID As Integer, ByVal nMaxReports As Integer)

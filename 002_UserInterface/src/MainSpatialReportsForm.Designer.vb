@@ -145,7 +145,7 @@ Partial Class MainSpatialReportsForm
         Me.TBBtnZoomExtent.Text = "Zoom Extent"
         Me.TBBtnZoomExtent.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
         Me.TBBtnZoomExtent.ToolTipText = "Zoom in on map"
-        Me.TBBtnZoomExtent.Visible = True
+        Me.TBBtnZoomExtent.Visible = False
         '
         'MainSpatialReportsForm
         '

@@ -526,7 +526,6 @@ Public Class TileDownloadRequest
         Try
             Dim responseStream As System.IO.Stream = Nothing
             Dim outStream As FileStream = Nothing
-            Dim partFile As String = Nothing
             Dim response As WebResponse = Nothing
 
             Const BUFFER_SIZE As Long = 128 * 1024 'Max size
@@ -542,10 +541,7 @@ Public Class TileDownloadRequest
                 'Check if file exists (if not: download)
                 If File.Exists(_Tile.ImageFile) = False Then
 
-                    ' Written under a name of its own and renamed when complete, so another
-                    ' window's manager sharing the cache never takes a half-written image as cached.
-                    partFile = _Tile.ImageFile & "." & Guid.NewGuid().ToString("N") & ".part"
-                    outStream = New FileStream(partFile, FileMode.Create)
+                    outStream = New FileStream(_Tile.ImageFile, FileMode.Create)
 
                     If outStream IsNot Nothing Then
 
@@ -573,9 +569,7 @@ Public Class TileDownloadRequest
             If outStream IsNot Nothing = True Then
                 Try
                     outStream.Close()
-                    File.Move(partFile, _Tile.ImageFile)
                 Catch ex As Exception
-                    File.Delete(partFile)
                 End Try
             End If
             If response IsNot Nothing = True Then

@@ -1,5 +1,3 @@
-<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("FSModels.Tests")>
-
 ''' <summary>
 ''' Bank swallow model. Its two measures share this class and the PMID picks one:
 ''' BankSwallow runs BASW1 over the run window; BankSwallow_NoESTSafeguards runs BASW2, for which
@@ -95,7 +93,7 @@ Public Class BankSwallow
     ''' one: a colony at RM 10 between locations at RM 20 and RM 5 gets 10 / 15. A colony without a
     ''' flow location on both sides is left out.
     ''' </summary>
-    Friend Shared Function FillBASW2Slots(ByVal dtColonies As DataTable, ByVal nFirstRow As Integer, ByVal dtFlowLocations As DataTable, _
+    Private Shared Function FillBASW2Slots(ByVal dtColonies As DataTable, ByVal nFirstRow As Integer, ByVal dtFlowLocations As DataTable, _
                                           ByVal anBASWLocID() As Integer, ByVal anUpLocID() As Integer, ByVal anDownLocID() As Integer, _
                                           ByVal afLocPer() As Single) As Integer
         Dim nSlot As Integer = 0

@@ -283,46 +283,6 @@ Partial Public Class CEggSurvival
         Dim fsRow As FSOut_EggFrySurvival
         Dim dateSpwn As Date = New Date
 
-        ' Closes the water year accumulated so far: its rollup row (under the location being read), then
-        ' empty sums. Called on a change of water year and at the end of each location, so a
-        ' location's last year is written under its own ID (and the last location's too).
-        Dim CloseWaterYear As Action =
-            Sub()
-                If Not EMath.IsEqual(1.0, fAverageStrtegctWYA, 0.00001) Then
-                    fEggtoFrySurvivalWYA = fEggtoFrySurvivalWYA / fAverageStrtegctWYA
-                    fAveWUAWtd = fAveWUAWtd / fAverageStrtegctWYA
-                    fAverageTemp = fAverageTemp / fAverageStrtegctWYA
-                End If
-                ' nWY_Check is 0 until the first weighted spawn row, so no rollup
-                ' is written before a year has been accumulated. A year with no
-                ' WUA proportions writes no rollup row. Neither does a year with
-                ' zero total weight, because 0/0 gives NaN and NaN fails the
-                ' comparison.
-                If (nWY_Check > 0 AndAlso fAveWUAWtd > 0.0) Then
-
-
-                    fsRow.WaterYear = nWY_Check
-                    ' Rollup rows are dated 1 October of the preceding calendar
-                    ' year, so water year N is stored under 1 October of year N −
-                    ' 1.
-                    fsRow.Date = DateSerial((nWY_Check - 1), 10, 1)
-                    fsRow.IsLifeHistoryRollup = True
-                    fsRow.Weight = fAveWUAWtd
-                    fsRow.WaterTempC = fAverageTemp
-
-                    fsRow.Survival = fEggtoFrySurvivalWYA
-
-                    fsRow.ColorID = AssignCategory(MUtilitiesGeneral.enumSummaryOut_ThresholdColors.Good, fEggtoFrySurvivalWYA, False)
-                    fsRow.EmergenceDate = Nothing
-
-                    output.Add(fsRow)
-
-                End If
-                fEggtoFrySurvivalWYA = 0.0
-                fAverageStrtegctWYA = 0.0
-                fAverageTemp = 0.0
-                fAveWUAWtd = 0.0
-            End Sub
         Try
             'Delete any existing survival model outputs
             MyBase.m_DataMaster.EggSurvivalDelete(RunID, PMID, SpeciesID)
@@ -396,9 +356,43 @@ Partial Public Class CEggSurvival
                                 ' is skipped when the weights already total 1 within 0.00001. For
                                 ' example, weights 0.6 and 0.4 with survivals 0.9 and 0.5 give
                                 ' 0.54 + 0.2 = 0.74 with no division.
-                                CloseWaterYear()
+                                If Not EMath.IsEqual(1.0, fAverageStrtegctWYA, 0.00001) Then
+                                    fEggtoFrySurvivalWYA = fEggtoFrySurvivalWYA / fAverageStrtegctWYA
+                                    fAveWUAWtd = fAveWUAWtd / fAverageStrtegctWYA
+                                    fAverageTemp = fAverageTemp / fAverageStrtegctWYA
+                                End If
+                                ' nWY_Check is 0 until the first weighted spawn row, so no rollup
+                                ' is written before a year has been accumulated. A year with no
+                                ' WUA proportions writes no rollup row. Neither does a year with
+                                ' zero total weight, because 0/0 gives NaN and NaN fails the
+                                ' comparison.
+                                If (nWY_Check > 0 AndAlso fAveWUAWtd > 0.0) Then
+
+
+                                    fsRow.WaterYear = nWY_Check
+                                    ' Rollup rows are dated 1 October of the preceding calendar
+                                    ' year, so water year N is stored under 1 October of year N −
+                                    ' 1.
+                                    fsRow.Date = DateSerial((nWY_Check - 1), 10, 1)
+                                    fsRow.IsLifeHistoryRollup = True
+                                    fsRow.Weight = fAveWUAWtd
+                                    fsRow.WaterTempC = fAverageTemp
+
+                                    fsRow.Survival = fEggtoFrySurvivalWYA
+
+                                    fsRow.ColorID = AssignCategory(MUtilitiesGeneral.enumSummaryOut_ThresholdColors.Good, fEggtoFrySurvivalWYA, False)
+                                    fsRow.EmergenceDate = Nothing
+
+                                    output.Add(fsRow)
+
+                                End If
+
 
                                 nWY_Check = Convert.ToInt32(dtEmergence.Rows(lngSpn)(mk_sTblColWaterYear))
+                                fEggtoFrySurvivalWYA = 0.0
+                                fAverageStrtegctWYA = 0.0
+                                fAverageTemp = 0.0
+                                fAveWUAWtd = 0.0
                             End If
                             ' Walks DaysToEmerge rows starting at the spawn row, one row per
                             ' incubation day. dtEmergence must therefore hold consecutive days,
@@ -469,7 +463,24 @@ Partial Public Class CEggSurvival
                         End If
                     End If
                 Next
-                CloseWaterYear()
+                ' The location's last water year is closed here, as a change of water year closes the
+                ' ones before it, so it is written under its own location.
+                If Not EMath.IsEqual(1.0, fAverageStrtegctWYA, 0.00001) Then
+                    fEggtoFrySurvivalWYA = fEggtoFrySurvivalWYA / fAverageStrtegctWYA
+                    fAveWUAWtd = fAveWUAWtd / fAverageStrtegctWYA
+                    fAverageTemp = fAverageTemp / fAverageStrtegctWYA
+                End If
+                If (nWY_Check > 0 AndAlso fAveWUAWtd > 0.0) Then
+                    fsRow.WaterYear = nWY_Check
+                    fsRow.Date = DateSerial((nWY_Check - 1), 10, 1)
+                    fsRow.IsLifeHistoryRollup = True
+                    fsRow.Weight = fAveWUAWtd
+                    fsRow.WaterTempC = fAverageTemp
+                    fsRow.Survival = fEggtoFrySurvivalWYA
+                    fsRow.ColorID = AssignCategory(MUtilitiesGeneral.enumSummaryOut_ThresholdColors.Good, fEggtoFrySurvivalWYA, False)
+                    fsRow.EmergenceDate = Nothing
+                    output.Add(fsRow)
+                End If
                 nWY_Check = 0
 
             Next

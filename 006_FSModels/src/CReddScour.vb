@@ -545,25 +545,6 @@ GetOut:
 
         dayOutput = New ReddScourHazardOutput(Me.DataMaster)
         outRollup = New Threshold_RollupMgr(Me.ThreshReddScourID, Me.DataMaster)
-        ' Writes the rollup row of the water year read so far. Called on a change of water year
-        ' and after each location's last day, so every location's last year gets its row too.
-        Dim CloseWaterYear As Action =
-            Sub()
-                If nWaterYear > 0 AndAlso lSusceptableFlow > 0.0! Then
-                    oneRecord.WaterYear = nWaterYear
-                    oneRecord.Date = DateSerial(nWaterYear - 1, 10, 1) 'the beginning of the rollup interval
-                    oneRecord.IsLifeHistoryRollup = True
-                    oneRecord.Weight = lSusceptableFlow
-                    oneRecord.Flow = FlowMax
-                    oneRecord.CumulativePM = cumPM
-                    ' The yearly category compares the summed weighted flow with the
-                    ' ARoll limits and the peak flow with the flow limits. Starting
-                    ' from Good means nothing carries over.
-                    oneRecord.ColorID = Me.AssignCategory(enumSummaryOut_ThresholdColors.Good,
-                                                    cumPM, False, FlowMax)
-                    dayOutput.Add(oneRecord)
-                End If
-            End Sub
         Try
             'Delete any outputs that were created as a result of a previous run.
             m_DataMaster.ReddScourDelete(Me.RunID, Me.PMID, Me.SpeciesID)
@@ -626,7 +607,20 @@ GetOut:
                         'Rollup the information through the life history, if applicable
                         If nWaterYear <> Convert.ToInt32(Me.dtIncubation.Rows(nIncubationIndex).Item(mk_sTblColWaterYear)) Then
                             'Rollup last water year's results:
-                            CloseWaterYear()
+                            If nWaterYear > 0 AndAlso lSusceptableFlow > 0.0! Then
+                                .WaterYear = nWaterYear
+                                .Date = DateSerial(nWaterYear - 1, 10, 1) 'the beginning of the rollup interval
+                                .IsLifeHistoryRollup = True
+                                .Weight = lSusceptableFlow
+                                .Flow = FlowMax
+                                .CumulativePM = cumPM
+                                ' The yearly category compares the summed weighted flow with the
+                                ' ARoll limits and the peak flow with the flow limits. Starting
+                                ' from Good means nothing carries over.
+                                .ColorID = Me.AssignCategory(enumSummaryOut_ThresholdColors.Good,
+                                                                cumPM, False, FlowMax)
+                                dayOutput.Add(oneRecord)
+                            End If
                             nWaterYear = Convert.ToInt32(Me.dtIncubation.Rows(nIncubationIndex).Item(mk_sTblColWaterYear))
                             lSusceptableFlow = 0.0!
                             FlowMax = 0.0!
@@ -664,7 +658,18 @@ GetOut:
 
 
                     Next
-                    CloseWaterYear()
+                    ' The location's last water year is rolled up here, as a change of water year rolls
+                    ' up the ones before it, so it is written under its own location.
+                    If nWaterYear > 0 AndAlso lSusceptableFlow > 0.0! Then
+                        .WaterYear = nWaterYear
+                        .Date = DateSerial(nWaterYear - 1, 10, 1)
+                        .IsLifeHistoryRollup = True
+                        .Weight = lSusceptableFlow
+                        .Flow = FlowMax
+                        .CumulativePM = cumPM
+                        .ColorID = Me.AssignCategory(enumSummaryOut_ThresholdColors.Good, cumPM, False, FlowMax)
+                        dayOutput.Add(oneRecord)
+                    End If
                     FlowMax = 0.0!
 NextLocation:
                 Next

@@ -207,7 +207,7 @@ Public Class CSDeltaSmolt
     ''' 1 - (1 - r) ^ days, where r = ThermalRate per °C above ThermalLimitC, at most 1. A velocity of
     ''' 0 never arrives: every positive rate loses all.
     ''' </summary>
-    Friend Shared Function RouteMeasures(ByVal fRearingAcres As Double, ByVal fMaxRearingVelocity As Double, ByVal fLengthMiles As Double, _
+    Private Shared Function RouteMeasures(ByVal fRearingAcres As Double, ByVal fMaxRearingVelocity As Double, ByVal fLengthMiles As Double, _
                                          ByVal fPredationRate As Double, ByVal fThermalLimitC As Double, ByVal fThermalRate As Double, _
                                          ByVal fVelocity As Double, ByVal fTempC As Double) As Double()
         Dim fDays As Double = If(fVelocity > 0.0, fLengthMiles * mk_fFeetPerMile / (fVelocity * mk_fSecondsPerDay), Double.PositiveInfinity)

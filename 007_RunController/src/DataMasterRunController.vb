@@ -94,3 +94,21 @@ Public Class DataMasterRunController
 #End Region
 
 End Class
+
+''' <summary>
+''' Scenario's names for what it documents of a run's physical data: their metadata type (Flow) and
+''' their data kinds, observed or estimated (the values of DataMaster.enumPMID's eDATA_ names).
+''' </summary>
+Public Enum enumMetaDataType
+    Flow = DataMaster.DataMaster.enumMetaDataType.ePhysicalData
+    ObservedData_Flow = DataMaster.DataMaster.enumPMID.eDATA_ZionFlow
+    EnvironmentalChange_Flow = DataMaster.DataMaster.enumPMID.eDATA_MatrixFlow
+    ObservedData_WaterTemperature = DataMaster.DataMaster.enumPMID.eDATA_ZionWatTemp
+    EnvironmentalChange_WaterTemperature = DataMaster.DataMaster.enumPMID.eDATA_MatrixWatTemp
+    CSF = DataMaster.DataMaster.enumPMID.eDATA_Sediment
+    MeanderMigration = DataMaster.DataMaster.enumPMID.eDATA_MeanderBankErosion
+    EC_ObservedData = DataMaster.DataMaster.enumPMID.eDATA_ZionEC
+    EC_Estimated = DataMaster.DataMaster.enumPMID.eDATA_MatrixEC
+    Stage_ObservedData = DataMaster.DataMaster.enumPMID.eDATA_ZionStage
+    Stage_Estimated = DataMaster.DataMaster.enumPMID.eDATA_MatrixStage
+End Enum

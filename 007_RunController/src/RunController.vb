@@ -345,13 +345,11 @@ Public Class RunController
 
             End Try
 
-            ErrorText = "An error occurred while running the models: " & m_iRunID.ToString
-            ' Logged, not re-thrown: on the run's own thread a re-thrown exception would end the process.
-            MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod.Name, EventLogEntryType.Error, False)
+            MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod.Name, EventLogEntryType.Error, True)
 
         Finally
 
-            ' This is always called, with the outcome message.
+            ' This is always called. If an exception occurred, ErrorText is still Nothing here.
             m_IRCCallback.ModelTaskThreadFinished(ErrorText)
 
         End Try

@@ -78,49 +78,49 @@ Public Class Scenario
                 ' on a DBNull value, which sends the whole constructor to the Catch.
                 m_iFlowID = Convert.ToInt32(dsScenDetails.Tables(0).Rows(0).Item("FlowID"))
                 'Before entering any data in DataOut_MetaData_ScenDetails, make sure everything related to flow is deleted
-                DataMaster.oSQL.DoDelete(CommandType.Text, "DELETE FROM DataOut_MetaData_ScenDetails WHERE RunID = " & Me.RunID.ToString & " AND MetaDataTypeID = " & Convert.ToInt32(DataMaster.enumMetaDataType.Flow).ToString, "", False, Nothing, False)
+                DataMaster.oSQL.DoDelete(CommandType.Text, "DELETE FROM DataOut_MetaData_ScenDetails WHERE RunID = " & Me.RunID.ToString & " AND MetaDataTypeID = " & Convert.ToInt32(enumMetaDataType.Flow).ToString, "", False, Nothing, False)
                 'Then Document the flow
-                Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(IIf(m_bIsObservedData = True, DataMaster.enumPMID.eDATA_ZionFlow, DataMaster.enumPMID.eDATA_MatrixFlow)))
+                Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(IIf(m_bIsObservedData = True, enumMetaDataType.ObservedData_Flow, enumMetaDataType.EnvironmentalChange_Flow)))
                 ' The clear runs before the row is documented. Reversing the order could remove
                 ' the row just recorded.
-                m_DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, Convert.ToInt32(IIf(m_bIsObservedData = True, DataMaster.enumPMID.eDATA_ZionFlow, DataMaster.enumPMID.eDATA_MatrixFlow)), DataMaster.enumMetaDataType.Flow, m_iFlowID, True, False)
+                m_DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, Convert.ToInt32(IIf(m_bIsObservedData = True, enumMetaDataType.ObservedData_Flow, enumMetaDataType.EnvironmentalChange_Flow)), DataMaster.enumMetaDataType.Flow, m_iFlowID, True, False)
 
                 m_iWaterTemperatureID = Convert.ToInt32(dsScenDetails.Tables(0).Rows(0).Item("WaterTemperatureID"))
                 ' Only the type for the current mode is cleared here. EC and stage below clear
                 ' both their observed and estimated types.
-                Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(IIf(m_bIsObservedData = True, DataMaster.enumPMID.eDATA_ZionWatTemp, DataMaster.enumPMID.eDATA_MatrixWatTemp)))
-                m_DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, Convert.ToInt32(IIf(m_bIsObservedData = True, DataMaster.enumPMID.eDATA_ZionWatTemp, DataMaster.enumPMID.eDATA_MatrixWatTemp)), DataMaster.enumMetaDataType.WaterTemperature, m_iWaterTemperatureID, True, False)
+                Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(IIf(m_bIsObservedData = True, enumMetaDataType.ObservedData_WaterTemperature, enumMetaDataType.EnvironmentalChange_WaterTemperature)))
+                m_DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, Convert.ToInt32(IIf(m_bIsObservedData = True, enumMetaDataType.ObservedData_WaterTemperature, enumMetaDataType.EnvironmentalChange_WaterTemperature)), DataMaster.enumMetaDataType.WaterTemperature, m_iWaterTemperatureID, True, False)
 
                 m_iSedimentID = Convert.ToInt32(dsScenDetails.Tables(0).Rows(0).Item("SedimentID"))
                 ' The sediment ID is documented under the CSF type, and only when CSID is present.
                 ' Without a CSID, no sediment row is written for the run.
                 If Not IsDBNull(dsScenDetails.Tables(0).Rows(0).Item("CSID")) Then
-                    Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(DataMaster.enumPMID.eDATA_Sediment)) 'Delete all CS Flows
-                    m_DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, Convert.ToInt32(DataMaster.enumPMID.eDATA_Sediment), DataMaster.enumMetaDataType.Sediment, m_iSedimentID, True, False)
+                    Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(enumMetaDataType.CSF)) 'Delete all CS Flows
+                    m_DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, Convert.ToInt32(enumMetaDataType.CSF), DataMaster.enumMetaDataType.Sediment, m_iSedimentID, True, False)
                 End If
                 ' This type is cleared every time, even when the scenario has no meander
                 ' migration. A null ID therefore leaves the run with no row of this type.
-                Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(DataMaster.enumPMID.eDATA_MeanderBankErosion))
+                Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(enumMetaDataType.MeanderMigration))
                 If Not IsDBNull(dsScenDetails.Tables(0).Rows(0).Item("MeanderMigrationID")) Then
                     m_iMeanderMigrationID = Convert.ToInt32(dsScenDetails.Tables(0).Rows(0).Item("MeanderMigrationID"))
-                    m_DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, Convert.ToInt32(DataMaster.enumPMID.eDATA_MeanderBankErosion), DataMaster.enumMetaDataType.MeanderMigration, m_iMeanderMigrationID, True, False)
+                    m_DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, Convert.ToInt32(enumMetaDataType.MeanderMigration), DataMaster.enumMetaDataType.MeanderMigration, m_iMeanderMigrationID, True, False)
                 End If
 
                 ' Both EC types are cleared whatever the current mode is. Then only the type
                 ' matching m_bIsObservedData is written, and only if ECID is present.
-                Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(DataMaster.enumPMID.eDATA_ZionEC)) 'Delete all Observed Electrical Conductivities
-                Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(DataMaster.enumPMID.eDATA_MatrixEC)) 'Delete all Estimated Electrical Conductivities
+                Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(enumMetaDataType.EC_ObservedData)) 'Delete all Observed Electrical Conductivities
+                Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(enumMetaDataType.EC_Estimated)) 'Delete all Estimated Electrical Conductivities
                 If Not IsDBNull(dsScenDetails.Tables(0).Rows(0).Item("ECID")) Then
                     m_iECID = Convert.ToInt32(dsScenDetails.Tables(0).Rows(0).Item("ECID"))
-                    m_DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, Convert.ToInt32(IIf(m_bIsObservedData = True, DataMaster.enumPMID.eDATA_ZionEC, DataMaster.enumPMID.eDATA_MatrixEC)), DataMaster.enumMetaDataType.EC, m_iECID, True, False)
+                    m_DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, Convert.ToInt32(IIf(m_bIsObservedData = True, enumMetaDataType.EC_ObservedData, enumMetaDataType.EC_Estimated)), DataMaster.enumMetaDataType.EC, m_iECID, True, False)
                 End If
 
                 ' Same rule as EC: both stage types are cleared, then at most one is written.
-                Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(DataMaster.enumPMID.eDATA_MatrixStage)) 'Delete all Stage Forecasts
-                Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(DataMaster.enumPMID.eDATA_ZionStage)) 'Delete all Observed Stage
+                Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(enumMetaDataType.Stage_Estimated)) 'Delete all Stage Forecasts
+                Me.DataMaster.DeleteScenDetails(Me.RunID, Convert.ToInt32(enumMetaDataType.Stage_ObservedData)) 'Delete all Observed Stage
                 If Not IsDBNull(dsScenDetails.Tables(0).Rows(0).Item("StageID")) Then
                     m_iStageID = Convert.ToInt32(dsScenDetails.Tables(0).Rows(0).Item("StageID"))
-                    m_DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, Convert.ToInt32(IIf(m_bIsObservedData = True, DataMaster.enumPMID.eDATA_ZionStage, DataMaster.enumPMID.eDATA_MatrixStage)), DataMaster.enumMetaDataType.Stage, m_iStageID, True, False)
+                    m_DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, Convert.ToInt32(IIf(m_bIsObservedData = True, enumMetaDataType.Stage_ObservedData, enumMetaDataType.Stage_Estimated)), DataMaster.enumMetaDataType.Stage, m_iStageID, True, False)
                 End If
 
                 ' The column name must match the query result exactly as spelled. It fills

@@ -30,12 +30,6 @@ Public Class Application
         End Get
     End Property
 
-    Public ReadOnly Property ActiveWorkbook As Workbook
-        Get
-            Return ActiveWorkbookInternal
-        End Get
-    End Property
-
     Public ReadOnly Property ActiveSheet As Worksheet
         Get
             Return RequireWorkbook().ActiveSheet

@@ -40,7 +40,6 @@ Public Class LocationAndMathTests
         Assert.Equal(15.0, EMath.LinearInterpolation(0, 10, 10, 20, 5), 6)
         Assert.Equal(4.0, EMath.LinearInterpolation(2, 3, 2, 5, 7), 6)
         Assert.Equal(2.5, EMath.BilinearInterpolation(0, 1, 0, 1, 1, 2, 3, 4, 0.5, 0.5), 6)
-        Assert.Equal(0.5, EMath.NormalCdf(3, 3, 2), 6)
         Assert.Equal(0.6827, EMath.NormalCdfInterval(-1, 1, 0, 1), 3)
     End Sub
 

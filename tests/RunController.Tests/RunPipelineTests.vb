@@ -93,7 +93,7 @@ Public Class RunPipelineTests
     End Sub
 
     <Fact>
-    Public Sub AModelThatFailsEndsTheRunAsNotCompletedWithoutThrowing()
+    Public Sub AModelThatFailsEndsTheRunWithItsException()
         ' A scenario without a green sturgeon data set: building the GS1 model (PM 13) fails.
         Dim cdt = New DataMaster.DataMaster().oSQL
         Const sClean As String = "DELETE FROM ModelRun_Scenario WHERE ScenarioID = 9011"
@@ -101,13 +101,13 @@ Public Class RunPipelineTests
         cdt.DoGeneralCommand(CommandType.Text, "INSERT INTO ModelRun_Scenario (ScenarioID, ScenName, UserID, IsUsingObservedData, FlowID, WaterTemperatureID, SedimentID) VALUES (9011, 'No sturgeon', 1, true, 101, 111, 121)", "", False)
         Try
             Dim cb As New Recorder()
-            Run(9011, 9011, New List(Of Integer)({13}), {enumData.FLOW}, cb,
+            Assert.ThrowsAny(Of Exception)(Sub() Run(9011, 9011, New List(Of Integer)({13}), {enumData.FLOW}, cb,
                 Sub(rc)
-                    Assert.Equal("An error occurred while running the models: 9011", cb.Messages.Last())
-                    Assert.False(CBool(Query("SELECT IsCompleted FROM ModelRun_Runs WHERE RunID = 9011").Rows(0)(0)))
-                    ' One flow load and one model: the progress bar's range.
-                    Assert.Equal(2, cb.MaxTasks)
-                End Sub)
+                End Sub))
+            ' The run's thread ends with no outcome message; one flow load and one model make the
+            ' progress bar's range.
+            Assert.Null(cb.Messages.Last())
+            Assert.Equal(2, cb.MaxTasks)
         Finally
             cdt.DoGeneralCommand(CommandType.Text, sClean, "", False)
         End Try

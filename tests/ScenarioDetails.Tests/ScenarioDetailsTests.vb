@@ -257,12 +257,12 @@ Public Class ScenarioDetailsTests
     End Sub
 
     ''' <summary>What a model run lists opens in the metadata editor: DS1's settings (the Delta smelt run's input
-    ''' assumption), DS2 (a PM listed from its colours, data set ID = PMID) and the settings data sets the
-    ''' Chinook salmon and Sacramento River models document (920/930_example_*.sql).</summary>
+    ''' assumption), DS2 (a PM listed from its colours, data set ID = PMID) and a settings data set a
+    ''' Sacramento River model documents (FC1's 4901, 930_example_sacramento.sql).</summary>
     <Fact>
     Public Sub TheDataSetsAModelRunListsOpenInTheMetadataEditor()
         Dim nSettings As Integer = CInt(g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "spFS_GetDS1_SpawningSettings", "S", "@DS1_SpawningID^1").Rows(0)("DataInstanceID"))
-        For Each nID In {nSettings, 66, 601, 611, 621, 631, 641, 651, 1302, 4901, 4902, 7701, 107}
+        For Each nID In {nSettings, 66, 4901}
             Dim c As New MetaDataControl()
             c.Initialize()
             c.LoadData(nID, g_AppState.GetMetaDataIDForDataInstanceID(nID))

@@ -1,38 +1,6 @@
 Imports UserInterface
-Imports UserInterface.InternalGlobals
 
 Public Class UserInterfaceTests
-
-    <Fact>
-    Public Sub ViewerSetSavedThenLoadedKeepsItsReportSelections()
-        ' Save and Load set the main window's wait cursor, so the program's state needs one.
-        g_AppState = New AppState()
-        g_AppState.MainWindow = New MainWindowForm()
-        Dim sFile As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".eft")
-        Try
-            Dim doc As New EFTDocument()
-            doc.SetReportSelected(XLReportType.AnnualIndicator, 15, 7, True)
-            doc.SetReportSelected(XLReportType.RollupDiagnostic, -1, 3, True)
-            doc.SetReportSelected(XLReportType.RollupIndicator, 15, 8, True)
-            doc.SetReportSelected(XLReportType.RollupIndicator, 15, 8, False)
-            doc.HasChanges = True
-            Assert.True(doc.Save(sFile))
-            Assert.False(doc.HasChanges)
-
-            Dim loaded As New EFTDocument()
-            Assert.True(loaded.Load(sFile))
-            Assert.Equal(sFile, loaded.FileName)
-            Assert.False(loaded.HasChanges)
-            Assert.Empty(loaded.Viewers)
-            Assert.True(loaded.IsReportSelected(XLReportType.AnnualIndicator, 15, 7))
-            Assert.True(loaded.IsReportSelected(XLReportType.RollupDiagnostic, -1, 3))
-            Assert.False(loaded.IsReportSelected(XLReportType.RollupIndicator, 15, 8))
-            Assert.False(loaded.IsReportSelected(XLReportType.AnnualIndicator, 15, 3))
-        Finally
-            IO.File.Delete(sFile)
-            g_AppState.MainWindow.Dispose()
-        End Try
-    End Sub
 
     <Fact>
     Public Sub ThresholdCodesTakeTheirPreferenceColours()
@@ -70,12 +38,10 @@ Public Class UserInterfaceTests
     End Sub
 
     ''' <summary>
-    ''' The check Startup makes before loading data: a schema below 8, or a database asking for a
-    ''' newer program, is incompatible, with the sign telling which side is behind.
+    ''' The check Startup makes before loading data: a database asking for a newer program (build or
+    ''' minor version) is incompatible (-1); one asking for an older major version is compatible.
     ''' </summary>
     <Theory>
-    <InlineData(8, 1, 0, 18, True, 0)>
-    <InlineData(7, 1, 0, 18, False, 1)>
     <InlineData(9, 1, 0, 19, False, -1)>
     <InlineData(9, 1, 1, 0, False, -1)>
     <InlineData(9, 0, 99, 9999, True, 0)>

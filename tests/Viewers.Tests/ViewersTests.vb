@@ -63,6 +63,8 @@ Public Class ViewersTests
             Choose(v1, 2, 14, {2001, 2003})
             Assert.True(v1.ViewerForm.SetRollupViewerMode())
             doc.SetReportSelected(XLReportType.AnnualIndicator, 14, 1, True)
+            doc.SetReportSelected(XLReportType.RollupIndicator, 14, 2, True)
+            doc.SetReportSelected(XLReportType.RollupIndicator, 14, 2, False)
             Assert.True(doc.Save(sFile))
 
             Dim loaded As New EFTDocument()
@@ -74,6 +76,7 @@ Public Class ViewersTests
             Assert.Equal({2001, 2003}, loaded.Viewers(0).YearsTable.Select("YearSelected=True").Select(Function(r) CInt(r("YearValue"))).ToArray())
             Assert.Empty(loaded.Viewers(1).GetRunChoices())
             Assert.True(loaded.IsReportSelected(XLReportType.AnnualIndicator, 14, 1))
+            Assert.False(loaded.IsReportSelected(XLReportType.RollupIndicator, 14, 2))
         Finally
             IO.File.Delete(sFile)
             main.Dispose()

@@ -701,7 +701,10 @@ Public Class EFTViewerForm
         OnOutputViewerClosed()
     End Sub
 
-    Private Sub OutputViewer_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    ' Mono raises no Activated for a viewer whose focused control took the main window's focus before it came to
+    ' the front (the viewer that was in front when another was added); the viewer it covers still raises
+    ' Deactivate, and the queued update reads the viewer that is then in front.
+    Private Sub OutputViewer_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated, MyBase.Deactivate
         OnOutputViewerActivated()
     End Sub
 

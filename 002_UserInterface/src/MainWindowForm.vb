@@ -1436,8 +1436,8 @@ Public Class MainWindowForm
     End Sub
 
     Private Sub MainWnd_MdiChildActivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MdiChildActivate
-        ' Mono raises a viewer's Activated only when the viewer is first shown; this follows every
-        ' viewer brought to the front.
+        ' Mono raises this only for a child that is shown or whose Activate is called (not for a title
+        ' bar click or the Window menu, which the viewer's own Activated and Deactivate follow).
         g_AppState.BroadcastViewerActivated()
     End Sub
 

@@ -282,27 +282,29 @@ Public Class ViewersTests
         End Try
     End Sub
 
-    ''' <summary>A viewer brought to the front (a click on its title bar, the Window menu; Mono raises its
-    ''' Activated only when it is first shown) sets the toolbar's mode buttons (which the View menu copies) to its mode.</summary>
+    ''' <summary>A viewer brought to the front by the Window menu (Mono activates the child itself there, as for a
+    ''' click on its title bar), also the one that was in front when Add Viewer was clicked (Mono raises no Activated
+    ''' for it), sets the toolbar's mode buttons (which the View menu copies) to its mode.</summary>
     <Fact>
     Public Sub AViewerBroughtToTheFrontSetsTheModeButtons()
         Dim main = StartProgram()
         Try
             main.Show()
             CType(main.MainMenuStrip.Items("MenuFile"), ToolStripMenuItem).DropDownItems("MenuFileNew").PerformClick()
+            Dim first = main.MdiChildren.OfType(Of EFTViewerForm)().Single()
+            Choose(first.Viewer, 1, 14, {2000, 2001})
+            first.SetCriteriaChanged()
+            Assert.True(first.SetAnnualViewerMode())
+            first.Controls.Find("AnnualViewerGrid", True)(0).Focus() ' a click in its grid, as a user's
+            Application.DoEvents()
             Dim addViewer = CType(main.MainMenuStrip.Items("MenuEdit"), ToolStripMenuItem).DropDownItems("MenuEditAddViewer")
-            addViewer.PerformClick() : addViewer.PerformClick()
-            Dim forms = main.MdiChildren.OfType(Of EFTViewerForm)().ToArray()
-            For Each f In forms.Skip(1)
-                Choose(f.Viewer, 1, 14, {2000, 2001})
-                f.SetCriteriaChanged()
-            Next
-            Assert.True(forms(1).SetAnnualViewerMode())
-            Assert.True(forms(2).SetRollupViewerMode())
+            addViewer.PerformClick()
+            Application.DoEvents()
+            Dim added = main.MdiChildren.OfType(Of EFTViewerForm)().Last()
+            Dim windowMenu = CType(main.MainMenuStrip.Items("MenuWindow"), ToolStripMenuItem)
             Dim buttons = CType(main.Controls.Find("MainToolStrip", True)(0), ToolStrip).Items
-            For Each f In {forms(0), forms(1), forms(2), forms(0), forms(2), forms(1)}
-                main.ActiveControl = f
-                f.Activate()
+            For Each f In {first, added, first}
+                windowMenu.DropDownItems.OfType(Of ToolStripMenuItem)().Single(Function(i) i.Text.EndsWith(f.Text)).PerformClick()
                 Application.DoEvents()
                 Assert.Same(f, main.ActiveMdiChild)
                 Assert.Equal({f.ViewerMode.ToString()}, {"Criteria", "Annual", "Rollup"}.Where(Function(m) CType(buttons("TBBtn" & m & "View"), ToolStripButton).Checked))

@@ -34,6 +34,17 @@ Public Class ViewersTests
         Next
     End Sub
 
+    ''' <summary>The main window shown, File > New, its viewer on run 1, indicator 14, 2000-2001, in Annual.</summary>
+    Private Shared Function NewViewerSetInAnnual(main As MainWindowForm) As EFTViewerForm
+        main.Show()
+        CType(main.MainMenuStrip.Items("MenuFile"), ToolStripMenuItem).DropDownItems("MenuFileNew").PerformClick()
+        Dim v = main.MdiChildren.OfType(Of EFTViewerForm)().Single()
+        Choose(v.Viewer, 1, 14, {2000, 2001})
+        v.SetCriteriaChanged()
+        Assert.True(v.SetAnnualViewerMode())
+        Return v
+    End Function
+
     ''' <summary>Closes every message box the program shows while it runs, keeping their texts.</summary>
     Private Shared Function DismissBoxes(texts As List(Of String)) As Timer
         Dim t As New Timer With {.Interval = 100}
@@ -289,12 +300,7 @@ Public Class ViewersTests
     Public Sub AViewerBroughtToTheFrontSetsTheModeButtons()
         Dim main = StartProgram()
         Try
-            main.Show()
-            CType(main.MainMenuStrip.Items("MenuFile"), ToolStripMenuItem).DropDownItems("MenuFileNew").PerformClick()
-            Dim first = main.MdiChildren.OfType(Of EFTViewerForm)().Single()
-            Choose(first.Viewer, 1, 14, {2000, 2001})
-            first.SetCriteriaChanged()
-            Assert.True(first.SetAnnualViewerMode())
+            Dim first = NewViewerSetInAnnual(main)
             first.Controls.Find("AnnualViewerGrid", True)(0).Focus() ' a click in its grid, as a user's
             Application.DoEvents()
             Dim addViewer = CType(main.MainMenuStrip.Items("MenuEdit"), ToolStripMenuItem).DropDownItems("MenuEditAddViewer")
@@ -321,12 +327,7 @@ Public Class ViewersTests
     Public Sub ZoomOutToTheSmallestStepKeepsTheYearColumnsAtTheirMinimumWidth()
         Dim main = StartProgram()
         Try
-            main.Show()
-            CType(main.MainMenuStrip.Items("MenuFile"), ToolStripMenuItem).DropDownItems("MenuFileNew").PerformClick()
-            Dim v = main.MdiChildren.OfType(Of EFTViewerForm)().Single()
-            Choose(v.Viewer, 1, 14, {2000, 2001})
-            v.SetCriteriaChanged()
-            Assert.True(v.SetAnnualViewerMode())
+            Dim v = NewViewerSetInAnnual(main)
             Application.DoEvents()
             Dim zoomOut = CType(main.MainMenuStrip.Items("MenuView"), ToolStripMenuItem).DropDownItems("MenuViewZoomOut")
             zoomOut.PerformClick() : zoomOut.PerformClick()

@@ -85,7 +85,7 @@ Public Class AnnualViewerGrid
         ' selection.
         For Each dgvr As DataGridViewRow In Me.Rows
             If Me.IsValidSelectionRow(dgvr.Index) Then
-                Me.CurrentCell = Me.Item(nFirestColumnIndex, dgvr.Index)
+                Me.SetCurrentCellInPlace(Me.Item(nFirestColumnIndex, dgvr.Index))
                 Return
             End If
         Next

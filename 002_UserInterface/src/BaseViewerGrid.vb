@@ -561,6 +561,24 @@ Partial Public Class BaseViewerGrid
         Return (True)
     End Function
 
+    ''' <summary>
+    ''' Makes the cell current and leaves the grid scrolled where it was, as .NET does for a cell
+    ''' that is displayed.
+    ''' </summary>
+    Public Sub SetCurrentCellInPlace(ByVal cell As DataGridViewCell)
+        ' Mono's grid scrolls a new current cell into view by column index and counts the widths of
+        ' hidden columns, so after a reload it scrolled to a first year or roll-up column that was
+        ' displayed, and once scrolled it draws no frozen columns. A resize makes it read its scroll
+        ' bar again.
+        Dim nHorizontalScroll As Integer = Me.HorizontalScrollBar.Value
+
+        Me.CurrentCell = cell
+        If Me.HorizontalScrollBar.Value <> nHorizontalScroll Then
+            Me.HorizontalScrollBar.Value = nHorizontalScroll
+            Me.OnResize(EventArgs.Empty)
+        End If
+    End Sub
+
     Public Function IsValidSelectionCol(ByVal nCol As Integer) As Boolean
         ' nCol must be a valid column index. A value of -1 throws.
         If (Me.Columns(nCol).Visible = False) Then

@@ -106,7 +106,7 @@ Public Class RollupViewerGrid
         For Each row In Me.Rows
             If IsValidSelectionRow(row.Index) Then
                 col = Me.Columns("RollupColorBar").Index
-                Me.CurrentCell = Me.Item(col, row.Index)
+                Me.SetCurrentCellInPlace(Me.Item(col, row.Index))
                 Exit For
             Else
                 Continue For

@@ -341,4 +341,28 @@ Public Class ViewersTests
         End Try
     End Sub
 
+    ''' <summary>A viewer in Annual with the current cell in its Indicator Name column, View > EFT Criteria, a
+    ''' criteria change, Show Annual: the reload leaves both grids at their first column. Mono scrolled to the
+    ''' first year made current, counting the hidden columns' widths, and drew no frozen columns once scrolled.</summary>
+    <Fact>
+    Public Sub AnnualAfterACriteriaChangeStartsAtTheIndicatorColumns()
+        Dim main = StartProgram()
+        Try
+            Dim v = NewViewerSetInAnnual(main)
+            Dim annual = CType(v.Controls.Find("AnnualViewerGrid", True)(0), DataGridView)
+            annual.Focus()
+            annual.CurrentCell = annual("IndicatorName", 1)
+            Application.DoEvents()
+            CType(main.MainMenuStrip.Items("MenuView"), ToolStripMenuItem).DropDownItems("MenuViewCriteria").PerformClick()
+            v.Viewer.YearsTable.Select("YearValue=2002")(0)("YearSelected") = True
+            v.SetCriteriaChanged()
+            CType(main.Controls.Find("MainToolStrip", True)(0), ToolStrip).Items("TBBtnAnnualView").PerformClick()
+            Application.DoEvents()
+            Assert.Equal({0, 0}, {annual.HorizontalScrollingOffset, CType(v.Controls.Find("RollupViewerGrid", True)(0), DataGridView).HorizontalScrollingOffset})
+        Finally
+            g_AppState.SystemClosingViewers = True
+            main.Dispose()
+        End Try
+    End Sub
+
 End Class

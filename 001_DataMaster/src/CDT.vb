@@ -251,6 +251,7 @@ Public Class CDT
         End If
         '
         'execute the command
+        Dim bReaderReturned As Boolean = False
         Try
             If (Len(Trim(sParamList)) <> 0) Then
                 Dim objParamList As Object, objParamSet As Object, dtDate As Date
@@ -269,9 +270,9 @@ Public Class CDT
                             dtDate = CDate(sRecList(1))
                             cmd_default.Parameters.Add(New SqlParameter(sRecList(0), dtDate))
                         Else
-                            ' IsBool rewrites the element through ByRef. Any trimmed value
-                            ' ending in "rue" or "alse" becomes "True" or "False" and then "1"
-                            ' or "0", not only the exact words.
+                            ' IsBool rewrites the element through ByRef. A trimmed value equal
+                            ' to "True" or "False" becomes "True" or "False" and then "1" or
+                            ' "0".
                             If (IsBool(sRecList(1))) Then
                                 If (sRecList(1) = "True") Then
                                     sRecList(1) = "1"
@@ -286,7 +287,8 @@ Public Class CDT
                     End If
                 Next
             End If
-            Dim dr_result As SqlDataReader = cmd_default.ExecuteReader(CommandBehavior.Default)
+            Dim dr_result As SqlDataReader = cmd_default.ExecuteReader(CommandBehavior.CloseConnection)
+            bReaderReturned = True
             Return dr_result
         Catch ex As SqlException
             ' Error 8146 is raised when arguments are passed to a procedure that takes none,
@@ -299,7 +301,8 @@ Public Class CDT
                 cmd_nocursor_default.CommandTimeout = 900
                 cmd_nocursor_default.CommandType = iCommandType
                 cmd_nocursor_default.CommandText = sSQLdef
-                Dim dr_result As SqlDataReader = cmd_nocursor_default.ExecuteReader(CommandBehavior.Default)
+                Dim dr_result As SqlDataReader = cmd_nocursor_default.ExecuteReader(CommandBehavior.CloseConnection)
+                bReaderReturned = True
                 Return dr_result
             Else
                 ' After ProcessException the function ends without a Return, so the caller
@@ -308,7 +311,10 @@ Public Class CDT
                                         Reflection.MethodBase.GetCurrentMethod.Name, EventLogEntryType.Error, True)
             End If
         Finally
-            m_DBServer.Close()
+            ' A returned reader closes the connection itself when the caller closes it.
+            If (Not bReaderReturned) Then
+                m_DBServer.Close()
+            End If
         End Try
     End Function
     '*
@@ -842,11 +848,11 @@ Public Class CDT
 
         Dim bReturn As Boolean = False
         '
-        If ((Trim(CType(iob, String)) Like "*rue") = True) Then
+        If (String.Equals(Trim(CType(iob, String)), "True")) Then
             iob = "True"
             Return True
         End If
-        If ((Trim(CType(iob, String)) Like "*alse") = True) Then
+        If (String.Equals(Trim(CType(iob, String)), "False")) Then
             iob = "False"
             Return True
         End If

@@ -60,10 +60,10 @@ Public Class CDTDatabaseTests
         Dim before As DataRow = cdt.MakeDataTable(CommandType.StoredProcedure, "spUIGetAllRuns", "Runs", "").Select("ScenarioID=2")(0)
         Try
             cdt.DoGeneralCommand(CommandType.StoredProcedure, "spUIUpdateScenarioDetails",
-                                 "@InScenarioID^2|@InScenarioName^Renamed ä|@InScenarioDescription^Text with 'quotes'|")
+                                 "@InScenarioID^2|@InScenarioName^Renamed ä|@InScenarioDescription^Text with 'quotes' is true|")
             Dim after As DataRow = cdt.MakeDataTable(CommandType.StoredProcedure, "spUIGetAllRuns", "Runs", "").Select("ScenarioID=2")(0)
             Assert.Equal("Renamed ä", after("ScenarioName"))
-            Assert.Equal("Text with 'quotes'", after("ScenarioDescription"))
+            Assert.Equal("Text with 'quotes' is true", after("ScenarioDescription"))
         Finally
             cdt.DoGeneralCommand(CommandType.StoredProcedure, "spUIUpdateScenarioDetails",
                                  "@InScenarioID^2|@InScenarioName^" & before("ScenarioName") & "|@InScenarioDescription^" & before("ScenarioDescription"))

@@ -471,13 +471,15 @@ Public Class DataMaster
            New SqlClient.SqlBulkCopy _
                (strSQLConnection, _
                 SqlClient.SqlBulkCopyOptions.TableLock)
-
+      Try
       bulkCopy.DestinationTableName = "DataOut_MetaData_ScenDetails"
       ' TableLock holds a bulk update lock on the destination table for the duration of the copy.
       bulkCopy.WriteToServer(dtDataTable)
 
+      Finally
       ' Close the SqlBulkCopy instance
       bulkCopy.Close()
+      End Try
       bulkCopy = Nothing
       '-- then clear the table forever
       dtDataTable.Clear()
@@ -582,6 +584,7 @@ Public Class DataMaster
       Dim oTransProc As SqlClient.SqlTransaction
       oTransProc = oSQL.DBServer.BeginTransaction
 
+      Try
       For iLoop = 1 To iNumCommandStringsNeeded
         ' needs only be here in order to view the whole string when debugging
         strDocumentString = "<" & dsHydrologyModelOutput.DataSetName & ">" & vbCr
@@ -607,6 +610,10 @@ Public Class DataMaster
                    CBool(IIf(iLoop = iNumCommandStringsNeeded, True, False)))
 
       Next
+      Catch
+        oTransProc.Dispose()
+        Throw
+      End Try
 
       oTransProc = Nothing
       dsHydrologyModelOutput = Nothing
@@ -701,6 +708,7 @@ Public Class DataMaster
       Dim oTransProc As SqlClient.SqlTransaction
       oTransProc = oSQL.DBServer.BeginTransaction
 
+      Try
       For iLoop = 1 To iNumCommandStringsNeeded
         strDocumentString = "<" & dsHydrologyModelOutput.DataSetName & ">" & vbCr
         ' This literal must match iNumRowsPerCommandString (60). The batch count above is computed
@@ -724,6 +732,10 @@ Public Class DataMaster
                    CBool(IIf(iLoop = iNumCommandStringsNeeded, True, False)))
 
       Next
+      Catch
+        oTransProc.Dispose()
+        Throw
+      End Try
 
       oTransProc = Nothing
       dsHydrologyModelOutput = Nothing
@@ -818,6 +830,7 @@ Public Class DataMaster
       Dim oTransProc As SqlClient.SqlTransaction
       oTransProc = oSQL.DBServer.BeginTransaction
 
+      Try
       For iLoop = 1 To iNumCommandStringsNeeded
         strDocumentString = "<" & dsHydrologyModelOutput_Temp.DataSetName & ">" & vbCr
         ' This literal must match iNumRowsPerCommandString (60), which the batch count is computed
@@ -841,6 +854,10 @@ Public Class DataMaster
                    CBool(IIf(iLoop = iNumCommandStringsNeeded, True, False)))
 
       Next
+      Catch
+        oTransProc.Dispose()
+        Throw
+      End Try
 
       oTransProc = Nothing
       dsHydrologyModelOutput_Temp = Nothing
@@ -933,6 +950,7 @@ Public Class DataMaster
       Dim oTransProc As SqlClient.SqlTransaction
       oTransProc = oSQL.DBServer.BeginTransaction
 
+      Try
       For iLoop = 1 To iNumCommandStringsNeeded
         strDocumentString = "<" & dsSocioEconModelOutput_.DataSetName & ">" & vbCr
         ' This literal must match iNumRowsPerCommandString (80), which the batch count is computed
@@ -956,6 +974,10 @@ Public Class DataMaster
                    CBool(IIf(iLoop = iNumCommandStringsNeeded, True, False)))
 
       Next
+      Catch
+        oTransProc.Dispose()
+        Throw
+      End Try
 
       oTransProc = Nothing
       dsSocioEconModelOutput_ = Nothing

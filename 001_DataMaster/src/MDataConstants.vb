@@ -1,6 +1,6 @@
 Public Module MDataConstants
 
-  Public Const mk_sDBReadOnlyServer As String = "dbserver.example\\SQL2005x64,9999"
+  Public Const mk_sDBReadOnlyServer As String = "dbserver.example\SQL2005x64,9999"
   Public Const mk_sDBReadOnlyDatabase As String = "EFTReader"
   Public Const mk_sDBReadOnlyUsername As String = "EFTUser"
   Public Const mk_sDBReadOnlyPassword As String = "<DB_READONLY_PASSWORD>"

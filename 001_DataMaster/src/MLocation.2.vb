@@ -71,8 +71,8 @@ ReLook:
                 ' above it. Ascending order makes the nearest row at or above the low edge win.
                 ' With interest 10 and tolerance 2, PointRM 9.5..12 qualifies, and the lowest of
                 ' these is returned.
-                sQuery = "((PointRM >= " & (FS_RM_Interest - 0.5F).ToString() & _
-                         ") AND (PointRM <= " & (FS_RM_Interest + RMtolerance).ToString() & "))"
+                sQuery = "((PointRM >= " & (FS_RM_Interest - 0.5F).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                         ") AND (PointRM <= " & (FS_RM_Interest + RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & "))"
 
                 rowsFound = dtPickList.Select(sQuery, "PointRM ASC")
                 For Each rowBest In rowsFound
@@ -81,8 +81,8 @@ ReLook:
                 Next rowBest
 
                 'For locations given as a segment, this section helps match
-                sQuery = "((RMStart <= " & (FS_RM_Interest + 0.5F).ToString() & _
-                         ") AND (RMEnd >= " & (FS_RM_Interest - RMtolerance).ToString() & ") " & _
+                sQuery = "((RMStart <= " & (FS_RM_Interest + 0.5F).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                         ") AND (RMEnd >= " & (FS_RM_Interest - RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & ") " & _
                          "AND (RMStart <= RMEnd))"
 
                 rowsFound = dtPickList.Select(sQuery, "RMEnd ASC")
@@ -94,8 +94,8 @@ ReLook:
                 ' This mirrors the upstream window. It reaches RMtolerance below and 0.5 above,
                 ' and descending order picks the highest. With interest 10 and tolerance 2,
                 ' PointRM 8..10.5 qualifies.
-                sQuery = "((PointRM >= " & (FS_RM_Interest - RMtolerance).ToString() & _
-                         ") AND (PointRM <= " & (FS_RM_Interest + 0.5F).ToString() & "))"
+                sQuery = "((PointRM >= " & (FS_RM_Interest - RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                         ") AND (PointRM <= " & (FS_RM_Interest + 0.5F).ToString(System.Globalization.CultureInfo.InvariantCulture) & "))"
 
                 rowsFound = dtPickList.Select(sQuery, "PointRM DESC")
                 For Each rowBest In rowsFound
@@ -105,7 +105,7 @@ ReLook:
 
                 'For locations given as a segment, this section helps match
                 If RMtolerance > 5.0F Then
-                    sQuery = "(RMEnd >= " & (FS_RM_Interest - RMtolerance).ToString() & ")"
+                    sQuery = "(RMEnd >= " & (FS_RM_Interest - RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
                     rowsFound = dtPickList.Select(sQuery, "RMStart ASC")
                     For Each rowBest In rowsFound
                         locFound.BestLocID = Convert.ToInt32(rowBest.Item("LocationID"))
@@ -113,8 +113,8 @@ ReLook:
                     Next rowBest
                 End If
             ElseIf iLook = enumLookDirection.BOTH Then
-                sQuery = "((PointRM >= " & (FS_RM_Interest - RMtolerance).ToString() & _
-                         ") AND (PointRM <= " & (FS_RM_Interest + RMtolerance).ToString() & "))"
+                sQuery = "((PointRM >= " & (FS_RM_Interest - RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                         ") AND (PointRM <= " & (FS_RM_Interest + RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & "))"
 
                 rowsFound = dtPickList.Select(sQuery, "PointRM ASC")
                 Dim iDifBest As Single = Single.MaxValue
@@ -136,8 +136,8 @@ ReLook:
                 End If
 
                 'For locations given as a segment, this section helps match
-                sQuery = "((RMStart >= " & (FS_RM_Interest - RMtolerance).ToString() & _
-                         ") AND (RMEnd <= " & (FS_RM_Interest + RMtolerance).ToString() & "))"
+                sQuery = "((RMStart >= " & (FS_RM_Interest - RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                         ") AND (RMEnd <= " & (FS_RM_Interest + RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & "))"
 
                 rowsFound = dtPickList.Select(sQuery, "RMEnd ASC")
                 For Each rowBest In rowsFound
@@ -148,7 +148,7 @@ ReLook:
             '----------------------------------------------------
             ' Find closest locations up/down, if applicable
             '----------------------------------------------------
-            sQuery = "(PointRM > " & FS_RM_Interest.ToString() & ")"
+            sQuery = "(PointRM > " & FS_RM_Interest.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
             rowsFound = dtPickList.Select(sQuery, "PointRM ASC")
             If rowsFound.GetLength(0) > 0 Then
                 'It found loc with PointRM
@@ -157,7 +157,7 @@ ReLook:
                 '----------------------------------------------------
                 ' Get the fixedstnRM down if applicable
                 '----------------------------------------------------
-                sQuery = "(PointRM < " & FS_RM_Interest.ToString() & ")"
+                sQuery = "(PointRM < " & FS_RM_Interest.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
                 rowsFound = dtPickList.Select(sQuery, "PointRM DESC")
                 If rowsFound.GetLength(0) > 0 Then
                     'It found loc with PointRM
@@ -171,7 +171,7 @@ ReLook:
             '----------------------------------------------------
             ' Find closest locations up (as a location's range)
             '----------------------------------------------------
-            sQuery = "(RMStart >= " & FS_RM_Interest.ToString() & ")"
+            sQuery = "(RMStart >= " & FS_RM_Interest.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
             rowsFound = dtPickList.Select(sQuery, "RMStart ASC")
             If rowsFound.GetLength(0) > 0 Then
                 'It found loc with up RMstart
@@ -183,7 +183,7 @@ ReLook:
                 '----------------------------------------------------
                 ' Get the fixedstnRM down if applicable
                 '----------------------------------------------------
-                sQuery = "(RMStart <= " & FS_RM_Interest.ToString() & ")"
+                sQuery = "(RMStart <= " & FS_RM_Interest.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
                 rowsFound = dtPickList.Select(sQuery, "RMStart DESC")
                 If rowsFound.GetLength(0) > 0 Then
                     'It found loc with down RMstart
@@ -204,8 +204,8 @@ FindPointRMRange:
             '----------------------------------------------------
             FS_RM_Interest = FS_RMdown + (FS_RMupstr - FS_RMdown) / 2.0F
             locFound.FS_RM_Interest = FS_RM_Interest
-            sQuery = "((PointRM >= " & (FS_RMdown - RMtolerance).ToString() & _
-                     ") AND (PointRM <= " & (FS_RMupstr + RMtolerance).ToString() & "))"
+            sQuery = "((PointRM >= " & (FS_RMdown - RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                     ") AND (PointRM <= " & (FS_RMupstr + RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & "))"
 
             ' Descending order lists arrBestLocIDs from the highest PointRM down.
             rowsFound = dtPickList.Select(sQuery, "PointRM DESC")
@@ -264,8 +264,8 @@ AfterFoundLocations:
             Else
                 locFound.FS_RM_Interest = FS_RM_Interest
 
-                Dim sQuery As String = "((PointRM >= " & (FS_RMdown - RMtolerance).ToString() & _
-                                           ") AND (PointRM <= " & (FS_RMupstr + RMtolerance).ToString() & "))"
+                Dim sQuery As String = "((PointRM >= " & (FS_RMdown - RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                                           ") AND (PointRM <= " & (FS_RMupstr + RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & "))"
 
                 Dim rowsFound() As DataRow = dtPickList.Select(sQuery, "PointRM DESC")
 
@@ -322,8 +322,8 @@ AfterFoundLocations:
             oLocMatch.arrBestLocIDs(0) = -991199
 
             If iLook = enumLookDirection.UPSTREAM Then
-                sQuery = "((PointRM >= " & (fPoint - 0.5F).ToString() & _
-                         ") AND (PointRM <= " & (fPoint + RMtolerance).ToString() & "))"
+                sQuery = "((PointRM >= " & (fPoint - 0.5F).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                         ") AND (PointRM <= " & (fPoint + RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & "))"
 
                 Dim rowsFound() As DataRow = dtPickList.Select(sQuery, "PointRM ASC")
                 For Each rowBest As DataRow In rowsFound
@@ -332,8 +332,8 @@ AfterFoundLocations:
                 Next rowBest
 
                 'For locations given as a segment, this section helps match
-                sQuery = "((RMStart <= " & (fPoint + 0.5F).ToString() & _
-                         ") AND (RMEnd >= " & (fPoint - RMtolerance).ToString() & ") " & _
+                sQuery = "((RMStart <= " & (fPoint + 0.5F).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                         ") AND (RMEnd >= " & (fPoint - RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & ") " & _
                          "AND (RMStart <= RMEnd))"
 
                 rowsFound = dtPickList.Select(sQuery, "RMEnd ASC")
@@ -342,8 +342,8 @@ AfterFoundLocations:
                     Return True
                 Next rowBest
             ElseIf iLook = enumLookDirection.DOWNSTREAM Then
-                sQuery = "((PointRM >= " & (fPoint - RMtolerance).ToString() & _
-                         ") AND (PointRM <= " & (fPoint + 0.5F).ToString() & "))"
+                sQuery = "((PointRM >= " & (fPoint - RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                         ") AND (PointRM <= " & (fPoint + 0.5F).ToString(System.Globalization.CultureInfo.InvariantCulture) & "))"
 
                 Dim rowsFound() As DataRow = dtPickList.Select(sQuery, "PointRM DESC")
                 For Each rowBest As DataRow In rowsFound
@@ -353,7 +353,7 @@ AfterFoundLocations:
 
                 'For locations given as a segment, this section helps match
                 If RMtolerance > 5.0F Then
-                    sQuery = "(RMEnd >= " & (fPoint - RMtolerance).ToString() & ")"
+                    sQuery = "(RMEnd >= " & (fPoint - RMtolerance).ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
 
                     rowsFound = dtPickList.Select(sQuery, "RMStart ASC")
                     For Each rowBest As DataRow In rowsFound
@@ -377,7 +377,7 @@ AfterFoundLocations:
             '----------------------------------------------------
             ' Find closest locations up/down, if applicable
             '----------------------------------------------------
-            sQuery = "PointRM > " & fPoint.ToString()
+            sQuery = "PointRM > " & fPoint.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Dim rows() As DataRow = dtPickList.Select(sQuery, "PointRM ASC")
             If rows.GetLength(0) > 0 Then
                 'It found loc with PointRM
@@ -386,7 +386,7 @@ AfterFoundLocations:
                 '----------------------------------------------------
                 ' Get the fixedstnRM down if applicable
                 '----------------------------------------------------
-                sQuery = "PointRM < " & fPoint.ToString()
+                sQuery = "PointRM < " & fPoint.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 rows = dtPickList.Select(sQuery, "PointRM DESC")
                 If rows.GetLength(0) > 0 Then
                     'It found loc with PointRM
@@ -400,7 +400,7 @@ AfterFoundLocations:
             '----------------------------------------------------
             ' Find closest locations up (as a location's range)
             '----------------------------------------------------
-            sQuery = "(RMStart >= " & fPoint.ToString() & ")"
+            sQuery = "(RMStart >= " & fPoint.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
             rows = dtPickList.Select(sQuery, "RMStart ASC")
             If rows.GetLength(0) > 0 Then
                 'It found loc with up RMstart
@@ -410,7 +410,7 @@ AfterFoundLocations:
                 '----------------------------------------------------
                 ' Get the fixedstnRM down if applicable
                 '----------------------------------------------------
-                sQuery = "(RMStart <= " & fPoint.ToString() & ")"
+                sQuery = "(RMStart <= " & fPoint.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
                 rows = dtPickList.Select(sQuery, "RMStart DESC")
                 If rows.GetLength(0) > 0 Then
                     'It found loc with down RMstart
@@ -451,8 +451,8 @@ AfterFoundLocations:
             ReDim oLocMatch.arrBestLocIDs(0)
             oLocMatch.arrBestLocIDs(0) = -991199
 
-            Dim sQuery As String = "((PointRM >= " & (fPoint - fTolDown).ToString() & _
-                                   ") AND (PointRM <= " & (fPoint + fTolUp).ToString() & "))"
+            Dim sQuery As String = "((PointRM >= " & (fPoint - fTolDown).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                                   ") AND (PointRM <= " & (fPoint + fTolUp).ToString(System.Globalization.CultureInfo.InvariantCulture) & "))"
 
             Dim rowsFound() As DataRow = dtPickList.Select(sQuery, "PointRM ASC")
             If rowsFound.Length <= 0 Then
@@ -510,8 +510,8 @@ AfterFoundLocations:
             ReDim oLocMatch.arrBestLocIDs(0)
             oLocMatch.arrBestLocIDs(0) = -991199
 
-            Dim sQuery As String = "((RMStart <= " & (fPoint + fTolDown).ToString() & _
-                                   ") AND (RMEnd >= " & (fPoint - fTolUp).ToString() & _
+            Dim sQuery As String = "((RMStart <= " & (fPoint + fTolDown).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                                   ") AND (RMEnd >= " & (fPoint - fTolUp).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
                                    ") AND (RMStart <= RMEnd))"
 
             Dim rowsFound() As DataRow = dtPickList.Select(sQuery, "RMEnd ASC")
@@ -566,8 +566,8 @@ AfterFoundLocations:
             ReDim oLocMatch.arrBestLocIDs(0)
             oLocMatch.arrBestLocIDs(0) = -991199
 
-            Dim sQuery As String = "((RMStart >= " & fRMDown.ToString() & _
-                                   ") AND (RMEnd <= " & fRMUp.ToString() & _
+            Dim sQuery As String = "((RMStart >= " & fRMDown.ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                                   ") AND (RMEnd <= " & fRMUp.ToString(System.Globalization.CultureInfo.InvariantCulture) & _
                                    ") AND (RMStart <= RMEnd))"
 
             Dim rowsFound() As DataRow = dtPickList.Select(sQuery, "RMEnd DESC")
@@ -579,8 +579,8 @@ AfterFoundLocations:
                 oLocMatch.BestLocID = Convert.ToInt32(rowsFound(0).Item("LocationID"))
                 oLocMatch.DownstrLocID = oLocMatch.BestLocID
                 oLocMatch.UpstrLocID = oLocMatch.BestLocID
-                oLocMatch.DownstrRM = Convert.ToInt32(rowsFound(0).Item("RMStart"))
-                oLocMatch.UpstrRM = Convert.ToInt32(rowsFound(0).Item("RMEnd"))
+                oLocMatch.DownstrRM = Convert.ToSingle(rowsFound(0).Item("RMStart"))
+                oLocMatch.UpstrRM = Convert.ToSingle(rowsFound(0).Item("RMEnd"))
                 Return 1
             Else
                 ReDim oLocMatch.arrBestLocIDs(rowsFound.Length - 1)

@@ -116,6 +116,8 @@ Public Module MUtilitiesGeneral
 			WriteToEventLog = True
 		Catch ex As Exception
 			WriteToEventLog = False
+		Finally
+			If EvLog IsNot Nothing Then EvLog.Dispose()
 		End Try
 
 	End Function

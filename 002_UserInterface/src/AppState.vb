@@ -1186,7 +1186,7 @@ Public Class AppState
                 Return (dr("XLReportName"))
             End If
         Next
-        Debugger.Break()
+        If Debugger.IsAttached Then Debugger.Break()
         Return Nothing
     End Function
 
@@ -1664,7 +1664,7 @@ Public Class AppState
             Next
 
         Next
-        m_dtAnnualRawData.AcceptChanges()
+        m_dtBaseAnnualData.AcceptChanges()
     End Sub
 
     ''' <summary>
@@ -1711,7 +1711,7 @@ Public Class AppState
         ' Hosted mode also makes ReadOnlyMode true.
         If (My.Settings.DB_UseHosted) Then
             '  EFT Development Repository
-            sDBServerName = "datahost.example\\SQL2005x64,9999"
+            sDBServerName = "datahost.example\SQL2005x64,9999"
             sDBName = "EFTReader"
             sDBUserName = "EFTUser"
             sDBPassword = "<password>"

@@ -424,6 +424,7 @@ Partial Public Class BaseViewerGrid
             g.DrawString(ScenarioName, Me.m_SeparatorFont, Brushes.Black, -IconX + IconLeftOffset + IconImage.Width + TEXT_SPACER, Convert.ToSingle(LineYAxis), sf)
 
             e.Graphics.DrawImage(bm, e.CellBounds)
+            sf.Dispose()
             g.Dispose()
             bm.Dispose()
         Else
@@ -464,8 +465,8 @@ Partial Public Class BaseViewerGrid
     End Function
 
     ''' <summary>
-    ''' Only codes -2222, -9999, -1111, 1, 2 and 3 are mapped. Any other value calls Debugger.Break
-    ''' and returns Nothing, so callers get no brush.
+    ''' Only codes -2222, -9999, -1111, 1, 2 and 3 are mapped. Any other value breaks into an
+    ''' attached debugger and returns White.
     ''' </summary>
     Public Function GetBrushByThresholdValue(ByVal nValue As Integer) As Brush
         Dim b As Brush = Nothing
@@ -493,7 +494,8 @@ Partial Public Class BaseViewerGrid
                 ' bad
                 b = Me.m_ColorProvider.BrushThresholdBad
             Case Else
-                Debugger.Break()
+                If Debugger.IsAttached Then Debugger.Break()
+                b = Brushes.White
         End Select
 
         Return (b)
@@ -535,7 +537,7 @@ Partial Public Class BaseViewerGrid
                 ' bad
                 c = Me.m_ColorProvider.ColorThresholdBad
             Case Else
-                Debugger.Break()
+                If Debugger.IsAttached Then Debugger.Break()
         End Select
 
         Return (c)

@@ -103,6 +103,7 @@ Public Class DataFileControl
     Public Sub RefreshData()
         ' Suppresses HasChanges while the text boxes are filled from the database.
         m_IsLoading = True
+        Try
 
         ' Load the data editor controls
 
@@ -124,7 +125,9 @@ Public Class DataFileControl
 
         EnableControls()
 
-        m_IsLoading = False
+        Finally
+            m_IsLoading = False
+        End Try
     End Sub
 
     Private Sub UpdateFileSizeLabel(ByVal fileSize As Long)
@@ -139,9 +142,11 @@ Public Class DataFileControl
     End Sub
 
     Private Sub EnableControls()
-        ' Download needs stored data and no download already running.
-        ButtonStartDownload.Enabled = Not m_DownloadInProgress And Not m_CurrentFileSizeIsNull
+        ' Download needs stored data and no transfer already running.
+        ButtonStartDownload.Enabled = Not m_DownloadInProgress And Not m_UploadInProgress And Not m_CurrentFileSizeIsNull
         ButtonCancelDownload.Enabled = m_DownloadInProgress
+
+        ButtonStartUpload.Enabled = Not m_DownloadInProgress And Not m_UploadInProgress
 
         ButtonCancelUpload.Enabled = m_UploadInProgress
     End Sub
@@ -346,7 +351,7 @@ Public Class DataFileControl
             UIUtils.ShowMessageBox("The file cannot be uploaded because it has no data.", MsgBoxStyle.Exclamation)
         Else
             ' Overwriting is confirmed only when the file already holds data.
-            If Not m_CurrentFileSizeIsNull AndAlso Not (UIUtils.ShowMessageBox("If you continue, the existing data for this file will be overwritten.  Are you sure you want to continue?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.Critical) = MsgBoxResult.Yes) Then Exit Sub
+            If Not m_CurrentFileSizeIsNull AndAlso Not (UIUtils.ShowMessageBox("If you continue, the existing data for this file will be overwritten.  Are you sure you want to continue?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question) = MsgBoxResult.Yes) Then Exit Sub
             UploadFile(openFileDialog.FileName, fi.Length)
         End If
     End Sub

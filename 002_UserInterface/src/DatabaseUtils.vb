@@ -24,14 +24,13 @@ Public Module DatabaseUtils
             bConnectionIsClosed = True
         End If
 
-        'Create / re-create the output file
-        OutFile = New FileStream(sDestFileName, FileMode.Create, FileAccess.Write)
-
         'Read in the media chunk by chunk
         LineLen = 32000 + 160
         ' ReDim takes the upper bound, so the buffer holds 32161 bytes.
         ReDim ALine(LineLen)
         Try
+            'Create / re-create the output file
+            OutFile = New FileStream(sDestFileName, FileMode.Create, FileAccess.Write)
             ' SequentialAccess requires GetBytes offsets that only move forward.
             RDR = SQLCmd.ExecuteReader(CommandBehavior.SequentialAccess)
             RDR.Read()

@@ -3,7 +3,7 @@ Imports DataMaster
 Friend Module ErrorHandling
     Public Sub ShowExceptionDataDialog(ByVal ex As System.Exception, ByVal sModuleName As String, ByVal sMethodName As String)
         Try
-            Dim exDataDialog As New ErrorDialog
+            Using exDataDialog As New ErrorDialog
             exDataDialog.TheException = ex
             exDataDialog.ModuleName = sModuleName
             exDataDialog.MethodName = sMethodName
@@ -15,6 +15,7 @@ Friend Module ErrorHandling
             Else
                 exDataDialog.ShowDialog(g_AppState.MainWindow)
             End If
+            End Using
         Catch exShowDialogError As Exception
 
         End Try
@@ -29,7 +30,11 @@ Friend Module ErrorHandling
 
     Public Sub UIHandleExceptionThreadSafe(ByVal ex As System.Exception, ByVal sModuleName As String, ByVal sMethodName As String, Optional ByVal bReThrowException As Boolean = False)
         ' Display goes through g_AppState instead of creating the dialog here.
-        g_AppState.ShowExceptionDataDialogThreadSafe(ex, sModuleName, sMethodName)
+        Try
+            g_AppState.ShowExceptionDataDialogThreadSafe(ex, sModuleName, sMethodName)
+        Catch exShowDialogError As Exception
+
+        End Try
 
         ProcessException(ex, sModuleName, sMethodName, EventLogEntryType.Error, bReThrowException)
     End Sub

@@ -84,6 +84,7 @@ Public Class HazardThresholdControl
     ''' </summary>
     Public Sub RefreshData()
         m_IsLoading = True
+        Try
         Me.DataGridViewTransitionInfo.Rows.Clear()
         Me.DataGridViewRollupInfo.Rows.Clear()
 
@@ -124,7 +125,9 @@ Public Class HazardThresholdControl
         UIUtils.SetTextboxText(Me.TextBoxGoodYears, dr, "GoodYearsWere")
         UIUtils.SetTextboxText(Me.TextBoxBadYears, dr, "BadYearsWere")
 
-        m_IsLoading = False
+        Finally
+            m_IsLoading = False
+        End Try
     End Sub
 
 

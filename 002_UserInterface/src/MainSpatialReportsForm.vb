@@ -96,9 +96,13 @@ Public Class MainSpatialReportsForm
     End Sub
 
     ''' <summary>
-    ''' Leaves the checked buttons unchanged.
+    ''' Clears the four tool buttons, since none of them matches this mode.
     ''' </summary>
     Private Sub TBBtnZoomExtent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TBBtnZoomExtent.Click
+        TBBtnSelect.Checked = False
+        TBBtnPan.Checked = False
+        TBBtnZoomIn.Checked = False
+        TBBtnZoomOut.Checked = False
         UpdateCursorMode(enumCursorMode.CursorModeZoomToExtent)
     End Sub
 End Class

@@ -583,12 +583,13 @@ Public Class MainWindowForm
     End Sub
 
     Private Sub SaveMainWindowState()
-        If WindowState = FormWindowState.Normal Then
+        Dim b As Rectangle = If(WindowState = FormWindowState.Minimized, RestoreBounds, Bounds)
+        If WindowState <> FormWindowState.Maximized Then
             My.Settings.MainWindowMaximized = False
-            My.Settings.MainWindowX = Bounds.X
-            My.Settings.MainWindowY = Bounds.Y
-            My.Settings.MainWindowWidth = Bounds.Width
-            My.Settings.MainWindowHeight = Bounds.Height
+            My.Settings.MainWindowX = b.X
+            My.Settings.MainWindowY = b.Y
+            My.Settings.MainWindowWidth = b.Width
+            My.Settings.MainWindowHeight = b.Height
         Else
             My.Settings.MainWindowMaximized = True
             ' -1 marks "no saved bounds". RestoreMainWindowState rejects it through its "> 0"
@@ -613,16 +614,14 @@ Public Class MainWindowForm
             ' Manual start position is needed so the Bounds assigned below are kept instead of the
             ' default placement.
             StartPosition = FormStartPosition.Manual
-            ' Every saved value must be positive, and the width and height must each exceed the
-            ' saved X and Y by more than 10. For example, X=100, Y=50, W=800, H=600 passes. A
-            ' window placed at exactly X=0 fails and opens maximized, and so does W=105 with
-            ' X=100, because 105 is not more than 110.
-            If (My.Settings.MainWindowX > 0) And _
-               (My.Settings.MainWindowY > 0) And _
+            ' X and Y may be 0, and the width and height must each exceed 10. For example, X=0,
+            ' Y=50, W=800, H=600 passes; -1 in all four marks "no saved bounds" and fails.
+            If (My.Settings.MainWindowX >= 0) And _
+               (My.Settings.MainWindowY >= 0) And _
                (My.Settings.MainWindowWidth > 0) And _
                (My.Settings.MainWindowHeight > 0) And _
-               (My.Settings.MainWindowWidth > My.Settings.MainWindowX + 10) And _
-               (My.Settings.MainWindowHeight > My.Settings.MainWindowY + 10) Then
+               (My.Settings.MainWindowWidth > 10) And _
+               (My.Settings.MainWindowHeight > 10) Then
 
                 Bounds = New Rectangle(My.Settings.MainWindowX, _
                                        My.Settings.MainWindowY, _
@@ -872,30 +871,31 @@ Public Class MainWindowForm
     End Sub
 
     Private Sub OnEditUsers()
-        Dim dlg As New UserManager()
-
-        If Not dlg.Initialize() Then Exit Sub
-        Call dlg.ShowDialog()
+        Using dlg As New UserManager()
+            If Not dlg.Initialize() Then Exit Sub
+            Call dlg.ShowDialog()
+        End Using
     End Sub
 
     Private Sub OnEditPreferences()
-        Dim dlg As New Preferences()
-        Call dlg.Initialize()
+        Using dlg As New Preferences()
+            Call dlg.Initialize()
 
-        ' Show the dialog
-        Dim result = dlg.ShowDialog()
+            ' Show the dialog
+            Dim result = dlg.ShowDialog()
 
-        ' Update Preferences on OK
-        If result = Windows.Forms.DialogResult.OK Then
-            ' Closing the main window runs the full closing sequence, and the user can still
-            ' cancel it there.
-            If dlg.DBChanged Then
-                Call Me.Close()
-            Else
-                ' refresh UI based on possible changes to default annual reporting year, includes color, etc
-                Call g_AppState.BroadcastPreferencesChanged()
+            ' Update Preferences on OK
+            If result = Windows.Forms.DialogResult.OK Then
+                ' Closing the main window runs the full closing sequence, and the user can still
+                ' cancel it there.
+                If dlg.DBChanged Then
+                    Call Me.Close()
+                Else
+                    ' refresh UI based on possible changes to default annual reporting year, includes color, etc
+                    Call g_AppState.BroadcastPreferencesChanged()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     ' Toggles the edit mode of the active scenario details form
@@ -912,19 +912,19 @@ Public Class MainWindowForm
         Dim viewer = g_AppState.GetActiveViewer
         Dim result As DialogResult
         Dim renameViewer As EFTViewer = viewer.Viewer
-        Dim dlg = New RenameViewerDialog()
+        Using dlg = New RenameViewerDialog()
+            Call dlg.Initialize(viewer.Viewer.Name, m_Document)
+            result = dlg.ShowDialog()
 
-        Call dlg.Initialize(viewer.Viewer.Name, m_Document)
-        result = dlg.ShowDialog()
+            If result = Windows.Forms.DialogResult.OK Then
+                ' update viewer
+                renameViewer.Name = dlg.ViewerName
 
-        If result = Windows.Forms.DialogResult.OK Then
-            ' update viewer
-            renameViewer.Name = dlg.ViewerName
-
-            ' update the viewer form so that the viewer name updates
-            Call renameViewer.ViewerForm.UpdateTitleBar()
-            m_Document.HasChanges = True
-        End If
+                ' update the viewer form so that the viewer name updates
+                Call renameViewer.ViewerForm.UpdateTitleBar()
+                m_Document.HasChanges = True
+            End If
+        End Using
     End Sub
 
     Private Sub OnShowToolbar()
@@ -1051,11 +1051,11 @@ Public Class MainWindowForm
     End Sub
 
     Private Sub OnShowVisualization()
-        Dim dlg = New MeanderMovieMaker()
-
-        If Not dlg.Initialize() Then Exit Sub
-        dlg.ChangeMMScenario(-1) ' -1 will default to the active queries position
-        dlg.ShowDialog(Me)
+        Using dlg = New MeanderMovieMaker()
+            If Not dlg.Initialize() Then Exit Sub
+            dlg.ChangeMMScenario(-1) ' -1 will default to the active queries position
+            dlg.ShowDialog(Me)
+        End Using
     End Sub
 
     Public Sub OnShowScenarioDetails()
@@ -1090,9 +1090,10 @@ Public Class MainWindowForm
     End Sub
 
     Private Sub OnRunModels()
-        Dim dlg As New RunModelsDialog()
-        If Not dlg.Initialize() Then Exit Sub
-        Call dlg.ShowDialog(Me)
+        Using dlg As New RunModelsDialog()
+            If Not dlg.Initialize() Then Exit Sub
+            Call dlg.ShowDialog(Me)
+        End Using
     End Sub
 
     Private Sub OnCancelModels()
@@ -1144,9 +1145,10 @@ Public Class MainWindowForm
             End If
         Next
 
-        Dim previewDialog = New ReportsPreviewDialog()
-        previewDialog.Initialize(ReportsDT)
-        If previewDialog.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then Exit Sub
+        Using previewDialog = New ReportsPreviewDialog()
+            previewDialog.Initialize(ReportsDT)
+            If previewDialog.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then Exit Sub
+        End Using
 
         ' ReportList is reused. It is rebuilt only from table rows still marked selected when the
         ' dialog returns OK.
@@ -1256,8 +1258,9 @@ Public Class MainWindowForm
 
     End Sub
     Private Sub OnShowAboutBox()
-        Dim about As New AboutBox()
-        about.ShowDialog(Me)
+        Using about As New AboutBox()
+            about.ShowDialog(Me)
+        End Using
     End Sub
 
 #End Region

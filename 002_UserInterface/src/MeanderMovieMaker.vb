@@ -278,7 +278,7 @@ Public Class MeanderMovieMaker
         LoadingPanel.BringToFront()
         btnLoading.Text = "Loading Visualization..."
         LoadingProgBar.Value = 0
-        LoadingProgBar.Maximum = m_dsMovieData.Tables(0).Rows.Count - 1
+        LoadingProgBar.Maximum = Math.Max(0, m_dsMovieData.Tables(0).Rows.Count - 1)
         ' Loading runs on the UI thread, so DoEvents is what lets the panel and progress bar
         ' repaint between images.
         Application.DoEvents()
@@ -339,6 +339,8 @@ Public Class MeanderMovieMaker
         btnStopGo.Text = "Start"
         m_bMoviePlaying = False
         m_bMoviePaused = False
+        btnPause.Text = "Pause"
+        btnPause.Image = My.Resources.mmimg2
         btnPause.Enabled = False
         btnFastForward.Enabled = False
         btnRewind.Enabled = False

@@ -210,8 +210,8 @@ Public Class Preferences
 
     End Sub
     ''' <summary>
-    ''' Only m_ColorProvider and the viewer count are reset here. SaveViewerSettings reads the
-    ''' combos, so OnViewerTabReset must call InitializeColorCombos after this.
+    ''' Only m_ColorProvider and the viewer count are reset here. The combos are not updated,
+    ''' so OnViewerTabReset must call InitializeColorCombos after this.
     ''' </summary>
     Private Sub ResetViewerTabValues()
 
@@ -233,15 +233,15 @@ Public Class Preferences
     Private Sub SaveViewerSettings()
 
         'Copy color signature back to g_Appstate
-        g_AppState.Colors.ColorThresholdBad = ColorFromString(CType(ThreshBadCmb.SelectedItem, String))
-        g_AppState.Colors.ColorThresholdGood = ColorFromString(CType(ThreshGoodCmb.SelectedItem, String))
-        g_AppState.Colors.ColorThresholdWorrisome = ColorFromString(CType(ThreshWorCmb.SelectedItem, String))
-        g_AppState.Colors.ColorGridBackground = ColorFromString(CType(WorkspaceCmb.SelectedItem, String))
-        g_AppState.Colors.ColorCellBackground = ColorFromString(CType(CellBkCmb.SelectedItem, String))
-        g_AppState.Colors.ColorHeaderCellBackground = ColorFromString(CType(HeadersCmb.SelectedItem, String))
-        g_AppState.Colors.ColorPredictionNotPossible = ColorFromString(CType(PredNotPossCmb.SelectedItem, String))
-        g_AppState.Colors.ColorIndicatorDoesNotApply = ColorFromString(CType(PMNotApplyCmb.SelectedItem, String))
-        g_AppState.Colors.ColorNoDataAvailable = ColorFromString(CType(NoDataCmb.SelectedItem, String))
+        g_AppState.Colors.ColorThresholdBad = m_ColorProvider.ColorThresholdBad
+        g_AppState.Colors.ColorThresholdGood = m_ColorProvider.ColorThresholdGood
+        g_AppState.Colors.ColorThresholdWorrisome = m_ColorProvider.ColorThresholdWorrisome
+        g_AppState.Colors.ColorGridBackground = m_ColorProvider.ColorGridBackground
+        g_AppState.Colors.ColorCellBackground = m_ColorProvider.ColorCellBackground
+        g_AppState.Colors.ColorHeaderCellBackground = m_ColorProvider.ColorHeaderCellBackground
+        g_AppState.Colors.ColorPredictionNotPossible = m_ColorProvider.ColorPredictionNotPossible
+        g_AppState.Colors.ColorIndicatorDoesNotApply = m_ColorProvider.ColorIndicatorDoesNotApply
+        g_AppState.Colors.ColorNoDataAvailable = m_ColorProvider.ColorNoDataAvailable
 
         'Copy numeric value back to g_Appstate
         g_AppState.MaxNumViewers = CInt(udMaxNumViewers.Value)

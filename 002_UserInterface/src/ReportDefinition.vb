@@ -472,6 +472,8 @@ Public Class ReportDefinition
           'Attempted to write from all indices smaller than table size. 
           If tmpExc.Message Like "*from HRESULT: 0x800A03EC*" Then
             'ignore
+          Else
+            Throw
           End If
         End Try
       End If
@@ -636,6 +638,12 @@ Public Class ReportDefinition
       m_oXLWorkbook.Close()
 
     Catch ex As Exception
+      If m_oXLWorkbook IsNot Nothing Then
+        Try
+          m_oXLWorkbook.Close(False)
+        Catch
+        End Try
+      End If
       UIHandleExceptionThreadSafe(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod.Name, True)
     End Try
 
@@ -645,6 +653,7 @@ Public Class ReportDefinition
 
   Private Sub LoadIntoExcel(ByVal sFilePath As String)
     Try
+      If m_oXLWorkbook IsNot Nothing Then m_oXLWorkbook.Close(False)
       m_oXLWorkbook = m_ExcelBase.CreateNewWorkbook(sFilePath)
     Catch ex As Exception
       UIHandleExceptionThreadSafe(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod.Name, True)
@@ -869,7 +878,7 @@ Public Class ReportDefinition
       End If
 
       'this will ONLY search at the WB level since it doesn't specify the sheet
-      oReturnRng = xlSheet(sActualName)
+      oReturnRng = xlSheet(sName)
       Return oReturnRng
 
     Catch ex As COMException

@@ -143,14 +143,19 @@ Public Class ReportGenerator
             xlApp = New XLApplication()
             xlApp.StartExcelInstance()
 
-            For Each rDefTemp In m_lstReportDefs
-                If rDefTemp.IndicatorID = nRemoveIndicID Then
-                    ' Reports that were never written, for example after a cancel, are skipped.
-                    If System.IO.File.Exists(rDefTemp.ReportFileName) Then
-                        XLApplication.LoadExcelFile(rDefTemp.ReportFileName, xlApp.GetExcelInstance())
+            Try
+                For Each rDefTemp In m_lstReportDefs
+                    If rDefTemp.IndicatorID = nRemoveIndicID Then
+                        ' Reports that were never written, for example after a cancel, are skipped.
+                        If System.IO.File.Exists(rDefTemp.ReportFileName) Then
+                            XLApplication.LoadExcelFile(rDefTemp.ReportFileName, xlApp.GetExcelInstance())
+                        End If
                     End If
-                End If
-            Next
+                Next
+            Catch
+                xlApp.CloseExcelInstance()
+                Throw
+            End Try
 
             'clean up
             '-loop and remove the indicators once we are done
@@ -182,6 +187,7 @@ Public Class ReportGenerator
                 LoadFinishedReportsIntoExcel()
             End If
         Catch ex As Exception
+            UIHandleExceptionThreadSafe(ex, System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod.Name, False)
         End Try
 
         'always close excel in case of early return

@@ -370,11 +370,11 @@ Public Class RollupViewerGrid
             nCol = Me.CurrentCell.ColumnIndex
             bolData = CType(Me.Rows(nRow).Cells(nCol).Value, Boolean)
 
-            If bolData Then         ' It is being SELECTED -- That is OK.
+            If bolData Then         ' It was selected and is being UNSELECTED -- That is OK.
                 Me.CommitEdit(DataGridViewDataErrorContexts.Commit)
                 Me.EndEdit()
                 Exit Sub
-            Else                '   It is being UNSELECTED -- 
+            Else                '   It is being SELECTED -- 
                 ' Region and indicator are read from the current row before the commit and handed
                 ' to EnsureReportsSelected.
                 regID = CType(Me.CurrentRow.Cells("EcoRegionDisplayID").Value, Integer)

@@ -23,7 +23,7 @@ Public Class RowSelectDataGrid
 
         If e.Button = MouseButtons.Right Then
             ' For group selections, don't change the focus to what they clicked
-            If (Me.SelectedRows.Count = 1) AndAlso (HTI.RowIndex >= 0 And HTI.RowIndex < Me.Rows.Count) Then
+            If (Me.SelectedRows.Count = 1) AndAlso (HTI.RowIndex >= 0 And HTI.RowIndex < Me.Rows.Count) AndAlso HTI.ColumnIndex >= 0 Then
                 Me.CurrentCell = Me(HTI.ColumnIndex, HTI.RowIndex)
             End If
         End If        ' For single selections, set it as the focus before sending the mouse straight to the base

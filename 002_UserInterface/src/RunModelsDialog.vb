@@ -10,6 +10,7 @@ Public Class RunModelsDialog
 
 #Region " EVENT METHODS "
     Private Sub OnRunModelsFormClosing()
+        If cmbScenarios.SelectedIndex < 0 Then Exit Sub
         Dim ri As RunInfo = cmbScenarios.Items(cmbScenarios.SelectedIndex)
         ' Saved so the next opening of this dialog reselects the same run.
         g_AppState.LastRunInRunModelsDlg = ri.m_nRunID
@@ -43,13 +44,13 @@ Public Class RunModelsDialog
         m_bInitializing = False
     End Sub
     Private Sub OnEndDateChanged()
-        If Not m_bInitializing Then
+        If Not m_bInitializing AndAlso cmbScenarios.SelectedIndex >= 0 Then
             Dim ri As RunInfo = cmbScenarios.Items(cmbScenarios.SelectedIndex)
             ri.m_nSelectedEndYear = udEndDate.Value
         End If
     End Sub
     Private Sub OnStartDateChanged()
-        If Not m_bInitializing Then
+        If Not m_bInitializing AndAlso cmbScenarios.SelectedIndex >= 0 Then
             Dim ri As RunInfo = cmbScenarios.Items(cmbScenarios.SelectedIndex)
             ri.m_nSelectedStartYear = udStartDate.Value
         End If
@@ -76,6 +77,7 @@ Public Class RunModelsDialog
     ''' value.
     ''' </summary>
     Private Sub OnSettingsButtonClicked()
+        If cmbScenarios.SelectedIndex < 0 Then Exit Sub
 
         Dim ri As RunInfo = cmbScenarios.Items(cmbScenarios.SelectedIndex)
         Dim treeView = New ModelSettingsTreeView(ri, Me.IncludedPMs)
@@ -100,6 +102,7 @@ Public Class RunModelsDialog
             My.Settings.Save()
 
         End If
+        treeView.Dispose()
 
     End Sub
 
@@ -185,6 +188,7 @@ Public Class RunModelsDialog
             Exit Sub
         End If
 
+        If cmbScenarios.SelectedIndex < 0 Then Exit Sub
         Dim ri As RunInfo = cmbScenarios.Items(cmbScenarios.SelectedIndex)
 
         ' Equal years are allowed and cover one water year. Only a start year after the end year

@@ -188,13 +188,13 @@ Public Class ScenarioDetailsForm
 #Region "Private functions"
 
     ''' <summary>
-    ''' A right-button release on the title bar or border opens the form menu at the cursor's screen
+    ''' A right-button press on the title bar or border opens the form menu at the cursor's screen
     ''' position. This does not happen in read-only mode. The message is always passed on to the
     ''' base class afterwards.
     ''' </summary>
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         If Not g_AppState.ReadOnlyMode Then
-            If m.Msg = 164 Then 'WM_NCRBUTTONUP
+            If m.Msg = 164 Then 'WM_NCRBUTTONDOWN
                 Me.Activate()
                 ' The Save item's state is also set in OnMainFormCtxMenuOpening.
                 Me.CtxMenuItemSaveCurrentChanges.Enabled = CurrentEditorHasChanges()
@@ -606,7 +606,10 @@ Public Class ScenarioDetailsForm
         frm = New DataReviewForm
         frm.DataReviewControlMain.Initialize()
 
-        If frm.ShowDialog() <> Windows.Forms.DialogResult.OK Then Return
+        If frm.ShowDialog() <> Windows.Forms.DialogResult.OK Then
+            frm.Dispose()
+            Return
+        End If
 
         Try
             g_AppState.SetWaitState(True)
@@ -642,6 +645,7 @@ Public Class ScenarioDetailsForm
             g_AppState.SetWaitState(False)
         End Try
 
+        frm.Dispose()
     End Sub
 
     Private Sub DeleteSelectedReview()
@@ -708,7 +712,10 @@ Public Class ScenarioDetailsForm
         reviewsFrm.SetTitle("Associate Review")
         reviewsFrm.SetItemHeaderText("Review Name")
 
-        If reviewsFrm.ShowDialog() <> Windows.Forms.DialogResult.OK Then Return
+        If reviewsFrm.ShowDialog() <> Windows.Forms.DialogResult.OK Then
+            reviewsFrm.Dispose()
+            Return
+        End If
 
         Try
             g_AppState.SetWaitState(True)
@@ -749,6 +756,7 @@ Public Class ScenarioDetailsForm
             ErrorHandling.UIHandleException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, False)
         Finally
             g_AppState.SetWaitState(False)
+            reviewsFrm.Dispose()
         End Try
     End Sub
 
@@ -838,7 +846,10 @@ Public Class ScenarioDetailsForm
         filesFrm.SetTitle("Associate Files")
         filesFrm.SetItemHeaderText("File Name")
 
-        If filesFrm.ShowDialog() <> Windows.Forms.DialogResult.OK Then Return
+        If filesFrm.ShowDialog() <> Windows.Forms.DialogResult.OK Then
+            filesFrm.Dispose()
+            Return
+        End If
 
         Try
             g_AppState.SetWaitState(True)
@@ -865,6 +876,7 @@ Public Class ScenarioDetailsForm
             ErrorHandling.UIHandleException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, False)
         Finally
             g_AppState.SetWaitState(False)
+            filesFrm.Dispose()
         End Try
     End Sub
 
@@ -877,11 +889,11 @@ Public Class ScenarioDetailsForm
         'confirm
         If TypeOf TreeViewIndicators.SelectedNode Is DataFileTreeNode Then
             If UIUtils.ShowMessageBox("Are you sure you want to delete the selected file?  Note that a data file can be shared " & _
-            "between two or more indicators.", MsgBoxStyle.YesNo Or MsgBoxStyle.Critical Or MsgBoxStyle.Question) <> MsgBoxResult.Yes Then _
+            "between two or more indicators.", MsgBoxStyle.YesNo Or MsgBoxStyle.Question) <> MsgBoxResult.Yes Then _
             Return
         ElseIf TypeOf TreeViewIndicators.SelectedNode Is ReviewTreeNode Then
             If UIUtils.ShowMessageBox("Are you sure you want to delete the selected review?  Note that a review can be shared " & _
-            "between two or more indicators.", MsgBoxStyle.YesNo Or MsgBoxStyle.Critical Or MsgBoxStyle.Question) <> MsgBoxResult.Yes Then _
+            "between two or more indicators.", MsgBoxStyle.YesNo Or MsgBoxStyle.Question) <> MsgBoxResult.Yes Then _
             Return
         End If
 

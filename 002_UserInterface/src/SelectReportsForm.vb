@@ -24,6 +24,7 @@ Public Class SelectReportsForm
         If f.ShowDialog(g_AppState.MainWindow) = Windows.Forms.DialogResult.OK Then
             g_AppState.BroadcastReportSelectionsChanged()
         End If
+        f.Dispose()
 
     End Sub
 

@@ -128,6 +128,7 @@ Public Class SpatialReportForm
         If eDlgRes = Windows.Forms.DialogResult.OK Then
             Me.Text = oDlg.txtReportName.Text
         End If
+        oDlg.Dispose()
 
     End Sub
 
@@ -139,6 +140,7 @@ Public Class SpatialReportForm
         ' When Initialize fails the dialog is never shown and is closed and disposed here.
         If bInited Then
             oScenarioDetailsAndReviewsDialog.ShowDialog()
+            oScenarioDetailsAndReviewsDialog.Dispose()
         Else
             oScenarioDetailsAndReviewsDialog.Close()
             oScenarioDetailsAndReviewsDialog.Dispose()
@@ -186,7 +188,7 @@ Public Class SpatialReportForm
                     ' changes do not reach it. The interval passed is 60 times the preference,
                     ' e.g. 5 gives 300.
                     _CacheManager = New CacheManager(g_AppState.BasemapCacheFolder, g_AppState.BasemapCacheSize, 60 * g_AppState.CleanCacheInterval, -1)
-                    AddHandler _CacheManager.SpatialVisualizationExceptionThrown, AddressOf OnSpatialVisualizationExceptionThrown
+                    AddHandler _CacheManager.SpatialVisualizationExceptionThrown, AddressOf OnCacheManagerExceptionThrown
                 End If
                 _TiledBasemapLayer = New TiledBasemapLayer(sTileServerURL, sCacheFolder, _CacheManager)
                 AddHandler _TiledBasemapLayer.SpatialVisualizationExceptionThrown, AddressOf OnSpatialVisualizationExceptionThrown
@@ -482,6 +484,10 @@ Public Class SpatialReportForm
     Private Sub OnSpatialVisualizationExceptionThrown(ByVal spex As SpatialVisualizationException)
         ErrorHandling.UIHandleExceptionThreadSafe(spex.exception, spex.ModuleName, spex.MethodName, False)
 
+    End Sub
+
+    Private Shared Sub OnCacheManagerExceptionThrown(ByVal spex As SpatialVisualizationException)
+        ErrorHandling.UIHandleExceptionThreadSafe(spex.exception, spex.ModuleName, spex.MethodName, False)
     End Sub
 
     Private Sub SpatialReportForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -342,6 +342,7 @@ Public Class EFTDocument
         Next
 
     XLReportDlg.ShowDialog(g_AppState.MainWindow)
+    XLReportDlg.Dispose()
 
     ' The broadcast is sent however the dialog was closed.
     g_AppState.BroadcastReportSelectionsChanged()
@@ -480,14 +481,19 @@ Public Class EFTDocument
     'begin
     Dim Writer As Xml.XmlTextWriter = BeginWriteXMLDocument(sFileName)
 
-    'header
-    WriteDocumentXMLHeader(Writer)
 
-    'content
-    WriteDocumentXMLContents(Writer)
+    Try
+      'header
+      WriteDocumentXMLHeader(Writer)
 
-    'end
-    EndWriteXMLDocument(Writer)
+      'content
+      WriteDocumentXMLContents(Writer)
+
+      'end
+      EndWriteXMLDocument(Writer)
+    Finally
+      Writer.Close()
+    End Try
 
   End Sub
 
@@ -944,7 +950,9 @@ Public Class EFTDocument
           nZoom = CType(node.InnerText, Integer)
         Case Else
           ' Unknown elements only break into an attached debugger and are otherwise ignored.
-          Debugger.Break()
+          If Debugger.IsAttached Then
+            Debugger.Break()
+          End If
 
       End Select
 

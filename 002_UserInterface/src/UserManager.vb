@@ -150,12 +150,12 @@ Public Class UserManager
 
         ' The connection is shared application-wide. It is opened only if closed and closed only
         ' if opened here, so it is left as it was found.
-        If dbConnection.State <> ConnectionState.Open Then
-            dbConnection.Open()
-            bConnectionOpen = True
-        End If
-
         Try
+            If dbConnection.State <> ConnectionState.Open Then
+                dbConnection.Open()
+                bConnectionOpen = True
+            End If
+
             ' Update stops at the first failing row. Rows sent before it stay saved, so a failed
             ' save can leave the database partly updated.
             m_daUsers.Update(m_dtUsers)
@@ -173,6 +173,9 @@ Public Class UserManager
             Else
                 ErrorHandling.UIHandleException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, False)
             End If
+        Catch ex As Exception
+            bException = True
+            ErrorHandling.UIHandleException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, False)
         End Try
 
         If bConnectionOpen Then

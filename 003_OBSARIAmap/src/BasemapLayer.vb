@@ -12,8 +12,10 @@ Public Class BasemapLayer
     Private _axMap As AxMapWinGIS.AxMap
     Private _outputfile As String
     Private _outputfolder As String
+    Private _url As String
     Private _outputworldfile As String
     Private _image As MapWinGIS.Image
+    Private _shownfile As String
     Private Delegate Sub AddBackgroundImageAsyncDelegate(outputfile As String)
     Private _handle As Integer = -1
 
@@ -46,6 +48,7 @@ Public Class BasemapLayer
     End Property
 
     Public Sub New(url As String, folder As String)
+        Me._url = url
         Me._outputfolder = folder
         Me._outputfile = Path.Combine(folder, "basemap.png")
         Me._outputworldfile = Path.Combine(folder, "basemap.pgw")
@@ -70,7 +73,7 @@ Public Class BasemapLayer
         'get extents for request
         Dim oExtent As MapWinGIS.Extents = Me._axMap.Extents
         Dim request = New WMSRequest()
-        request.Server = "http://atlas.resources.ca.gov/ArcGIS/services/Base_Maps/california_hillshade_base_map/MapServer/WMSServer?"
+        request.Server = Me._url
         request.Request = "GetMap"
         request.Service = "WMS"
         request.Format = "image/png"
@@ -83,7 +86,7 @@ Public Class BasemapLayer
 
         ' The order is xMin, yMin, xMax, yMax, in the map's own coordinates. The request declares
         ' these as EPSG:3310.
-        request.BoundingBox = oExtent.xMin.ToString() + ", " + oExtent.yMin.ToString() + ", " + oExtent.xMax.ToString() + ", " + oExtent.yMax.ToString()
+        request.BoundingBox = oExtent.xMin.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + oExtent.yMin.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + oExtent.xMax.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + oExtent.yMax.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
         ' Each request gets a name from the current tick count. A new image therefore never
         ' overwrites the file shown now, and each image has its own world file.
@@ -102,18 +105,38 @@ Public Class BasemapLayer
     End Sub
 
     Public Sub AddBackgroundImageAsync(outputfile As String)
-        Me._image = New MapWinGIS.Image()
-        Dim opened As Boolean = Me._image.Open(outputfile, MapWinGIS.ImageType.USE_FILE_EXTENSION, False, Nothing)
-        Dim handle As Integer = _axMap.AddLayer(Me._image, True)
+        If outputfile <> Me._outputfile Then
+            Me.DeleteImageFiles(outputfile)
+            Return
+        End If
+        Dim oImage As New MapWinGIS.Image()
+        Dim opened As Boolean = oImage.Open(outputfile, MapWinGIS.ImageType.USE_FILE_EXTENSION, False, Nothing)
+        If Not opened Then
+            Me.DeleteImageFiles(outputfile)
+            Return
+        End If
+        Dim handle As Integer = _axMap.AddLayer(oImage, True)
         ' The new image is moved to the bottom so it stays beneath all other layers.
         _axMap.MoveLayerBottom(handle)
-        Me._image.TransparencyPercent = 1
-        ' The previous image is hidden only after the new one is added, so a base map stays
-        ' visible between refreshes. Older layers are hidden, not removed.
+        oImage.TransparencyPercent = 1
+        ' The previous image is removed only after the new one is added, so a base map stays
+        ' visible between refreshes.
         If Me._handle > -1 Then
-            Me._axMap.LayerVisible(Me._handle) = False
+            Me._axMap.RemoveLayer(Me._handle)
+            Me._image.Close()
+            Me.DeleteImageFiles(Me._shownfile)
         End If
+        Me._image = oImage
+        Me._shownfile = outputfile
         Me._handle = handle
+    End Sub
+
+    Private Sub DeleteImageFiles(imagefile As String)
+        Try
+            File.Delete(imagefile)
+            File.Delete(Path.ChangeExtension(imagefile, ".pgw"))
+        Catch ex As Exception
+        End Try
     End Sub
 
     ''' <summary>
@@ -151,12 +174,12 @@ Public Class BasemapLayer
 
         Dim writer As StreamWriter = New StreamWriter(Me._outputworldfile)
         With writer
-            .WriteLine(Format(resx, strFormat))
+            .WriteLine(resx.ToString(strFormat, System.Globalization.CultureInfo.InvariantCulture))
             .WriteLine(strFormat)
             .WriteLine(strFormat)
-            .WriteLine(Format(-resx, strFormat))
-            .WriteLine(Format(left, strFormat))
-            .WriteLine(Format(top, strFormat))
+            .WriteLine((-resx).ToString(strFormat, System.Globalization.CultureInfo.InvariantCulture))
+            .WriteLine(left.ToString(strFormat, System.Globalization.CultureInfo.InvariantCulture))
+            .WriteLine(top.ToString(strFormat, System.Globalization.CultureInfo.InvariantCulture))
             .Close()
         End With
     End Sub

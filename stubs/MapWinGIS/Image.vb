@@ -32,6 +32,12 @@ Namespace MapWinGIS
             Return True
         End Function
 
+        ''' <summary>Releases the opened image.</summary>
+        Public Sub Close()
+            If Bitmap IsNot Nothing Then Bitmap.Dispose()
+            Bitmap = Nothing
+        End Sub
+
         Friend Sub Draw(g As Graphics, toPixel As Func(Of Double, Double, PointF))
             If Bitmap Is Nothing Then Return
             Dim topLeft As PointF = toPixel(OriginX - PixelX / 2, OriginY - PixelY / 2)

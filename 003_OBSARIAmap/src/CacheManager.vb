@@ -9,7 +9,7 @@ Imports System.IO
 Public Class CacheManager
 
 	Private _CacheFolder As String
-	Private _MaxCacheSize As Integer
+	Private _MaxCacheSize As Long
 	Private _CachedTiles As List(Of TileFile) = New List(Of TileFile)
 	Private _CacheSizeTargetFraction As Single = 0.75
 	Private _CleanInterval As Integer = 600
@@ -35,7 +35,7 @@ Public Class CacheManager
 				   Optional InitialCleanDelay As Integer = -1)
 		Me._CacheFolder = CacheFolder
 		' The size is given in units of 1,000,000 bytes, so 50 gives 50,000,000 bytes.
-		Me._MaxCacheSize = MaxCacheSize * 1000000 'roughly a megabyte
+		Me._MaxCacheSize = CLng(MaxCacheSize) * 1000000 'roughly a megabyte
 		' Values of zero or less keep the defaults of 600 seconds between cleans and 10 seconds
 		' before the first.
 		If CleanInterval > 0 Then
@@ -135,14 +135,17 @@ Public Class CacheManager
 	Private Function GetCachedTiles(ByVal DirPath As String, Optional ByVal IncludeSubFolders As Boolean = True) As Long
 		'get directory information
 		Dim CacheDir As DirectoryInfo = New DirectoryInfo(DirPath)
-		' Any exception ends the scan of that folder silently.
+		' An exception listing a folder ends the scan of that folder silently; an unreadable tile is skipped.
 		Try
 			'loop through the pgwfiles
 			For Each PgwFile In CacheDir.GetFiles("*.pgw")
-				Dim oTileFile As TileFile = New TileFile(PgwFile)
-				If oTileFile.Valid = True Then
-					Me._CachedTiles.Add(oTileFile)
-				End If
+				Try
+					Dim oTileFile As TileFile = New TileFile(PgwFile)
+					If oTileFile.Valid = True Then
+						Me._CachedTiles.Add(oTileFile)
+					End If
+				Catch exTile As Exception
+				End Try
 			Next
 
 			If IncludeSubFolders = True Then

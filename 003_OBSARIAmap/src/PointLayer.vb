@@ -117,11 +117,10 @@ Public Class PointLayer
             Dim bReprojected As Integer = 0
 
             _ReprojectedShapefile = pShapefile.Reproject(pGeoProjection, bReprojected)
+            pShapefile.Close()
             If (_ReprojectedShapefile Is Nothing) Then
                 Throw New Exception("The shapefile could not be reprojected to EPSG:" & _map.ProjectionEPSG)
             End If
-
-            _handle = _axMap.AddLayer(_ReprojectedShapefile, False) 'Do not draw yet
 
             ' The field index is looked up once here. Changing SpatialFeaturesLocationIDFieldName
             ' after the map is assigned has no effect on drawing.
@@ -132,6 +131,10 @@ Public Class PointLayer
                 _ReprojectedShapefile.Close()
                 Throw New Exception("The requested field does not exist in the shapefile")
             End If
+
+            _handle = _axMap.AddLayer(_ReprojectedShapefile, False) 'Do not draw yet
+        Else
+            Throw New Exception("The shapefile could not be opened: " & _sShapefile)
         End If
 
         ' OnDrawBackBuffer is raised only while this flag is on.
@@ -149,7 +152,7 @@ Public Class PointLayer
             Dim LocationID As String = _ReprojectedShapefile.CellValue(_fldIndex, i)
             ' The left side is a DataTable column, while LocationID comes from the shapefile
             ' field.
-            Dim sFilter As String = Me.ReportLocationIDFieldName & " = " & LocationID
+            Dim sFilter As String = Me.ReportLocationIDFieldName & " = '" & LocationID.Replace("'", "''") & "'"
 
             ' Without a date, a location must have exactly one row in the whole table to be drawn.
             If (_CurrentDate.HasValue) Then
@@ -229,7 +232,10 @@ Public Class PointLayer
         clrFill = Color.FromArgb(oSymbology.FillAlpha, oSymbology.FillRed, oSymbology.FillGreen, oSymbology.FillBlue)
         oBrush = New SolidBrush(clrFill)
         g.FillPie(oBrush, New Rectangle(centerX, centerY, pointSizeInt, pointSizeInt), StartAngle, SweepAngle)
-        g.DrawPie(New Pen(Color.Black, 1), New Rectangle(centerX, centerY, pointSizeInt, pointSizeInt), CSng(StartAngle), CSng(SweepAngle))
+        oBrush.Dispose()
+        Using oPen As New Pen(Color.Black, 1)
+            g.DrawPie(oPen, New Rectangle(centerX, centerY, pointSizeInt, pointSizeInt), CSng(StartAngle), CSng(SweepAngle))
+        End Using
     End Sub
 
     Public Function GetPointSize(ByVal MapScale As Double, ByVal oSymbology As cSpatialSymbology) As Double
@@ -275,29 +281,36 @@ Public Class PointLayer
         oTransBlack = Color.FromArgb(40, Color.Black)
         ' The shadow is offset 4 pixels right and down with a fixed alpha of 40, whatever the fill
         ' alpha.
-        g.FillEllipse(New SolidBrush(oTransBlack), New Rectangle(pixX + 4, pixY + 4, pointSizeInt, pointSizeInt))
+        Using oShadowBrush As New SolidBrush(oTransBlack)
+            g.FillEllipse(oShadowBrush, New Rectangle(pixX + 4, pixY + 4, pointSizeInt, pointSizeInt))
+        End Using
 
         'Draw the symbol
         Dim clrFill As Color
         clrFill = Color.FromArgb(iAlpha, oSymbology.FillRed, oSymbology.FillGreen, oSymbology.FillBlue)
         oBrush = New SolidBrush(clrFill)
         g.FillEllipse(oBrush, New Rectangle(pixX, pixY, pointSizeInt, pointSizeInt))
-        g.DrawEllipse(New Pen(Color.Black), New Rectangle(pixX, pixY, pointSizeInt, pointSizeInt))
+        oBrush.Dispose()
+        Using oPen As New Pen(Color.Black)
+            g.DrawEllipse(oPen, New Rectangle(pixX, pixY, pointSizeInt, pointSizeInt))
+        End Using
     End Sub
 
     Public Event SpatialVisualizationExceptionThrown As ILayer.SpatialVisualizationExceptionThrownEventHandler Implements ILayer.SpatialVisualizationExceptionThrown
 
     Private Sub OnDrawBackBuffer(ByVal sender As Object, ByVal e As AxMapWinGIS._DMapEvents_OnDrawBackBufferEvent)
+        Dim g As Graphics = Nothing
         Try
             ' Drawing goes straight onto the map's back buffer device context.
-            Dim g As Graphics = Graphics.FromHdc(e.backBuffer)
+            g = Graphics.FromHdc(e.backBuffer)
             DrawPoints(g)
-            g.Dispose()
         Catch ex As Exception
             ' Errors are not passed back to the map control. The host gets them through the event,
             ' tagged with this class and method name.
             Dim soSVE As New SpatialVisualizationException(ex, MethodBase.GetCurrentMethod().DeclaringType.FullName, MethodBase.GetCurrentMethod().Name)
             RaiseEvent SpatialVisualizationExceptionThrown(soSVE)
+        Finally
+            If g IsNot Nothing Then g.Dispose()
         End Try
     End Sub
 End Class

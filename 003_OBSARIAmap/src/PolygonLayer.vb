@@ -132,6 +132,7 @@ Public Class PolygonLayer
         ' Reproject returns Nothing when it fails, and that case is turned into an exception
         ' below.
         _ReprojectedShapefile = shapefile.Reproject(projection, cnt)
+        shapefile.Close()
         If _ReprojectedShapefile Is Nothing Then
             Throw New System.Exception("The shapefile could not be reprojected to EPSG:" & _map.ProjectionEPSG)
         End If
@@ -173,9 +174,9 @@ Public Class PolygonLayer
             ' InvalidCastException here.
             Dim CurrentLocationID As Integer = CType(_ReprojectedShapefile.CellValue(_fldIndex, iShp), Integer)
             'check if this location ID is in the data table
-            Dim arrRows As DataRow() = _dt.Select(_SpatialFeaturesLocationIDFieldName & " = " & CurrentLocationID.ToString)
-            ' The filter reads like "LocationID = 42", so the data table must have a column with
-            ' the same name as the shapefile field. A shape is removed only when no row matches.
+            Dim arrRows As DataRow() = _dt.Select(_ReportLocation & " = " & CurrentLocationID.ToString)
+            ' The filter reads like "LocationID = 42", so the data table must have the column
+            ' named by ReportLocationIDFieldName. A shape is removed only when no row matches.
             If arrRows.Length = 0 Then
                 'this location ID is NOT in the data table
                 _ReprojectedShapefile.EditDeleteShape(iShp)
@@ -201,11 +202,11 @@ Public Class PolygonLayer
 
         'Loop through the categories, get the LocationID from the category name.
         'Set the color based on this LocationID
-        For iShp = 0 To shapefile.NumShapes - 1
+        For iShp = 0 To shapefile.Categories.Count - 1
             ' The category name must convert to Integer, which holds only while location IDs are
             ' numeric.
             CurrentLocationID = CType(shapefile.Categories.Item(iShp).Name, Integer)
-            Dim arrRows As DataRow() = _dt.Select(_SpatialFeaturesLocationIDFieldName & " = " & CurrentLocationID.ToString)
+            Dim arrRows As DataRow() = _dt.Select(_ReportLocation & " = " & CurrentLocationID.ToString)
             ' Only a location with exactly one data row is coloured. With several rows, for
             ' example one per date, its category keeps the generated style.
             If arrRows.Length = 1 Then

@@ -230,7 +230,7 @@ Namespace MapWinGIS
             _owner = owner
         End Sub
 
-        Friend ReadOnly Property Count As Integer
+        Public ReadOnly Property Count As Integer
             Get
                 Return _items.Count
             End Get

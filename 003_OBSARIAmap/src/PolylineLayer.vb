@@ -104,6 +104,7 @@ Public Class PolylineLayer
         Dim cnt As Integer = 0
         ' cnt receives the number of shapes reprojected; nothing reads it afterwards.
         _ReprojectedShapefile = shapefile.Reproject(projection, cnt)
+        shapefile.Close()
 
         'Find the index of the LocationID field
         _fldIndex = _ReprojectedShapefile.Table.FieldIndexByName(_SpatialFeaturesLocationIDFieldName)
@@ -138,9 +139,9 @@ Public Class PolylineLayer
             ' InvalidCastException here.
             Dim CurrentLocationID As Integer = CType(_ReprojectedShapefile.CellValue(_fldIndex, iShp), Integer)
             'check if this location ID is in the data table
-            Dim arrRows As DataRow() = _dt.Select(_SpatialFeaturesLocationIDFieldName & " = " & CurrentLocationID.ToString)
-            ' The filter reads like "LocationID = 42", so the data table needs a column named like
-            ' the shapefile field.
+            Dim arrRows As DataRow() = _dt.Select(_ReportLocation & " = " & CurrentLocationID.ToString)
+            ' The filter reads like "LocationID = 42", so the data table needs the column named by
+            ' ReportLocationIDFieldName.
             If arrRows.Length = 0 Then
                 'this location ID is NOT in the data table
                 _ReprojectedShapefile.EditDeleteShape(iShp)
@@ -165,10 +166,10 @@ Public Class PolylineLayer
         shapefile.Categories.ApplyExpressions()
         'Loop through the categories, get the LocationID from the category name.
         'Set the color based on this LocationID
-        For iShp = 0 To shapefile.NumShapes - 1
+        For iShp = 0 To shapefile.Categories.Count - 1
             ' The category name must convert to Integer.
             CurrentLocationID = CType(shapefile.Categories.Item(iShp).Name, Integer)
-            Dim arrRows As DataRow() = _dt.Select(_SpatialFeaturesLocationIDFieldName & " = " & CurrentLocationID.ToString)
+            Dim arrRows As DataRow() = _dt.Select(_ReportLocation & " = " & CurrentLocationID.ToString)
             ' Only a location with exactly one data row is styled. Locations with several rows
             ' keep the generated style.
             If arrRows.Length = 1 Then

@@ -17,11 +17,12 @@ Public Class MapTests
 
     <Fact>
     Public Sub PolylineLayerDrawsEachLocationWithTheFirstRuleItPasses()
-        ' Three north-south lines in lon/lat; location 3 has no data row and is not drawn.
+        ' Four north-south lines in lon/lat; location 2 has two of them, and location 3 has no data
+        ' row and is not drawn.
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "obsaria_lines_" & Guid.NewGuid().ToString("N") & ".shp")
-        Dim features = {-121.8, -121.5, -121.2}.Select(Function(lon, i) New Feature(
+        Dim features = {-121.8, -121.5, -121.2, -121.35}.Select(Function(lon, i) New Feature(
             New LineString({New Coordinate(lon, 37.0), New Coordinate(lon, 38.5)}),
-            New AttributesTable(New Dictionary(Of String, Object) From {{"LocationID", i + 1}}))).ToArray()
+            New AttributesTable(New Dictionary(Of String, Object) From {{"LocationID", If(i = 3, 2, i + 1)}}))).ToArray()
         NetTopologySuite.IO.Esri.Shapefile.WriteAllFeatures(features, path, WGS84)
 
         Dim dt As New DataTable
@@ -41,12 +42,12 @@ Public Class MapTests
 
         Dim bmp As New Bitmap(200, 200)
         map.AxMap.DrawToBitmap(bmp, New Rectangle(0, 0, 200, 200))
-        Dim colours = {-121.8, -121.5, -121.2}.Select(Function(lon)
+        Dim colours = {-121.8, -121.5, -121.2, -121.35}.Select(Function(lon)
                                                           Dim px, py As Double
                                                           map.AxMap.ProjToPixel(MercatorX(lon), (map.Extent.MinY + map.Extent.MaxY) / 2, px, py)
                                                           Return bmp.GetPixel(CInt(px), CInt(py)).ToArgb()
                                                       End Function).ToArray()
-        Assert.Equal({Color.Red.ToArgb(), Color.Blue.ToArgb(), Color.White.ToArgb()}, colours)
+        Assert.Equal({Color.Red.ToArgb(), Color.Blue.ToArgb(), Color.White.ToArgb(), Color.Blue.ToArgb()}, colours)
     End Sub
 
     <Fact>

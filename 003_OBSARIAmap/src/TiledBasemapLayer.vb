@@ -163,6 +163,7 @@ Public Class TiledBasemapLayer : Implements ILayer
         Dim layerhandle As Integer
 
         bOK = Image.Open(oTile.ImageFile, ImageType.USE_FILE_EXTENSION, False, Nothing)
+        If Not bOK Then Exit Sub
 
         'add the image to the map
         layerhandle = _axMap.AddLayer(Image, True)
@@ -278,6 +279,8 @@ Public Class TiledBasemapLayer : Implements ILayer
             AddHandler _axMap.ExtentsChanged, AddressOf OnExtentsChanged
 
         Catch ex As Exception
+            RemoveHandler _axMap.ExtentsChanged, AddressOf OnExtentsChanged
+            AddHandler _axMap.ExtentsChanged, AddressOf OnExtentsChanged
             RaiseEvent SpatialVisualizationExceptionThrown(New SpatialVisualizationException(ex, _
                     System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, _
                     System.Reflection.MethodBase.GetCurrentMethod().Name))

@@ -125,6 +125,7 @@ Public Class TimeControl
                 btnPlay.Image = My.Resources.mmimg6
                 ' The interval is read only when playback starts. A new timer is created each
                 ' time, and stopping only disables it.
+                If _timer IsNot Nothing Then _timer.Dispose()
                 _timer = New Timers.Timer(Me._AnimationInterval)
                 _timer.Enabled = True
                 AddHandler _timer.Elapsed, AddressOf OnElapsedThreadsafe
@@ -178,6 +179,10 @@ Public Class TimeControl
         End Try
     End Sub
 #End Region
+
+    Private Sub TimeControl_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If _timer IsNot Nothing Then _timer.Dispose()
+    End Sub
 
     'For thread-safe fun
     Private Delegate Sub OnElapsedThreadsafeDelegate()

@@ -152,7 +152,8 @@ Public Class WMSRequest
                   "&HEIGHT=" & _height & _
                   "&FORMAT=" & _format & _
                   "&SRS=" & _srs & _
-                  "&BBOX=" & _boundingBox
+                  "&BBOX=" & _boundingBox & _
+                  If(_transparent, "&TRANSPARENT=TRUE", "")
     End Function
 #End Region
 

@@ -71,9 +71,8 @@ Public Class cPopupGraphics
         Dim radius As Integer = 25
         ' Passed as the tail's base width. Width 400 gives 400*0.1 - 5 = 35; width 60 gives 1.
         Dim ShadowRadius As Integer = CType(_rectanglewidth * 0.1, Integer) - 5
-        ' Passed as how far the tail tip lies below the body. Height 300 gives 50; height 40 gives
-        ' -2, which puts the tip above the bottom edge.
-        Dim shadowVerticalRadius As Integer = CType(_rectangleheight * 0.2, Integer) - 10
+        ' Passed as how far the tail tip lies below the body, so the tip reaches the fixed point.
+        Dim shadowVerticalRadius As Integer = _FixedPoint.Y - (topleftY + _rectangleheight - 20)
 
         ' The body is inset 20 pixels on each side, and the corner arcs bulge out by radius 25.
         ' The outline therefore spans from topleftX - 5 to topleftX + rectanglewidth + 5.
@@ -90,12 +89,19 @@ Public Class cPopupGraphics
 
         Dim shadowColor As Color = Color.FromArgb(40, Color.Black)
         ' The shadow is filled first so the body paints over it. Alpha 40 of 255 keeps it faint.
-        g.FillRegion(New SolidBrush(shadowColor), shadowRegion)
+        Using shadowBrush As New SolidBrush(shadowColor)
+            g.FillRegion(shadowBrush, shadowRegion)
+        End Using
 
         pen = New Pen(System.Drawing.Color.FromArgb(235, 226, 100), 3)
         Dim rgn As New Region(oGraphicsPath)
         g.FillRegion(Brushes.LemonChiffon, rgn)
         g.DrawPath(pen, oGraphicsPath)
+        pen.Dispose()
+        rgn.Dispose()
+        shadowRegion.Dispose()
+        oGraphicsPath.Dispose()
+        ShadowGrPath.Dispose()
 
 
     End Sub ' DrawPopup

@@ -222,6 +222,7 @@ Public Class cPopupLayer
             pGeoProjection.ImportFromWKT(Me.map.ProjectionWKT)
             Dim tag As Integer = 0
             _ReprojectedShapefile = pShapefileReset.Reproject(pGeoProjection, tag)
+            pShapefile.Close()
             DeleteUnnecessaryShapes()
         End If
         'Handle map events
@@ -309,6 +310,9 @@ Public Class cPopupLayer
             ' OnComboboxChanged.
             _cbPopup.SelectedItem = _SelectedPopup
         Catch ex As Exception
+            ' Report the exception to the listeners
+            Dim sPopupException As New SpatialVisualizationException(ex, System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod.Name)
+            RaiseEvent SpatialVisualizationExceptionThrown(sPopupException)
         End Try
 
     End Sub
@@ -344,6 +348,7 @@ Public Class cPopupLayer
         If iLocationIDIndex = -1 Then
             MsgBox("The requested field does not exist in the shapefile")
             _ReprojectedShapefile.Close()
+            Exit Sub
         End If
 
         ' Removes every shape whose LocationID has no row in the metadata table, so a click can
@@ -378,7 +383,7 @@ Public Class cPopupLayer
             With foundRows(0)
                 For i = 0 To _MetadatafieldList.Count - 1
                     fieldName = _MetadatafieldList(i).ValueFieldname
-                    fieldValue = CStr(.Item(fieldName))
+                    fieldValue = Convert.ToString(.Item(fieldName))
 
                     ' Numeric text is rounded to one decimal through Single, e.g. "12.345" becomes
                     ' "12.3". Very large or precise values keep only about seven significant
@@ -479,7 +484,7 @@ Public Class cPopupLayer
 
             If _visible Then
                 _axMap.ProjToPixel(_projX, _projY, _screenX, _screenY)
-                Dim g As Drawing.Graphics = Drawing.Graphics.FromHdc(New IntPtr(e.backBuffer))
+                Using g As Drawing.Graphics = Drawing.Graphics.FromHdc(New IntPtr(e.backBuffer))
 
                 Dim valueList As List(Of String)
 
@@ -555,7 +560,7 @@ Public Class cPopupLayer
                     chart.Visible = True
                 End If
 
-                g.Dispose()
+                End Using
             Else
                 If Not _cbPopup Is Nothing Then
                     _cbPopup.Visible = False
@@ -771,7 +776,7 @@ Public Class PopupTable
     End Sub
 
     ''' <summary>
-    ''' valueList must hold at least fieldList.Count items, paired with the fields by index.
+    ''' valueList is paired with the fields by index; a missing value shows as an empty cell.
     ''' </summary>
     Public Sub UpdateData(ByVal fieldList As List(Of cPopupFields), valueList As List(Of String))
         Dim dt As New DataTable
@@ -784,7 +789,7 @@ Public Class PopupTable
         For index As Integer = 0 To fieldList.Count - 1
             r = dt.NewRow()
             fieldName = fieldList(index).Label
-            fieldValue = valueList(index)
+            fieldValue = If(index < valueList.Count, valueList(index), "")
             r.Item("Label") = fieldName
             r.Item("Value") = fieldValue
             dt.Rows.Add(r)
@@ -855,8 +860,10 @@ Public Class Shapefile
         Dim pShapefile As ShapefileClass = New MapWinGIS.ShapefileClass
 
         pShapefile.Open(_ShapefilePath, Nothing)
+        Dim shpType As ShpfileType = pShapefile.ShapefileType
+        pShapefile.Close()
 
-        Select Case pShapefile.ShapefileType
+        Select Case shpType
             Case ShpfileType.SHP_POINT, ShpfileType.SHP_POINTM, ShpfileType.SHP_POINTZ
                 Return New PointLayer(_ShapefilePath, dt, pRenderer)
             Case ShpfileType.SHP_POLYLINE, ShpfileType.SHP_POLYLINEM, ShpfileType.SHP_POLYLINEZ

@@ -39,6 +39,7 @@ Public Class cWMSDownload
         Dim objResp As WebResponse = Nothing
 
         Dim strURL As String = Me._url
+        Try
         Dim objReq As HttpWebRequest = WebRequest.Create(strURL)
         ' With Proxy set to Nothing, the request goes out without a proxy.
         objReq.Proxy = Nothing
@@ -56,7 +57,9 @@ Public Class cWMSDownload
                 End While
             End If
         End If
+        Catch ex As Exception
 
+        Finally
         If objStream IsNot Nothing Then
             Try
                 objStream.Close()
@@ -78,8 +81,9 @@ Public Class cWMSDownload
 
             End Try
         End If
+        End Try
         ' Raised on the download thread, so handlers that touch controls must marshal to the UI
-        ' thread. If the request or copy throws, the event is not raised.
+        ' thread. It is also raised when the request or copy throws.
         Me.OnDownloadFinished()
     End Sub
 

@@ -26,6 +26,7 @@ Public Class DataMasterPhysicalModels : Inherits DataMaster.DataMaster
 			If dtStart = Nothing Then
 				sSQL = "@DataInstanceID^" & Convert.ToString(DataInstanceID)
 			Else
+				If dtEnd = Nothing Then dtEnd = Date.MaxValue
 				' Parameters are passed as name^value pairs joined by |.
 				sSQL = "@DataInstanceID^" & Convert.ToString(DataInstanceID) & _
 				 "|@dtStart^" & Convert.ToString(dtStart) & _
@@ -66,6 +67,7 @@ Public Class DataMasterPhysicalModels : Inherits DataMaster.DataMaster
 			If dtStart = Nothing Then
 				sSQL = "@DataInstanceID^" & Convert.ToString(DataInstanceID)
 			Else
+				If dtEnd = Nothing Then dtEnd = Date.MaxValue
 				sSQL = "@DataInstanceID^" & Convert.ToString(DataInstanceID) & _
 				 "|@dtStart^" & Convert.ToString(dtStart) & _
 				 "|@dtEnd^" & Convert.ToString(dtEnd)
@@ -109,6 +111,7 @@ Public Class DataMasterPhysicalModels : Inherits DataMaster.DataMaster
 			If dtStart = Nothing Then
 				sSQL = "@DataInstanceID^" & Convert.ToString(DataInstanceID)
 			Else
+				If dtEnd = Nothing Then dtEnd = Date.MaxValue
 				sSQL = "@DataInstanceID^" & Convert.ToString(DataInstanceID) & _
 				 "|@dtStart^" & Convert.ToString(dtStart) & _
 				 "|@dtEnd^" & Convert.ToString(dtEnd)
@@ -265,6 +268,7 @@ Public Class DataMasterPhysicalModels : Inherits DataMaster.DataMaster
 
 			Return enumOutputWriteStatus.WroteOK
 		Catch err As Exception
+			If xACTransactionSave IsNot Nothing Then xACTransactionSave.Dispose()
 			ProcessException(err, System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.FullName, System.Reflection.MethodInfo.GetCurrentMethod.Name, EventLogEntryType.Error, True)
 			Return enumOutputWriteStatus.FailedWrite
 		End Try
@@ -304,6 +308,7 @@ Public Class DataMasterPhysicalModels : Inherits DataMaster.DataMaster
 			If dtStart = Nothing Then
 				sSQL = "@DataInstanceID^" & Convert.ToString(DataInstanceID)
 			Else
+				If dtEnd = Nothing Then dtEnd = Date.MaxValue
 				sSQL = "@DataInstanceID^" & Convert.ToString(DataInstanceID) & _
 				 "|@dtStart^" & Convert.ToString(dtStart) & _
 				 "|@dtEnd^" & Convert.ToString(dtEnd)

@@ -153,13 +153,18 @@ Public Class EC
 
     Private Sub ResolveAvailableFlowDateRange(ByRef dFirstDate As Date, ByRef dLastDate As Date, ByRef iFirstYear As Integer, ByRef iLastYear As Integer)
         Try
+            If dsEC.Tables(mk_nTblEC).Rows.Count = 0 Then
+                iFirstYear = NO_DATA
+                iLastYear = NO_DATA
+                Return
+            End If
             dFirstDate = CType(dsEC.Tables(mk_nTblEC).Compute("min(Date)", ""), Date)
             iFirstYear = CType(dsEC.Tables(mk_nTblEC).Compute("min(WaterYear)", ""), Integer)
             dLastDate = CType(dsEC.Tables(mk_nTblEC).Compute("max(Date)", ""), Date)
             iLastYear = CType(dsEC.Tables(mk_nTblEC).Compute("max(WaterYear)", ""), Integer)
         Catch ex As Exception
-            ' Only an exception whose message matches this pattern is treated as "no data". In
-            ' that case the years become NO_DATA and the dates keep their incoming values.
+            ' An empty table, or an exception whose message matches this pattern, is treated as
+            ' "no data". In that case the years become NO_DATA and the dates keep their incoming values.
             If ex.Message Like "*no row at position*" Then
                 iFirstYear = NO_DATA
                 iLastYear = NO_DATA
@@ -435,14 +440,18 @@ Public Class EC
         Dim fInLoopSalinity As Single
 
         out = New X2Output(Me.DataMaster)
-        ' Rows already stored for this RunID are deleted first, so a rerun replaces them instead
-        ' of adding to them.
-        Me.DataMaster.X2Delete(Me.RunID) 'Remove any previous values with this same RunID
 
         ' The scan below walks the stations in the row order returned by GetX2Route, so that order
         ' sets the direction along the river.
         GetX2RouteInformation(arrLocationID, arrRKI) 'RKI is River Kilometer
         kiters = GetSalinity(FirstDate, LastDate, arrLocationID, arrDates)
+        If kiters Is Nothing Then
+            Throw New InvalidOperationException("Salinity series could not be built for the X2 route.")
+        End If
+
+        ' Rows already stored for this RunID are deleted before the new values are written, so a
+        ' rerun replaces them instead of adding to them.
+        Me.DataMaster.X2Delete(Me.RunID) 'Remove any previous values with this same RunID
 
         iRows = Convert.ToInt16(DateDiff(DateInterval.Day, FirstDate, LastDate)) + 1
         ReDim X2(0 To iRows - 1)
@@ -542,9 +551,11 @@ Public Class EC
 
         Next
 
-        ' dsX2 is kept in memory before the write, and the write status is not checked here.
+        ' dsX2 is kept in memory before the write, and a failed write raises an error here.
         dsX2 = out.DataSet
-        out.WriteToDB()
+        If out.WriteToDB() = Global.DataMaster.DataMaster.enumOutputWriteStatus.FAILURE Then
+            Throw New InvalidOperationException("X2 output could not be saved for RunID " & Me.RunID.ToString & ".")
+        End If
     End Sub
     Public Structure FSOut_X2
         Public RunID As Integer
@@ -696,7 +707,7 @@ Public Class EC
     Protected Overridable Sub CleanUp(ByVal disposing As Boolean)
         If Not Me.disposed Then
             If disposing Then
-                dsEC.Dispose()
+                If dsEC IsNot Nothing Then dsEC.Dispose()
                 dsEC = Nothing
                 m_DataMaster = Nothing
             End If

@@ -236,7 +236,7 @@ Public Class WaterTemperature
         If Not Me.disposed Then
             If disposing Then
                 ' Add code here to release the unmanaged resource.
-                dsWT.Dispose()
+                If dsWT IsNot Nothing Then dsWT.Dispose()
                 dsWT = Nothing
                 m_DataMaster = Nothing
 

@@ -185,6 +185,7 @@ Public Class CCSBase : Inherits CFSBase
 
 		Else
 			If GetFlowLocations.Length > 0 Then GetFlowLocations += ","
+			GetFlowLocations &= oLocation.BestLocID.ToString()
 		End If
 	End Function
 
@@ -708,12 +709,13 @@ Public Class CCSBase : Inherits CFSBase
 		Try
 
 			Dim nCount As Integer
-			' This is the cached spawn table for the reach, so the column changes below persist in
-			' that cache.
+			' This starts as the cached spawn table for the reach. The column changes below are made
+			' on a copy, so that cache keeps its columns.
 			nCount = SpawningDistribution(nReachLocationID, dtEggPeriodDist)
 			' A negative count from SpawningDistribution is passed back unchanged.
 			If nCount < 0 Then Return nCount
 
+			dtEggPeriodDist = dtEggPeriodDist.Copy()
 			dtEggPeriodDist.Columns(mk_sTblColWeight).ColumnName = mk_sTblColCohortWeight
 			dtEggPeriodDist.Columns.Add(mk_sTblColWeight, GetType(Double))
 			If dtEggPeriodDist.Rows.Count <= 0 Then Return 0
@@ -728,12 +730,15 @@ Public Class CCSBase : Inherits CFSBase
 			While nStartIndex < dtEggPeriodDist.Rows.Count
 				'we are going to insert another row into the datatable but haven't added anything yet
 				While dateDateToInsert < CDate(dtEggPeriodDist.Rows(nStartIndex).Item(mk_sTblColSpawnDate))
+					oDataRow = dtEggPeriodDist.NewRow()
 					oDataRow.ItemArray = dtEggPeriodDist.Rows(nStartIndex).ItemArray
 					oDataRow(0) = dateDateToInsert
 					dtEggPeriodDist.Rows.InsertAt(oDataRow, nStartIndex)
-					dateDateToInsert.AddDays(1.0)
+					nStartIndex += 1
+					dateDateToInsert = dateDateToInsert.AddDays(1.0)
 				End While
 
+				dateDateToInsert = CDate(dtEggPeriodDist.Rows(nStartIndex).Item(mk_sTblColSpawnDate)).AddDays(1.0)
 				nStartIndex += 1
 			End While
 

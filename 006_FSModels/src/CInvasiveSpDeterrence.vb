@@ -626,12 +626,12 @@ Public Class CInvasiveSpDeterrence : Inherits CFSBase : Implements IFSModel
 
                 ' The Ok sum is collected inside the Good loop. It is complete only when the Good
                 ' window contains the Ok window, that is, when DurationGood >= DurationOk.
-                For jdx = (day - CInt(Me.DurationGood / 2)) To ((day + CInt(Me.DurationGood / 2)) - 1)
+                For jdx = (day - (Me.DurationGood \ 2)) To ((day - (Me.DurationGood \ 2) + Me.DurationGood) - 1)
                     indexDate = DateAdd(DateInterval.Day, jdx, firstECDay)
                     ' If any day in the window has no valid site, the regional average is NaN and
                     ' the whole running sum becomes NaN.
                     rAvgGood += CalculateRegionalAverageSalinity(locationView, indexDate, waterYear)
-                    If jdx >= (day - CInt(Me.DurationOk / 2)) And jdx < (day + CInt(Me.DurationOk / 2)) Then
+                    If jdx >= (day - (Me.DurationOk \ 2)) And jdx < (day - (Me.DurationOk \ 2) + Me.DurationOk) Then
                         rAvgOk += CalculateRegionalAverageSalinity(locationView, indexDate, waterYear)
                     End If
                 Next
@@ -642,7 +642,7 @@ Public Class CInvasiveSpDeterrence : Inherits CFSBase : Implements IFSModel
                 ' Ok average is produced.
                 rAvgGood = Single.NaN
 
-                For idx = (day - CInt(Me.DurationOk / 2)) To ((day + CInt(Me.DurationOk / 2)) - 1)
+                For idx = (day - (Me.DurationOk \ 2)) To ((day - (Me.DurationOk \ 2) + Me.DurationOk) - 1)
                     indexDate = DateAdd(DateInterval.Day, idx, firstECDay)
                     rAvgOk += CalculateRegionalAverageSalinity(locationView, indexDate, waterYear)
 
@@ -650,8 +650,8 @@ Public Class CInvasiveSpDeterrence : Inherits CFSBase : Implements IFSModel
 
             End If
 
-            ' For an odd duration the window holds 2*CInt(D/2) days while the sum is still divided
-            ' by D. CInt rounds halves to even, so D = 7 gives 8 days and D = 5 gives 4.
+            ' Each window holds exactly D days, starting D \ 2 days before the current day, so the
+            ' sum is divided by D.
             bothAvgs(0) = rAvgOk / Me.DurationOk
             bothAvgs(1) = rAvgGood / Me.DurationGood
 

@@ -531,7 +531,7 @@ Partial Public Class CReddDewater
                                     ' default comparison. Array.Sort does this at the end of
                                     ' BuildTriangularMatrix.
                                     nXPos = Array.BinarySearch(m_aXCoords, xCoord)
-                                ElseIf dFlow < dPMLocMin Then
+                                ElseIf Not dt.Rows.Item(i + z).Item(mk_sTblColOutFlow).Equals(DBNull.Value) AndAlso dFlow < dPMLocMin Then
                                     'A new minimum flow
                                     If dt.Rows.Item(i + z).Item("YPosition").Equals(DBNull.Value) Then
                                         'Bin Search the YPosition
@@ -715,7 +715,7 @@ Partial Public Class CReddDewater
             If dY1 <= dCurrentFlow Then
                 dRtn = EMath.LinearInterpolation(dX1, dZ4, dX2, dZ3, dSpawningFlow)
             Else
-                dRtn = EMath.LinearInterpolation(dY1, dZ1, dX2, dZ2, dSpawningFlow)
+                dRtn = EMath.LinearInterpolation(dX1, dZ1, dX2, dZ2, dSpawningFlow)
             End If
             Return dRtn
         End If

@@ -388,9 +388,9 @@ Public Class CTidalWetlands
             ' The first dimension has iYears + 1 rows, one per water year from iStartYear to
             ' iEndYear. The second has one column per location.
             ReDim areaWetland(iEndYear - iStartYear, (Me.FSLocations.Rows.Count - 1))
-            ' Only the first iYears rows are set to NaN. The last water year's row keeps the
-            ' Single default of 0 until it is filled.
-            For icounter1 As Integer = 0 To (iYears - 1)
+            ' All iYears + 1 rows, including the last water year's, are set to NaN until they
+            ' are filled.
+            For icounter1 As Integer = 0 To iYears
                 For icounter2 As Integer = 0 To Me.FSLocations.Rows.Count - 1
                     ' A cell left at NaN (no stage rows for the station in that window) makes
                     ' the regional sum NaN. AssignAnnualCategory then returns NoCategory for
@@ -545,7 +545,7 @@ Public Class CTidalWetlands
             iYears = iEndYear - iStartYear
             If Me.FSLocations.Rows.Count < 1 Or iYears < 1 Then Return eRUN_OUTCOME.FAILURE
             ReDim areaWetland(iEndYear - iStartYear, (Me.FSLocations.Rows.Count - 1))
-            For icounter1 As Integer = 0 To (iYears - 1)
+            For icounter1 As Integer = 0 To iYears
                 For icounter2 As Integer = 0 To Me.FSLocations.Rows.Count - 1
                     areaWetland(icounter1, icounter2) = Single.NaN
                 Next icounter2

@@ -216,7 +216,7 @@ Public Class CWUASpawning
 					' The day's WUA is interpolated between the largest table Q at or below the
 					' flow and the smallest Q at or above it. With no lower row, the bound is Q 0
 					' with WUA 0. With no upper row, it is Q 60000 with WUA 0.
-					Dim dvWUA As New DataView(dtWUA, "Q <= " & fFlowActual.ToString, "Q DESC", DataViewRowState.OriginalRows)
+					Dim dvWUA As New DataView(dtWUA, "Q <= " & fFlowActual.ToString(System.Globalization.CultureInfo.InvariantCulture), "Q DESC", DataViewRowState.OriginalRows)
 					Dim fFlowUp As Single
 					Dim fFlowDn As Single
 					Dim fWUA_ft_Dn As Single
@@ -229,7 +229,7 @@ Public Class CWUASpawning
 						fWUA_ft_Dn = Convert.ToSingle(dvWUA(0)("Value"))
 					End If
 
-					dvWUA = New DataView(dtWUA, "Q >= " & fFlowActual.ToString, "Q ASC", DataViewRowState.OriginalRows)
+					dvWUA = New DataView(dtWUA, "Q >= " & fFlowActual.ToString(System.Globalization.CultureInfo.InvariantCulture), "Q ASC", DataViewRowState.OriginalRows)
 					If dvWUA.Count <= 0 Then
 						fFlowUp = 60000.0F
 						fWUA_ft_Up = 0.0F

@@ -334,6 +334,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -687,6 +688,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -1033,6 +1035,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
 
@@ -1245,6 +1248,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -1440,6 +1444,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -1670,6 +1675,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -1848,6 +1854,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -2068,6 +2075,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -2196,8 +2204,8 @@ Public Class DataMasterFSModels
     ''' </summary>
     Public Function SmoltDeltaPMsSave(ByVal tblName As String, ByRef dtOutput As DataTable) As enumOutputWriteStatus
 
+        Dim bulkData As SqlBulkCopy = Nothing
         Try
-            Dim bulkData As SqlBulkCopy
             ' With no column mappings, SqlBulkCopy matches columns by position, so dtOutput needs
             ' the destination's column order, as the DSstructure table has. TableLock holds a bulk
             ' update lock on the table for the whole copy.
@@ -2209,8 +2217,11 @@ Public Class DataMasterFSModels
             ' Rows are cleared only after WriteToServer returns, so the caller can refill the same
             ' table for the next batch. If the write throws, the rows stay in the table.
             dtOutput.Clear()
+            Return enumOutputWriteStatus.eOk
         Catch ex As Exception
+            If bulkData IsNot Nothing Then bulkData.Close()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
+            Return enumOutputWriteStatus.eSaveNotOk
         End Try
     End Function
 
@@ -2412,6 +2423,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -2511,6 +2523,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -2674,6 +2687,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -2850,6 +2864,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -3036,6 +3051,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -3138,8 +3154,8 @@ Public Class DataMasterFSModels
     ''' </summary>
     Public Function SplittailSave(ByVal tblName As String, ByRef dtOutput As DataTable) As enumOutputWriteStatus
 
+        Dim bulkData As SqlBulkCopy = Nothing
         Try
-            Dim bulkData As SqlBulkCopy
             bulkData = New SqlBulkCopy(oSQL.ConnectionString, SqlBulkCopyOptions.TableLock)
             bulkData.DestinationTableName = tblName
             bulkData.WriteToServer(dtOutput)
@@ -3148,8 +3164,11 @@ Public Class DataMasterFSModels
             ' Rows are cleared only after a successful write. On failure they stay in the caller's
             ' table.
             dtOutput.Clear()
+            Return enumOutputWriteStatus.eOk
         Catch ex As Exception
+            If bulkData IsNot Nothing Then bulkData.Close()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
+            Return enumOutputWriteStatus.eSaveNotOk
         End Try
     End Function
 
@@ -3475,6 +3494,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -3579,6 +3599,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -3752,6 +3773,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -3940,6 +3962,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try
@@ -4084,6 +4107,7 @@ Public Class DataMasterFSModels
             Return enumOutputWriteStatus.eOk
 
         Catch ex As Exception
+            If sqlTransaction IsNot Nothing Then sqlTransaction.Dispose()
             DataMaster.MUtilitiesGeneral.ProcessException(ex, MethodInfo.GetCurrentMethod().DeclaringType.FullName, MethodInfo.GetCurrentMethod().Name, EventLogEntryType.Error, True)
             Return enumOutputWriteStatus.eSaveNotOk
         End Try

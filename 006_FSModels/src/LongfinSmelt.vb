@@ -214,7 +214,7 @@ Private disposed As Boolean = False
 
             ' Convert.ToInt16 throws for values above 32767. The Catch below then handles it, and
             ' every field not yet read stays at zero.
-            iFSLS1_AbundanceIndexID = Convert.ToInt16(dsLongfinSmeltSettings.Tables("FS_LS1_AbundanceIndex").Rows(0).Item("DataInstanceID"))
+            iFSLS1_AbundanceIndexID = Convert.ToInt32(dsLongfinSmeltSettings.Tables("FS_LS1_AbundanceIndex").Rows(0).Item("DataInstanceID"))
             m_iHabitatFirstDay = Convert.ToInt16(dsLongfinSmeltSettings.Tables("FS_LS1_AbundanceIndex").Rows(0).Item("StartDay"))
             m_iHabitatFirstMonth = Convert.ToInt16(dsLongfinSmeltSettings.Tables("FS_LS1_AbundanceIndex").Rows(0).Item("StartMonth"))
             m_iHabitatLastDay = Convert.ToInt16(dsLongfinSmeltSettings.Tables("FS_LS1_AbundanceIndex").Rows(0).Item("EndDay"))
@@ -223,7 +223,7 @@ Private disposed As Boolean = False
             m_dAbundanceEquationParamB = Convert.ToDouble(dsLongfinSmeltSettings.Tables("FS_LS1_AbundanceIndex").Rows(0).Item("AbundanceEquationParamB"))
             m_dARollGoodOkTransValue = Convert.ToDouble(dsLongfinSmeltSettings.Tables("FS_LS1_AbundanceIndex").Rows(0).Item("ARollGoodOkTransValue"))
             m_dARollOkBadTransValue = Convert.ToDouble(dsLongfinSmeltSettings.Tables("FS_LS1_AbundanceIndex").Rows(0).Item("ARollOkBadTransValue"))
-            m_iHazardThresholdID = Convert.ToInt16(dsLongfinSmeltSettings.Tables("FS_LS1_AbundanceIndex").Rows(0).Item("HazardThresholdID"))
+            m_iHazardThresholdID = Convert.ToInt32(dsLongfinSmeltSettings.Tables("FS_LS1_AbundanceIndex").Rows(0).Item("HazardThresholdID"))
 
             DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, Convert.ToInt32(Global.DataMaster.DataMaster.enumPMID.FSLS1_ABUNDANCE_INDEX), Global.DataMaster.DataMaster.enumMetaDataType.datainstanceid, iFSLS1_AbundanceIndexID, True, False)
             DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, Convert.ToInt32(Global.DataMaster.DataMaster.enumPMID.FSLS1_ABUNDANCE_INDEX), Global.DataMaster.DataMaster.enumMetaDataType.HazardThresholdID, HazardThresholdID, False, True)
@@ -344,8 +344,11 @@ Private disposed As Boolean = False
 
             '2013-04-03 - NOT DOING OUTPUT IN OLD ASCII STYLE
 
-            outLS1AbundanceIndex.WriteToDB()
-            eRetVal = eRUN_OUTCOME.SUCCESS
+            If outLS1AbundanceIndex.WriteToDB() = Global.DataMaster.DataMaster.enumOutputWriteStatus.FAILURE Then
+                eRetVal = eRUN_OUTCOME.FAILURE
+            Else
+                eRetVal = eRUN_OUTCOME.SUCCESS
+            End If
 
         Catch ex As Exception
             MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)

@@ -435,16 +435,16 @@ Public Class RiparianInitiation
                 'get upstream flows
                 strWhere = "LocationID = '" & bestLocation.UpstrLocID.ToString & "'" & _
                 " AND WaterYear = '" & WaterYr.ToString & "'" & _
-                " AND Date >= #" & dtStart.ToString & "#" & _
-                " AND Date <= #" & dtEnd.ToString & "#"
+                " AND Date >= #" & dtStart.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#" & _
+                " AND Date <= #" & dtEnd.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#"
                 drFlowsUp = oFlows.Tables(0).Select(strWhere, "SortOrder ASC")
                 N_up = drFlowsUp.Length
 
                 'get downstream flows
                 strWhere = "LocationID = '" & bestLocation.DownstrLocID.ToString & "'" & _
                 " AND WaterYear = '" & WaterYr.ToString & "'" & _
-                " AND Date >= #" & dtStart.ToString & "#" & _
-                " AND Date <= #" & dtEnd.ToString & "#"
+                " AND Date >= #" & dtStart.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#" & _
+                " AND Date <= #" & dtEnd.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#"
                 drFlowsDown = oFlows.Tables(0).Select(strWhere, "SortOrder ASC")
                 N_down = drFlowsDown.Length
 
@@ -490,8 +490,8 @@ Public Class RiparianInitiation
                 'get the flows with the best Location ID
                 strWhere = "LocationID = '" & bestLocation.BestLocID.ToString & "'" & _
                 " AND WaterYear = '" & WaterYr.ToString & "'" & _
-                " AND Date >= #" & dtStart.ToString & "#" & _
-                " AND Date <= #" & dtEnd.ToString & "#"
+                " AND Date >= #" & dtStart.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#" & _
+                " AND Date <= #" & dtEnd.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#"
                 drFlows = oFlows.Tables(0).Select(strWhere, "SortOrder ASC")
 
                 ' No matching rows gives ReDim (-1), which makes zero-length arrays rather than
@@ -576,9 +576,9 @@ Public Class RiparianInitiation
             m_DataMaster.RiparianDelete(Me.RunID, PMID)
 
             'iterate through each year
-            If oFlows.FirstYear >= yrStart Then iYEarOfOriginStartModel = oFlows.FirstYear
-            If oFlows.LastYear <= yrEnd Then iYEarOfOriginEndModel = oFlows.LastYear
-            ' Only a flow record lying inside yrStart..yrEnd sets the year-of-origin bounds. The
+            If oFlows.FirstYear >= yrStart Then iYEarOfOriginStartModel = oFlows.FirstYear Else iYEarOfOriginStartModel = yrStart
+            If oFlows.LastYear <= yrEnd Then iYEarOfOriginEndModel = oFlows.LastYear Else iYEarOfOriginEndModel = yrEnd
+            ' The year-of-origin bounds are the overlap of the flow record with yrStart..yrEnd. The
             ' years outside those bounds are passed to the annual rollup.
             yrsApplicable = ARollNotApplicableYears(yrStart, yrEnd, iYEarOfOriginStartModel, iYEarOfOriginEndModel)
 
@@ -1185,10 +1185,12 @@ PastWhileLoop:
                 'convert the discharge to CMS
                 Try
                     ' This discharge is always treated as cfs, whatever oFlows.MyUnitsAre says. A
-                    ' query with no rows throws, which leaves 0 and rates the year GREEN.
+                    ' query with no rows throws, which is logged and leaves the year without a color.
                     MaxQDuringVulnerability = dsTemp.Tables(0).Rows(0)("Discharge") * convertCFS_to_CMetersSec 'make sure that the Data is stored in CMS always
                 Catch ex As Exception
                     MaxQDuringVulnerability = 0.0
+                    ProcessException(ex, System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.FullName, System.Reflection.MethodInfo.GetCurrentMethod.Name, EventLogEntryType.Error, False)
+                    Continue For
                 End Try
 
                 'set ARoll color for this year
@@ -1216,8 +1218,9 @@ PastWhileLoop:
             Next
 
             'write to the output dataset
-            thisOutput.WriteFC2_FSOutARollColors(dtOut)
-            RunFC2 = enumRUN_OUTCOME.SUCCESS
+            If thisOutput.WriteFC2_FSOutARollColors(dtOut) = Global.DataMaster.DataMaster.enumOutputWriteStatus.FINISHED_WITH_ALL_SUCCESSFULL_WRITES Then
+                RunFC2 = enumRUN_OUTCOME.SUCCESS
+            End If
 
             'get rid of disposables
             Try

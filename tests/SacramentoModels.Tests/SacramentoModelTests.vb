@@ -12,19 +12,21 @@ Public Class SacramentoModelTests
 
     ''' <summary>
     ''' Runs a run of its own on the scenario with only PM ticked and hands check the run's annual
-    ''' colours of colourPMID ("year:colour ..."), then removes the run's rows.
+    ''' colours of colourPMID ("year:colour ..."), then removes the run's rows. The run starts on
+    ''' simStart, by default the first day of water year 2000.
     ''' </summary>
-    Private Shared Sub RunPM(runID As Integer, scen As Integer, pm As Integer, colourPMID As Integer, check As Action(Of String))
+    Private Shared Sub RunPM(runID As Integer, scen As Integer, pm As Integer, colourPMID As Integer, check As Action(Of String),
+                             Optional simStart As String = "1999-10-01")
         Dim cdt = New DataMaster.DataMaster().oSQL
         Dim sClean As String = String.Join("; ", {"DataOut_MetaData_ScenDetails", "FSOut_ARollColor", "FSOut_ARollColorSpatial", "FSOut_GreenSturgeon",
                                                  "FSOut_Riparian", "FSOut_LWD", "FSOut_BASW1", "FSOut_BASW2", "ModelRun_Runs"}.
                                               Select(Function(t) "DELETE FROM " & t & " WHERE RunID = " & runID))
         cdt.DoGeneralCommand(CommandType.Text, sClean, "", False)
         cdt.DoGeneralCommand(CommandType.Text, "INSERT INTO ModelRun_Runs (RunID, ScenarioID, SimStart, SimEnd) VALUES (" & runID &
-                             ", " & scen & ", '1999-10-01', '2004-09-30')", "", False)
+                             ", " & scen & ", '" & simStart & "', '2004-09-30')", "", False)
         Try
             Dim cb As New Recorder()
-            Dim rc As New Global.RunController.RunController(runID, scen, New Date(1999, 10, 1), New Date(2004, 9, 30),
+            Dim rc As New Global.RunController.RunController(runID, scen, Date.Parse(simStart, Globalization.CultureInfo.InvariantCulture), New Date(2004, 9, 30),
                                                             New List(Of Integer)({pm}), New List(Of enumData)({enumData.FLOW, enumData.TEMPERATURE}))
             rc.RunEFTAll(cb)
             Assert.Equal("All models have finished successfully: " & runID, cb.LastMessage)
@@ -58,6 +60,8 @@ Public Class SacramentoModelTests
                                     ' 11 nodes on 2 cross-sections, 5 years.
                                     Assert.Equal("110", Scalar("SELECT count(*) FROM FSOut_Riparian WHERE RunID = 9132"))
                                 End Sub)
+        ' A run from 1 January 2000 rates the years of origin 2001-2004, where its years and the flows overlap.
+        RunPM(9132, 1, 236, 49, Sub(c) Assert.Equal("2001:1 2002:1 2003:2 2004:2", c), "2000-01-01")
     End Sub
 
     ''' <summary>PM 49 builds the LWD roll-up: days at 15 000 cfs, rated per cell and for the reach (PMID 76).</summary>

@@ -409,7 +409,7 @@ Public Class SplittailSpawningExtent
             nLowCoord = 0
             nHighCoord = 1
             dIntopLate = 0
-        ElseIf nLowCoord >= numCoords Then
+        ElseIf nLowCoord > numCoords Then
             nLowCoord = numCoords - 1
             nHighCoord = numCoords
             dIntopLate = 1

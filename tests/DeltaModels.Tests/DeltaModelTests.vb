@@ -108,7 +108,7 @@ Public Class DeltaModelTests
     Public Sub SplittailSS1()
         Check(9147, 1, 256, "2000:1 2001:2 2002:1 2003:1 2004:1",
               "SELECT count(*), round(max(SS1)::numeric, 2) FROM FSOut_SS1SpawningHabitatExtent WHERE RunID = {0} AND Date < '2001-01-01' AND LocationID = 317",
-              "121:0.92")
+              "121:0.88")
     End Sub
 
     ' Delta smolt: faster water in the wet years 2000 and 2003 leaves less rearing area (CH7 yellow);

@@ -405,11 +405,12 @@ Public Class Threshold_RollupMgr
             AnnualRollup = enumOUTCOME.FAILURE
 
             ' Each model saves its rows separately and returns its own outcome. Types without a
-            ' branch keep the FAILURE set above. Every type except Riparian writes Result and Year
-            ' as given, so callers must supply both. Otherwise the defaults -1111 and 0 are saved
-            ' as the colour and year.
+            ' branch keep the FAILURE set above. Every type except Riparian and BankSwallows writes
+            ' Result and Year as given, so callers must supply both. Otherwise the defaults -1111
+            ' and 0 are saved as the colour and year.
             Select Case iType
                 Case enumFSModelIs.BankSwallows
+                    AnnualRollup = Me.DoARoll_BASW(iRunID)
                 Case enumFSModelIs.ChinookSteelhead
                     ' ChinookSteelhead ratings are stored through the redd-scour rollup.
                     AnnualRollup = Me.DoARoll_ReddScour(iRunID, Result, Year)

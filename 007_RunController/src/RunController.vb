@@ -200,7 +200,7 @@ Public Class RunController
             m_oRunLog.AutoFlush = True
             ' Six columns. RunLogEntry must emit fields in this same order.
             m_oRunLog.WriteLine("""Task"",""Phase"",""Model"",""RunOrPMID"",""Time"",""Elapsed""")
-            RunLogEntry(True, True, "", RunID, Now.ToString)
+            RunLogEntry(False, True, "", RunID, Now.ToString)
 
             Dim oDataMaster As New DataMasterRunController
 
@@ -243,7 +243,7 @@ Public Class RunController
                 ScenTimer.Stop()
 
                 ' Log
-                RunLogEntry(True, False, sEndMsg, Me.Scenario.FlowID, Now.ToString, ScenTimer.Elapsed.ToString)
+                RunLogEntry(True, False, sEndMsg, nObjectID, Now.ToString, ScenTimer.Elapsed.ToString)
 
                 ' Allow Progress bar showing
                 Thread.Sleep(500)
@@ -298,7 +298,7 @@ Public Class RunController
                         m_IRCCallback.ModelTaskFinished(sEndMsg)
 
                         ScenTimer.Stop()
-                        RunLogEntry(True, False, sEndMsg, Me.Scenario.WaterTemperatureID, Now.ToString, ScenTimer.Elapsed.ToString)
+                        RunLogEntry(True, False, sEndMsg, CInt(iPMID), Now.ToString, ScenTimer.Elapsed.ToString)
 
                         ' Allow Progress bar showing
                         Thread.Sleep(500)
@@ -344,6 +344,10 @@ Public Class RunController
             Catch ex2 As Exception
 
             End Try
+
+            If m_oRunLog IsNot Nothing Then
+                m_oRunLog.Close()
+            End If
 
             MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod.Name, EventLogEntryType.Error, True)
 

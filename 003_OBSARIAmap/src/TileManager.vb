@@ -294,15 +294,15 @@ Public Class TileManager
         If SW IsNot Nothing Then
             With SW
                 ' Write to file
-                .WriteLine(Format(resolution, sFormat))
+                .WriteLine(resolution.ToString(sFormat, System.Globalization.CultureInfo.InvariantCulture))
                 ' The format pattern itself reads as zero, so these two lines are the rotation
                 ' terms.
                 .WriteLine(sFormat)
                 .WriteLine(sFormat)
                 ' Negative because rows go down while map Y goes up.
-                .WriteLine(Format(-resolution, sFormat))
-                .WriteLine(Format(dX, sFormat))
-                .WriteLine(Format(dY, sFormat))
+                .WriteLine((-resolution).ToString(sFormat, System.Globalization.CultureInfo.InvariantCulture))
+                .WriteLine(dX.ToString(sFormat, System.Globalization.CultureInfo.InvariantCulture))
+                .WriteLine(dY.ToString(sFormat, System.Globalization.CultureInfo.InvariantCulture))
                 ' Close stream
                 .Close()
             End With

@@ -549,9 +549,9 @@ Public Class GreenSturgeon
                 strsU(2) = "' AND WaterYear = '"
                 strsU(3) = WaterYr.ToString()
                 strsU(4) = "' AND Date >= #"
-                strsU(5) = dtStart.ToString()
+                strsU(5) = dtStart.ToString(System.Globalization.DateTimeFormatInfo.InvariantInfo)
                 strsU(6) = "# AND Date <= #"
-                strsU(7) = dtEnd.ToString()
+                strsU(7) = dtEnd.ToString(System.Globalization.DateTimeFormatInfo.InvariantInfo)
                 strsU(8) = "#"
                 Dim rows0up() As System.Data.DataRow = oTemps.Tables(0).Select(String.Join("", strsU), "SortOrder ASC")
                 nrowsUpstrData = rows0up.Length
@@ -561,9 +561,9 @@ Public Class GreenSturgeon
                 strsD(2) = "' AND WaterYear = '"
                 strsD(3) = WaterYr.ToString()
                 strsD(4) = "' AND Date >= #"
-                strsD(5) = dtStart.ToString()
+                strsD(5) = dtStart.ToString(System.Globalization.DateTimeFormatInfo.InvariantInfo)
                 strsD(6) = "# AND Date <= #"
-                strsD(7) = dtEnd.ToString()
+                strsD(7) = dtEnd.ToString(System.Globalization.DateTimeFormatInfo.InvariantInfo)
                 strsD(8) = "#"
                 Dim rows0down() As System.Data.DataRow = oTemps.Tables(0).Select(String.Join("", strsD), "SortOrder ASC")
                 nrowsDowntrData = rows0down.Length
@@ -606,9 +606,9 @@ Public Class GreenSturgeon
                 strsU(2) = "' AND WaterYear = '"
                 strsU(3) = WaterYr.ToString()
                 strsU(4) = "' AND Date >= #"
-                strsU(5) = dtStart.ToString()
+                strsU(5) = dtStart.ToString(System.Globalization.DateTimeFormatInfo.InvariantInfo)
                 strsU(6) = "# AND Date <= #"
-                strsU(7) = dtEnd.ToString()
+                strsU(7) = dtEnd.ToString(System.Globalization.DateTimeFormatInfo.InvariantInfo)
                 strsU(8) = "#"
                 Dim rows0up() As System.Data.DataRow = oTemps.Tables(0).Select(String.Join("", strsU), "SortOrder ASC")
                 ReDim sSetThermo(rows0up.Length - 1)

@@ -653,7 +653,7 @@ Public Class EC
             For i = 0 To dsXLocRki.Tables(0).Rows.Count - 1
                 dr = dsXLocRki.Tables(0).Rows(i)
                 ' Convert.ToInt16 limits route LocationIDs to 32767.
-                arrLocationID(i) = Convert.ToInt16(dr("LocationID"))
+                arrLocationID(i) = Convert.ToInt32(dr("LocationID"))
                 arrRKI(i) = Convert.ToSingle(dr("RKI"))
             Next
         Catch ex As Exception

@@ -278,16 +278,16 @@ Public Class CTidalWetlands
 
             With ds.Tables("FS_TWSettings")
                 ' Convert.ToInt16 throws OverflowException for ids above 32767.
-                Me.m_TWDataInstanceID = Convert.ToInt16(.Rows(0).Item("DataInstanceID"))
+                Me.m_TWDataInstanceID = Convert.ToInt32(.Rows(0).Item("DataInstanceID"))
                 Me.m_StrataHeight = Convert.ToSingle(.Rows(0).Item("StrataHeight"))
-                Me.m_WetlandStrataAreaID = Convert.ToInt16(.Rows(0).Item("WetlandAreaDataInstanceID"))
+                Me.m_WetlandStrataAreaID = Convert.ToInt32(.Rows(0).Item("WetlandAreaDataInstanceID"))
                 Me.m_AreaStart = Convert.ToDateTime(.Rows(0).Item("TimePeriodStart_Area"))
                 Me.m_AreaEnd = Convert.ToDateTime(.Rows(0).Item("TimePeriodEnd_Area"))
                 Me.m_InundationStart = Convert.ToDateTime(.Rows(0).Item("TimePeriodStart_Inundation"))
                 Me.m_InundationEnd = Convert.ToDateTime(.Rows(0).Item("TimePeriodEnd_Inundation"))
-                Me.m_TW1ThresholdID = Convert.ToInt16(.Rows(0).Item("TW1ThresholdID"))
-                Me.m_TW2ThresholdID = Convert.ToInt16(.Rows(0).Item("TW2ThresholdID"))
-                Me.m_TW3ThresholdID = Convert.ToInt16(.Rows(0).Item("TW3ThresholdID"))
+                Me.m_TW1ThresholdID = Convert.ToInt32(.Rows(0).Item("TW1ThresholdID"))
+                Me.m_TW2ThresholdID = Convert.ToInt32(.Rows(0).Item("TW2ThresholdID"))
+                Me.m_TW3ThresholdID = Convert.ToInt32(.Rows(0).Item("TW3ThresholdID"))
                 Me.m_DEMAdjustment_m = Convert.ToDouble(.Rows(0).Item("DEMAdjustment_m"))
             End With
 
@@ -413,7 +413,7 @@ Public Class CTidalWetlands
                 dateEnd = New Date(iWY, intDateEndMonth, intDateEndDay)
                 For iLocation = 0 To Me.FSLocations.Rows.Count - 1 'Loop through landscape regions
                     'Get LocationID
-                    iLocationID = Convert.ToInt16(Me.FSLocations.Rows(iLocation).Item(LOCATIONID))
+                    iLocationID = Convert.ToInt32(Me.FSLocations.Rows(iLocation).Item(LOCATIONID))
                     ' This lookup also loads the spatial thresholds and, for observed data,
                     ' the history window for this location. It must stay ahead of the year
                     ' test below and of AssignAnnualSpatialCategory.
@@ -564,7 +564,7 @@ Public Class CTidalWetlands
                 dateEnd = New Date(iWY, intDateEndMonth, intDateEndDay)
                 For iLocation = 0 To Me.FSLocations.Rows.Count - 1 'Loop through landscape regions
                     'Get LocationID
-                    iLocationID = Convert.ToInt16(Me.FSLocations.Rows(iLocation).Item(LOCATIONID))
+                    iLocationID = Convert.ToInt32(Me.FSLocations.Rows(iLocation).Item(LOCATIONID))
                     iNearestStationID = Me.GetWetlandNearestStationID(iLocationID)
 
                     'If not using obs data, or if we are within the min/max historical period
@@ -686,7 +686,7 @@ Public Class CTidalWetlands
             For iLocation = 0 To Me.FSLocations.Rows.Count - 1 'Loop through landscape regions
 
                 'Get LocationID
-                iLocationID = Convert.ToInt16(Me.FSLocations.Rows(iLocation).Item(LOCATIONID))
+                iLocationID = Convert.ToInt32(Me.FSLocations.Rows(iLocation).Item(LOCATIONID))
 
                 iNearestStationID = Me.GetWetlandNearestStationID(iLocationID)
 

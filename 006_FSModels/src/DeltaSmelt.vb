@@ -170,9 +170,9 @@ Public Class DeltaSmelt
 
             ' Convert.ToInt16 throws OverflowException for values above 32767, so these IDs must
             ' fit in 16 bits.
-            Me.DS1DataInstanceID = Convert.ToInt16(dsDS.Tables("FS_DSSpawningSettings").Rows(0)("DataInstanceID"))
+            Me.DS1DataInstanceID = Convert.ToInt32(dsDS.Tables("FS_DSSpawningSettings").Rows(0)("DataInstanceID"))
 
-            Me.DS1SpawningThresholdID1 = Convert.ToInt16(dsDS.Tables("FS_DSSpawningSettings").Rows(0)("DS1SpawningThresholdID"))
+            Me.DS1SpawningThresholdID1 = Convert.ToInt32(dsDS.Tables("FS_DSSpawningSettings").Rows(0)("DS1SpawningThresholdID"))
 
 
             'Threshold values for DS1 that controls the thresholds for categorising Daily and Annual Spawing Success
@@ -188,15 +188,15 @@ Public Class DeltaSmelt
             End Select
 
 
-            Me.DS2HabitatThresholdID = Convert.ToInt16(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("DS2HabitatThresholdID"))
-            Me.DS2DataInstanceID = Convert.ToInt16(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("DataInstanceID"))
+            Me.DS2HabitatThresholdID = Convert.ToInt32(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("DS2HabitatThresholdID"))
+            Me.DS2DataInstanceID = Convert.ToInt32(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("DataInstanceID"))
 
             Me.HabitatFirstDay = Convert.ToInt16(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("HabitatFirstDay"))
             Me.HabitatFirstMonth = Convert.ToInt16(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("HabitatFirstMonth"))
             Me.HabitatLastDay = Convert.ToInt16(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("HabitatLastDay"))
             Me.HabitatLastMonth = Convert.ToInt16(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("HabitatLastMonth"))
 
-            Me.X2HabitatIndexRelationshipDI = Convert.ToInt16(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("X2HabitatIndexRelationShipDI"))
+            Me.X2HabitatIndexRelationshipDI = Convert.ToInt32(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("X2HabitatIndexRelationShipDI"))
 
             Me.DS2ARollGoodOkTransValue = Convert.ToSingle(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("ARollGoodOkTransValue"))
             Me.DS2ARollOkBadTransValue = Convert.ToSingle(dsDS.Tables("FS_DS2HabitatSettings").Rows(0)("ARollOkBadTransValue"))
@@ -207,7 +207,7 @@ Public Class DeltaSmelt
                     Me.DataMaster.DocumentScenDetails(dtScenarioDetails, RunID, DS2_DeltaSmelt, Global.DataMaster.DataMaster.enumMetaDataType.Threshold, DS2HabitatThresholdID, False, True)
             End Select
 
-            Me.DS4HazardThresholdID = Convert.ToInt16(dsDS.Tables("FS_DS4EntrainmentSettings").Rows(0)("DS4HazardThresholdID"))
+            Me.DS4HazardThresholdID = Convert.ToInt32(dsDS.Tables("FS_DS4EntrainmentSettings").Rows(0)("DS4HazardThresholdID"))
 
             Me.DS4ARollGoodOkTransValue = Convert.ToSingle(dsDS.Tables("FS_DS4EntrainmentSettings").Rows(0)("ARollGoodOkTransValue"))
             Me.DS4ARollOkBadTransValue = Convert.ToSingle(dsDS.Tables("FS_DS4EntrainmentSettings").Rows(0)("ARollOkBadTransValue"))
@@ -218,7 +218,7 @@ Public Class DeltaSmelt
             Me.OMRFlowEIRegressionIntercept = Convert.ToSingle(dsDS.Tables("FS_DS4EntrainmentSettings").Rows(0)("OMRFlowEIRegressionIntercept"))
             Me.OMRFlowEIRegressionSlope = Convert.ToSingle(dsDS.Tables("FS_DS4EntrainmentSettings").Rows(0)("OMRFlowEIRegressionSlope"))
 
-            Me.DS4DataInstanceID = Convert.ToInt16(dsDS.Tables("FS_DS4EntrainmentSettings").Rows(0)("DataInstanceID"))
+            Me.DS4DataInstanceID = Convert.ToInt32(dsDS.Tables("FS_DS4EntrainmentSettings").Rows(0)("DataInstanceID"))
 
 
             ' The PTM and temporal weight tables are kept for RunDS4. PTM supplies one row per
@@ -700,7 +700,7 @@ Public Class DeltaSmelt
                 Next i
 
                 For k = 0 To FSLocations.Rows.Count - 1
-                    iLOCATION = System.Convert.ToInt16(FSLocations.Rows(k)(LOCATIONID))
+                    iLOCATION = System.Convert.ToInt32(FSLocations.Rows(k)(LOCATIONID))
 
                     ' The thermograph returns one entry per window day, and tempDocumentDates
                     ' lists those days in order. The daily loop below assumes the salinity array
@@ -842,7 +842,7 @@ Public Class DeltaSmelt
                         iCountValid = iCountValid + 1
                         Summarized_ARollDS1 = AssignAnnualDS1SpawningCategory(tempFlow)
 
-                        iLOCATION = System.Convert.ToInt16(FSLocations.Rows(k)(LOCATIONID))
+                        iLOCATION = System.Convert.ToInt32(FSLocations.Rows(k)(LOCATIONID))
                         m_DataMaster.SaveFSOut_ARollColorSpatial(RunID, iYear, PMID, iLOCATION, Summarized_ARollDS1, -1)
                     End If
                 Next

@@ -303,8 +303,7 @@ Public Class GreenSturgeon
                 ' EGG_PERIOD values, indices 0 to iNumModelDays + 13.
                 dateTempTimesThisYear = DateAdd(DateInterval.Day, EGG_PERIOD, Me.ModelEndDate)
                 For iCol2 = 0 To Me.Location.Rows.Count - 1
-                    ' Location IDs must fit in an Int16, or CShort throws and the run fails.
-                    iLocationID = CShort(Me.Location.Rows(iCol2)(mk_sColLocationID))
+                    iLocationID = CInt(Me.Location.Rows(iCol2)(mk_sColLocationID))
                     Dim rm As Single = CSng(Me.Location.Rows(iCol2)("RM"))
                     Dim rmTolerance As Single = CSng(Me.Location.Rows(iCol2)(mk_sColRMTolerance))
                     bestLocation = Global.DataMaster.MLocation.BestLocationForFS(Global.DataMaster.MLocation.enumLookDirection.UPSTREAM, rm, rm, _

@@ -328,6 +328,7 @@ Public Class DataReviewControl
                 SelectComboItemByID(Me.ComboBoxUsers, newUserID)
 
             End If
+            newUserForm.Dispose()
 
         Catch ex As Exception
             UIHandleException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, False)

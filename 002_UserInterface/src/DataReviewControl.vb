@@ -191,6 +191,7 @@ Public Class DataReviewControl
     Public Sub RefreshData()
 
         Me.m_IsLoading = True
+        Try
 
         Dim sufaceDt As Data.DataTable
 
@@ -213,7 +214,9 @@ Public Class DataReviewControl
         Dim reviewDate As DateTime = CDate(mainData.Item("ReviewDate"))
         Me.LabelReviewDate.Text = String.Format("Last edited: {0} at {1}", reviewDate.ToLongDateString(), reviewDate.ToLongTimeString())
 
-        Me.m_IsLoading = False
+        Finally
+            Me.m_IsLoading = False
+        End Try
 
     End Sub
 

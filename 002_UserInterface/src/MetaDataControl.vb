@@ -123,6 +123,7 @@ Public Class MetaDataControl
         AbstractControl.IsLoading = True
         DetailsControl.IsLoading = True
         m_IsLoading = True
+        Try
 
         ' Retrieve info from database for this metadata
         Dim oDataTable As DataTable = g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "spUIGetMetaData", "MetaData", "@InDataInstanceID^" + m_DataInstanceID.ToString())
@@ -153,9 +154,11 @@ Public Class MetaDataControl
         UIUtils.SetTextboxText(TextBoxContactsContactPhone, oRow, "ContactPhone")
         UIUtils.SetTextboxText(TextBoxContactsContactEmail, oRow, "ContactEmail")
 
-        AbstractControl.IsLoading = False
-        DetailsControl.IsLoading = False
-        m_IsLoading = False
+        Finally
+            AbstractControl.IsLoading = False
+            DetailsControl.IsLoading = False
+            m_IsLoading = False
+        End Try
     End Sub
 
     ' Data saving

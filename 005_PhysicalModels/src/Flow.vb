@@ -240,7 +240,7 @@ Public Class Flow
         If Not Me.disposed Then
             If disposing Then
                 ' Add code here to release the unmanaged resource.
-                dsQ.Dispose()
+                If dsQ IsNot Nothing Then dsQ.Dispose()
                 dsQ = Nothing
                 m_DataMaster = Nothing
 

@@ -65,15 +65,14 @@ db_load() {
   for f in 001_DataMaster/database/*.sql; do
     as_pg "$PGBIN/psql" -X -q -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" -v ON_ERROR_STOP=1 -f - < "$f" >/dev/null || { echo "failed in $f" >&2; exit 1; }
   done
-  # --- issue 18: the example meander images, drawn now (scripts/MeanderImages) rather than kept in the repository
+  # The example meander images, drawn now (scripts/MeanderImages) rather than kept in the repository
   local mexe=$ROOT/scripts/MeanderImages/bin/Debug/MeanderImages.exe
   [ -f "$mexe" ] || dotnet build scripts/MeanderImages/MeanderImages.vbproj -nologo -v q >/dev/null
   as_pg "$PGBIN/psql" -X -q -tA -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" \
     -c "SELECT DataInstanceID, LocationID, to_char(Date, 'YYYY-MM-DD HH24:MI:SS'), IsReferenceImage FROM MeanderImage WHERE Image IS NULL" \
     | mono "$mexe" | as_pg "$PGBIN/psql" -X -q -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" -v ON_ERROR_STOP=1 -f - >/dev/null \
     || { echo "failed drawing the meander images" >&2; exit 1; }
-  # --- end issue 18
-  # --- issue 16: the example report templates, drawn now (scripts/ReportTemplates) rather than kept in the repository
+  # The example report templates, drawn now (scripts/ReportTemplates) rather than kept in the repository
   local rexe=$ROOT/scripts/ReportTemplates/bin/Debug/ReportTemplates.exe
   [ -f "$rexe" ] || dotnet build scripts/ReportTemplates/ReportTemplates.vbproj -nologo -v q >/dev/null
   as_pg "$PGBIN/psql" -X -q -tA -F $'\t' -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" \
@@ -83,8 +82,7 @@ db_load() {
         FROM XLReports r CROSS JOIN VersionSchema v WHERE r.XLTemplate IS NULL AND r.XLReportTypeID NOT IN (5, 6, 7)" \
     | mono "$rexe" | as_pg "$PGBIN/psql" -X -q -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" -v ON_ERROR_STOP=1 -f - >/dev/null \
     || { echo "failed drawing the report templates" >&2; exit 1; }
-  # --- end issue 16
-  # --- issue 17: the example spatial reports' zipped shapefiles, written now (scripts/SpatialShapefiles) from Spatial_Features
+  # The example spatial reports' zipped shapefiles, written now (scripts/SpatialShapefiles) from Spatial_Features
   local sexe=$ROOT/scripts/SpatialShapefiles/bin/Debug/SpatialShapefiles.exe
   [ -f "$sexe" ] || dotnet build scripts/SpatialShapefiles/SpatialShapefiles.vbproj -nologo -v q >/dev/null
   as_pg "$PGBIN/psql" -X -q -tA -F $'\t' -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" \
@@ -93,7 +91,6 @@ db_load() {
         WHERE r.Shapefile IS NULL ORDER BY r.SpatialReportID, f.LocationID" \
     | mono "$sexe" | as_pg "$PGBIN/psql" -X -q -h "$PGDATA" -p "$PGPORT" -U "$DBUSER" -d "$DBNAME" -v ON_ERROR_STOP=1 -f - >/dev/null \
     || { echo "failed writing the spatial reports' shapefiles" >&2; exit 1; }
-  # --- end issue 17
   echo "$sum" > "$PGDATA.schema.md5"
 }
 

@@ -5,19 +5,16 @@ cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 dotnet build 002_UserInterface/src/UserInterface.vbproj -nologo -v q
 exe=002_UserInterface/src/bin/Debug/UserInterface.exe
-# --- issue 3: PostgreSQL with the EFT database and the SQL Server stand-in on 127.0.0.1,1433 (stop: bash scripts/db.sh stop)
+# PostgreSQL with the EFT database and the SQL Server stand-in on 127.0.0.1,1433 (stop: bash scripts/db.sh stop)
 bash scripts/db.sh start
-# --- end issue 3
-# --- issue 8: basemap tile service stand-in on loopback; the basemap address setting in the exe.config points at it.
+# Basemap tile service stand-in on loopback; the basemap address setting in the exe.config points at it.
 tile_port=${EFT_TILE_PORT:-8765}
 dotnet build stubs/TileServer/TileServer.vbproj -nologo -v q
 mono stubs/TileServer/bin/Debug/TileServer.exe "$tile_port" > "${TMPDIR:-/tmp}/eft-tileserver.log" 2>&1 &
 tile_pid=$!
 trap 'kill "$tile_pid" 2>/dev/null' EXIT
 [ -f "$exe.config" ] && sed -i "s#http://[^<\"]*/ArcGIS/rest/services/#http://127.0.0.1:$tile_port/ArcGIS/rest/services/#g" "$exe.config"
-# --- end issue 8
-# --- issue 16: Windows Explorer stand-in for Reports > Finished Reports (explorer.exe on PATH)
+# Windows Explorer stand-in for Reports > Finished Reports (explorer.exe on PATH)
 dotnet build stubs/Explorer/Explorer.vbproj -nologo -v q
 export PATH="$(pwd)/stubs/Explorer:$PATH"
-# --- end issue 16
 if [ -n "${DISPLAY:-}" ]; then mono "$exe"; else xvfb-run -a mono "$exe"; fi

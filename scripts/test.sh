@@ -5,10 +5,9 @@ cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 dotnet build EFT.sln -nologo -v q 2>&1 | grep -E "error|rror\(s\)" | sort -u
 [ "${PIPESTATUS[0]}" -eq 0 ] || { echo "build failed"; echo "0 passed, 1 failed"; exit 1; }
-# --- issue 3: the database and the SQL Server stand-in for the tests, stopped at the end
+# The database and the SQL Server stand-in for the tests, stopped at the end
 bash scripts/db.sh start || { echo "database start failed"; echo "0 passed, 1 failed"; exit 1; }
 trap 'bash scripts/db.sh stop' EXIT
-# --- end issue 3
 log=$(mktemp)
 xvfb-run -a dotnet test EFT.sln --no-build -nologo -m:1 2>&1 | tee "$log"
 rc=${PIPESTATUS[0]}

@@ -184,7 +184,7 @@ CREATE TABLE FSOut_ARollColor (
 );
 CREATE INDEX FSOut_ARollColor_Run ON FSOut_ARollColor (RunID, PMID);
 
--- Excel reports (templates and query lists follow with the report issue).
+-- Excel reports (their query lists are in 360_reports.sql).
 CREATE TABLE XLReports (
     XLReportID          int PRIMARY KEY,
     XLReportName        varchar(200) NOT NULL,

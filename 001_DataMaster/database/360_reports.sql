@@ -1,4 +1,4 @@
--- Excel reports (issue 16): the report definitions' query rows, the procedures ReportDefinition
+-- Excel reports: the report definitions' query rows, the procedures ReportDefinition
 -- calls (spUIReportInfo, spUIQueriesForReport, spUIXLTemplateByID), and the report query
 -- procedures that the query rows name in StoredProcName. The reports themselves (XLReports, in
 -- 020_tables.sql) and their rows here come with 965_example_reports.sql; the template workbooks

@@ -1,4 +1,4 @@
--- Spatial reports (issue 17): a report of type 5 (annual spatial) or 6 (rollup spatial) in
+-- Spatial reports: a report of type 5 (annual spatial) or 6 (rollup spatial) in
 -- XLReports names a Spatial_Report; ReportDefinition.CreateSpatialReport reads it with the six
 -- spUISpatial* procedures (DataMaster.GetSpatialReportInfo), the zipped shapefile with
 -- spUIShapefileBySpatialReportID, and the map's data with the report's query procedures

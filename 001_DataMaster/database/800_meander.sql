@@ -1,4 +1,4 @@
--- Meander migration visualization (issue 18): the stored images MeanderMovieMaker plays.
+-- Meander migration visualization: the stored images MeanderMovieMaker plays.
 -- Scenarios come from spUIGetMVScens (100_ui_startup.sql, table MeanderMigration in 020_tables.sql).
 
 -- One image per scenario (DataInstanceID = MeanderMigrationID), location and date: the frames of the

@@ -1,6 +1,6 @@
 -- Example data: enough for the program to start and list runs, PMs and years.
 -- PMs: every value of DataMaster.enumPMID except the data-kind values (1-6, 500-504), named
--- after the enum names (issue 4's table in the README gives the callers' names).
+-- after the enum names (the README's enum table gives the callers' names).
 
 INSERT INTO EcoRegions VALUES
     (1, 'Sacramento River', 'Sacramento River from Keswick to Verona', true, 1),
@@ -214,7 +214,7 @@ INSERT INTO Review_Applicability VALUES (1, 'High'), (2, 'Medium'), (3, 'Low');
 INSERT INTO Review_Relevance     VALUES (1, 'High'), (2, 'Medium'), (3, 'Low');
 INSERT INTO Review_Rigor         VALUES (1, 'High'), (2, 'Medium'), (3, 'Low');
 
--- Physical data sets of the two example scenarios (their time series come with the physical-model issue).
+-- Physical data sets of the two example scenarios (their time series are in 910_example_physical.sql).
 INSERT INTO MetaData (MetaDataID, Title, Abstract, Keywords, IsDraft, LeadAgency, ContactName) VALUES
     (1, 'Example flows, base case', 'Daily flows of the base-case example scenario.', 'flow', 0, 'Example agency', 'Example Analyst'),
     (2, 'Example flows, alternative', 'Daily flows of the alternative example scenario.', 'flow', 0, 'Example agency', 'Example Analyst'),

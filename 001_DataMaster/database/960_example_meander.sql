@@ -1,4 +1,4 @@
--- Example meander migration data (issue 18): one scenario with images for two Sacramento River
+-- Example meander migration data: one scenario with images for two Sacramento River
 -- locations (Bend Bridge and Hamilton City, 910_example_physical.sql): a reference image (the channel
 -- now) and one frame a year for five years, each simulated year replaying a water year of the
 -- example flows (AlternateWaterYr). The images themselves are drawn

@@ -1,4 +1,4 @@
--- Example Excel reports (issue 16), one or more of each tab of the Select Reports dialog: Species tab
+-- Example Excel reports, one or more of each tab of the Select Reports dialog: Species tab
 -- (indicator groups of category 1: report 2, group 11 of both regions), Indicator tab (category 2),
 -- Diagnostic tab (no indicator, by eco region). Their templates are drawn at load time (scripts/ReportTemplates).
 -- XLReportTypeID: 1 rollup indicator, 2 annual indicator, 3 rollup diagnostic, 4 annual diagnostic.

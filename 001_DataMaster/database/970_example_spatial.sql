@@ -1,4 +1,4 @@
--- Example spatial reports (issue 17), one of each shape and renderer, made-up features in the
+-- Example spatial reports, one of each shape and renderer, made-up features in the
 -- example area (WGS 84 longitude/latitude):
 --   1 CH1 fall-run Chinook (PM 14) on the Sacramento River reaches: lines, class renderer, annual; popup table
 --     and the scenario's daily flows as a chart.

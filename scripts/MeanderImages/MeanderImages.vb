@@ -1,4 +1,4 @@
-' Example data for the meander visualization (issue 18): reads MeanderImage rows as
+' Example data for the meander visualization: reads MeanderImage rows as
 ' "DataInstanceID|LocationID|yyyy-MM-dd HH:mm:ss|t/f" (psql -tA) and writes, for each, an SQL
 ' UPDATE storing a JPEG of a river channel whose bends grow and move downstream year by year.
 ' The reference image (t) shows the channel of its own date; a frame shows that channel in grey

@@ -1,4 +1,4 @@
-' Reports (issue 16) through the program's classes: ReportDefinition with DataMaster against the
+' Reports through the program's classes: ReportDefinition with DataMaster against the
 ' database behind the SQL Server stand-in (EFT_TDS_PORT), XLApplication with the Excel stand-in,
 ' and the preview dialog's checks. Needs scripts/db.sh start and a display (xvfb-run).
 Imports UserInterface

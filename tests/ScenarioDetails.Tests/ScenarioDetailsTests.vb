@@ -1,4 +1,4 @@
-' The scenario-details editors (issue 10) through the program's own classes, on the example data
+' The scenario-details editors through the program's own classes, on the example data
 ' behind the SQL Server stand-in (scripts/db.sh start; EFT_TDS_PORT as there). Each test puts back
 ' what it changes.
 Imports UserInterface

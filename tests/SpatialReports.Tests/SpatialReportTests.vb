@@ -1,4 +1,4 @@
-' Spatial reports (issue 17) through the program's classes: ReportDefinition.CreateSpatialReport with
+' Spatial reports through the program's classes: ReportDefinition.CreateSpatialReport with
 ' DataMaster against the example database behind the SQL Server stand-in (EFT_TDS_PORT), the report
 ' windows it opens (SpatialReportForm with OBSARIA.map's layers) over the tile stand-in, and the
 ' basemap cache. Needs scripts/db.sh start and a display (xvfb-run).

@@ -1,4 +1,4 @@
-' Viewers, viewer sets and preferences (issue 15) through the program's own classes, on the example
+' Viewers, viewer sets and preferences through the program's own classes, on the example
 ' data behind the SQL Server stand-in (scripts/db.sh start; EFT_TDS_PORT as there).
 Imports System.Reflection
 Imports UserInterface

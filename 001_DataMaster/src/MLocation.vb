@@ -42,13 +42,13 @@ Public Module MLocation
             Dim bFoundLocations As Boolean = False
 
             locFound = New Location
-            locFound.BestLocID = -991199
-            locFound.DownstrLocID = -991199
-            locFound.DownstrRM = -991199.0F
-            locFound.UpstrLocID = -991199
-            locFound.UpstrRM = -991199.0F
+            locFound.BestLocID = enumExists.NO
+            locFound.DownstrLocID = enumExists.NO
+            locFound.DownstrRM = enumExists.NO
+            locFound.UpstrLocID = enumExists.NO
+            locFound.UpstrRM = enumExists.NO
             ReDim locFound.arrBestLocIDs(0)
-            locFound.arrBestLocIDs(0) = -991199
+            locFound.arrBestLocIDs(0) = enumExists.NO
 
             If EMath.IsEqual(FS_RMdown, FS_RMupstr, 0.5F) Then
                 FS_RM_Interest = (FS_RMdown + FS_RMupstr) / 2.0F
@@ -251,13 +251,13 @@ AfterFoundLocations:
 
             locFound = New Location
 
-            locFound.BestLocID = -991199
-            locFound.DownstrLocID = -991199
-            locFound.DownstrRM = -991199.0F
-            locFound.UpstrLocID = -991199
-            locFound.UpstrRM = -991199.0F
+            locFound.BestLocID = enumExists.NO
+            locFound.DownstrLocID = enumExists.NO
+            locFound.DownstrRM = enumExists.NO
+            locFound.UpstrLocID = enumExists.NO
+            locFound.UpstrRM = enumExists.NO
             ReDim locFound.arrBestLocIDs(0)
-            locFound.arrBestLocIDs(0) = -991199
+            locFound.arrBestLocIDs(0) = enumExists.NO
 
             If EMath.IsEqual(FS_RMdown, FS_RMupstr, 0.5F) Then
                 bFoundLocations = FindLocationsForPoint(iLook, FS_RM_Interest, dtPickList, RMtolerance, locFound)
@@ -313,13 +313,13 @@ AfterFoundLocations:
             Dim sQuery As String = ""
             oLocMatch.FS_RM_Interest = fPoint
 
-            oLocMatch.BestLocID = -991199
-            oLocMatch.DownstrLocID = -991199
-            oLocMatch.DownstrRM = -991199.0F
-            oLocMatch.UpstrLocID = -991199
-            oLocMatch.UpstrRM = -991199.0F
+            oLocMatch.BestLocID = enumExists.NO
+            oLocMatch.DownstrLocID = enumExists.NO
+            oLocMatch.DownstrRM = enumExists.NO
+            oLocMatch.UpstrLocID = enumExists.NO
+            oLocMatch.UpstrRM = enumExists.NO
             ReDim oLocMatch.arrBestLocIDs(0)
-            oLocMatch.arrBestLocIDs(0) = -991199
+            oLocMatch.arrBestLocIDs(0) = enumExists.NO
 
             If iLook = enumLookDirection.UPSTREAM Then
                 sQuery = "((PointRM >= " & (fPoint - 0.5F).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
@@ -443,13 +443,13 @@ AfterFoundLocations:
         Try
             oLocMatch.FS_RM_Interest = fPoint
 
-            oLocMatch.BestLocID = -991199
-            oLocMatch.DownstrLocID = -991199
-            oLocMatch.DownstrRM = -991199.0F
-            oLocMatch.UpstrLocID = -991199
-            oLocMatch.UpstrRM = -991199.0F
+            oLocMatch.BestLocID = enumExists.NO
+            oLocMatch.DownstrLocID = enumExists.NO
+            oLocMatch.DownstrRM = enumExists.NO
+            oLocMatch.UpstrLocID = enumExists.NO
+            oLocMatch.UpstrRM = enumExists.NO
             ReDim oLocMatch.arrBestLocIDs(0)
-            oLocMatch.arrBestLocIDs(0) = -991199
+            oLocMatch.arrBestLocIDs(0) = enumExists.NO
 
             Dim sQuery As String = "((PointRM >= " & (fPoint - fTolDown).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
                                    ") AND (PointRM <= " & (fPoint + fTolUp).ToString(System.Globalization.CultureInfo.InvariantCulture) & "))"
@@ -502,13 +502,13 @@ AfterFoundLocations:
         Try
             oLocMatch.FS_RM_Interest = fPoint
 
-            oLocMatch.BestLocID = -991199
-            oLocMatch.DownstrLocID = -991199
-            oLocMatch.DownstrRM = -991199.0F
-            oLocMatch.UpstrLocID = -991199
-            oLocMatch.UpstrRM = -991199.0F
+            oLocMatch.BestLocID = enumExists.NO
+            oLocMatch.DownstrLocID = enumExists.NO
+            oLocMatch.DownstrRM = enumExists.NO
+            oLocMatch.UpstrLocID = enumExists.NO
+            oLocMatch.UpstrRM = enumExists.NO
             ReDim oLocMatch.arrBestLocIDs(0)
-            oLocMatch.arrBestLocIDs(0) = -991199
+            oLocMatch.arrBestLocIDs(0) = enumExists.NO
 
             Dim sQuery As String = "((RMStart <= " & (fPoint + fTolDown).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
                                    ") AND (RMEnd >= " & (fPoint - fTolUp).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
@@ -558,13 +558,13 @@ AfterFoundLocations:
             ' The midpoint is stored even when no segment matches.
             oLocMatch.FS_RM_Interest = (fRMDown + fRMUp) / 2.0F
 
-            oLocMatch.BestLocID = -991199
-            oLocMatch.DownstrLocID = -991199
-            oLocMatch.DownstrRM = -991199.0F
-            oLocMatch.UpstrLocID = -991199
-            oLocMatch.UpstrRM = -991199.0F
+            oLocMatch.BestLocID = enumExists.NO
+            oLocMatch.DownstrLocID = enumExists.NO
+            oLocMatch.DownstrRM = enumExists.NO
+            oLocMatch.UpstrLocID = enumExists.NO
+            oLocMatch.UpstrRM = enumExists.NO
             ReDim oLocMatch.arrBestLocIDs(0)
-            oLocMatch.arrBestLocIDs(0) = -991199
+            oLocMatch.arrBestLocIDs(0) = enumExists.NO
 
             Dim sQuery As String = "((RMStart >= " & fRMDown.ToString(System.Globalization.CultureInfo.InvariantCulture) & _
                                    ") AND (RMEnd <= " & fRMUp.ToString(System.Globalization.CultureInfo.InvariantCulture) & _

@@ -163,8 +163,8 @@ Public Class AnnualViewerGrid
 
                     ' Diagnostic reports are tied to the ecoregion, not to an indicator, so they
                     ' are checked and defined with indicator -1 and "N/A".
-                    If (Me.Document.IsReportSelected(netDiagReportType, -1, nDiagReportID) = True) Then
-                        Dim rd As New ReportDefinition(netDiagReportType, nDiagReportID, nRunID, nScenarioID, strScenarioName, -1, "N/A", nYear, nYear)
+                    If (Me.Document.IsReportSelected(netDiagReportType, INDICATOR_NOT_APPLICABLE, nDiagReportID) = True) Then
+                        Dim rd As New ReportDefinition(netDiagReportType, nDiagReportID, nRunID, nScenarioID, strScenarioName, INDICATOR_NOT_APPLICABLE, "N/A", nYear, nYear)
                         lstReportDefinitions.Add(rd)
                     End If
                 Next
@@ -229,19 +229,19 @@ Public Class AnnualViewerGrid
 
     Public ReadOnly Property CanZoomIn() As Boolean
         Get
-            Return m_CurZoomStep < 4
+            Return m_CurZoomStep < ZOOM_STEP_FULLY_ZOOMED_IN
         End Get
     End Property
 
     Public ReadOnly Property CanZoomOut() As Boolean
         Get
-            Return m_CurZoomStep > 0
+            Return m_CurZoomStep > ZOOM_STEP_FULLY_ZOOMED_OUT
         End Get
     End Property
 
     Public ReadOnly Property CanRemoveZoom() As Boolean
         Get
-            Return m_CurZoomStep <> 2
+            Return m_CurZoomStep <> ZOOM_STEP_NOT_ZOOMED
         End Get
     End Property
 
@@ -260,7 +260,7 @@ Public Class AnnualViewerGrid
     End Sub
 
     Public Sub RemoveZoom()
-        m_CurZoomStep = 2
+        m_CurZoomStep = ZOOM_STEP_NOT_ZOOMED
         Me.PerformZoom()
     End Sub
 
@@ -276,13 +276,13 @@ Public Class AnnualViewerGrid
         If (bZoomIn = True) Then
             m_CurZoomStep += 1
             ' The zoom step is kept within 0 to 4, the entries filled by PrepareGraphicsVariables.
-            If (m_CurZoomStep > 4) Then
-                m_CurZoomStep = 4
+            If (m_CurZoomStep > ZOOM_STEP_FULLY_ZOOMED_IN) Then
+                m_CurZoomStep = ZOOM_STEP_FULLY_ZOOMED_IN
             End If
         Else
             m_CurZoomStep -= 1
-            If (m_CurZoomStep < 0) Then
-                m_CurZoomStep = 0
+            If (m_CurZoomStep < ZOOM_STEP_FULLY_ZOOMED_OUT) Then
+                m_CurZoomStep = ZOOM_STEP_FULLY_ZOOMED_OUT
             End If
         End If
         Me.PerformZoom()
@@ -334,7 +334,7 @@ Public Class AnnualViewerGrid
         m_ZoomSteps(2) = m_nRotatedColumnTextWidth
         m_ZoomSteps(3) = m_nRotatedColumnTextWidth * 2
         m_ZoomSteps(4) = m_nRotatedColumnTextWidth * 4
-        m_CurZoomStep = 2
+        m_CurZoomStep = ZOOM_STEP_NOT_ZOOMED
     End Sub
 
 #Region "Colors"
@@ -415,7 +415,7 @@ Public Class AnnualViewerGrid
 
             Dim br As Color = GetColorByThresholdValue(e)
 
-            If m_CurZoomStep >= 2 Then
+            If m_CurZoomStep >= ZOOM_STEP_NOT_ZOOMED Then
                 ' The checkmark is inset by one pixel on each side so the grid lines stay visible.
                 Dim rectCheckbox As New Rectangle(e.CellBounds.X + nOverSize, e.CellBounds.Y + nOverSize,
                     e.CellBounds.Width - (2 * nOverSize), e.CellBounds.Height - (2 * nOverSize))
@@ -449,7 +449,7 @@ Public Class AnnualViewerGrid
         ' now a rotated header (both top and bottom - lots of all of these values
         ' are hardcoded, but the basic algorithm will work for any size so just
         ' modify the baseline values and the padding values to get the effect you want)
-        If m_CurZoomStep >= 2 Then
+        If m_CurZoomStep >= ZOOM_STEP_NOT_ZOOMED Then
             Dim rotatedMatrix As New System.Drawing.Drawing2D.Matrix
             ' After the 90 degree turn the glyphs extend leftwards from the origin by their
             ' height. Shifting by half of width plus text height centres them in the column.

@@ -1333,7 +1333,7 @@ Public Class AppState
                     ' image and display name come from rt, not from the stored ID.
                     rt = dr("EcoRegionDisplayID")
                 Else
-                    dr("EcoRegionDisplayID") = 1
+                    dr("EcoRegionDisplayID") = CInt(EcoRegionType.SacEFTOnly)
                 End If
                 dr("RunSelected") = False
                 dr("EcoRegionDisplayImage") = g_AppState.GetRunTypeImageHeightSmall_2(rt)
@@ -1376,7 +1376,7 @@ Public Class AppState
             If dr("EcoRegionDisplayID") IsNot DBNull.Value Then
                 rt = dr("EcoRegionDisplayID")
             Else
-                dr("EcoRegionDisplayID") = 1
+                dr("EcoRegionDisplayID") = CInt(EcoRegionType.SacEFTOnly)
             End If
             dr("IndicatorSelected") = False
             dr("EcoRegionDisplayImage") = g_AppState.GetRunTypeImageHeightSmall_2(rt)
@@ -1407,7 +1407,7 @@ Public Class AppState
             If dr("EcoRegionDisplayID") IsNot DBNull.Value Then
                 rt = dr("EcoRegionDisplayID")
             Else
-                dr("EcoRegionDisplayID") = 1
+                dr("EcoRegionDisplayID") = CInt(EcoRegionType.SacEFTOnly)
             End If
             dr("EcoRegionDisplayName") = GetEcoRegionDisplayName(rt)
             dr("EcoRegionDescription") = GetEcoRegionDisplayName(rt)
@@ -1579,8 +1579,8 @@ Public Class AppState
             ' Extract limited table of indicators for the scenario associated with the current run.
             Dim sScenarioIndFilter As String = String.Format("{0}={1} AND {2}={3}", _
                     "RunID", nRunID, _
-                    "MetaDataTypeID", 1)
-            ' Only scenario details rows with MetaDataTypeID 1 become indicator rows. The sort
+                    "MetaDataTypeID", CInt(MetaDataType.EFTIndicator))
+            ' Only scenario details rows with MetaDataTypeID EFTIndicator become indicator rows. The sort
             ' fixes the order of indicator rows under each separator.
             Dim dvScenarioIndicators As DataView = New DataView(m_dtScenarioDetails, sScenarioIndFilter, "IndicatorSortOrder, IndicatorName", DataViewRowState.CurrentRows)
 
@@ -1613,7 +1613,7 @@ Public Class AppState
                 Dim sKey As String = String.Format("R{0}I{1}", nRunID, nIndID)
                 ' Add throws ArgumentException if one indicator appears twice for the same run
                 ' in the filtered scenario details. That view must hold at most one
-                ' MetaDataTypeID 1 row per run and indicator.
+                ' MetaDataTypeID EFTIndicator row per run and indicator.
                 dictRunScenInd.Add(sKey, nRowIndex)
                 nRowIndex += 1
             Next

@@ -62,7 +62,7 @@ Public Class BaseTreeNode
         tvi.state = index << 12
         ' The node must already be added to a tree view. Otherwise TreeView is Nothing and this
         ' call throws.
-        SendMessage(Me.TreeView.Handle, &H113F, IntPtr.Zero, tvi)
+        SendMessage(Me.TreeView.Handle, TVM_SETITEM, IntPtr.Zero, tvi)
     End Sub
 
 #Region "Win32 API Calls"

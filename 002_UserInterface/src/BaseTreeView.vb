@@ -121,7 +121,7 @@ Public Class BaseTreeView
         '
         ' Swallow left double-clicks on leaf nodes (WM_LBUTTONDBLCLK)
         '
-        If (m.Msg = &H203) Then
+        If (m.Msg = WM_LBUTTONDBLCLK) Then
             ' With nothing selected, the double-click goes to the base tree unchanged.
             If (Me.SelectedNode Is Nothing) Then
                 MyBase.WndProc(m)

@@ -191,7 +191,7 @@ Partial Public Class BaseViewerGrid
         Dim dgc As DataGridViewColumn
 
         ' The height is fixed because header height resizing is turned off in BaseInitialize.
-        Me.ColumnHeadersHeight = 34
+        Me.ColumnHeadersHeight = HEADER_ROW_HEIGHT
 
         ' Every named column must exist. A missing name yields Nothing and the next line throws.
         dgc = MyBase.Columns("RunSelected")
@@ -370,7 +370,7 @@ Partial Public Class BaseViewerGrid
         Dim RowPadding2 As Integer
 
         ' Separator rows are always 38 pixels high, whatever the other rows use.
-        Me.Rows(e.RowIndex).Height = 38
+        Me.Rows(e.RowIndex).Height = SEPARATOR_ROW_HEIGHT
         '
         ' Row content for the separator rows includes a scenario name and an 
         ' EcoRegionDisplayID mapped to an image

@@ -7,8 +7,7 @@ Class DoubleBufferedPanel
 
         Get
             Dim paramemeters As CreateParams = MyBase.CreateParams
-            ' WS_EX_COMPOSITED
-            paramemeters.ExStyle = paramemeters.ExStyle Or &H2000000
+            paramemeters.ExStyle = paramemeters.ExStyle Or WS_EX_COMPOSITED
             Return paramemeters
         End Get
     End Property

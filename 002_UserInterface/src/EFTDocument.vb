@@ -270,7 +270,7 @@ Public Class EFTDocument
             For Each ReportType As XLReportType In lstDiagnosticReportTypes
                 ' Diagnostic selections are stored under indicator -1, so one selection applies to
                 ' every indicator of the run type.
-                If Me.IsReportSelected(ReportType, -1, nReportID) Then
+                If Me.IsReportSelected(ReportType, INDICATOR_NOT_APPLICABLE, nReportID) Then
                     Return True
                 End If
             Next

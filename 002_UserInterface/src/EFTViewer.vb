@@ -30,7 +30,7 @@ Public Class EFTViewer
     ''' A new viewer starts in Criteria mode at zoom 2.
     ''' </summary>
     Private m_ViewerMode As InternalGlobals.EFTViewerMode = InternalGlobals.EFTViewerMode.Criteria
-    Private m_nZoom As Integer = 2
+    Private m_nZoom As Integer = ZOOM_STEP_NOT_ZOOMED
 
     ''' <summary>
     ''' dtAnnualData becomes ColorDataTable. The annual and rollup views are not built here.

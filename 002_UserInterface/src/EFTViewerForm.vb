@@ -80,8 +80,7 @@ Public Class EFTViewerForm
     End Sub
 
     Protected Overrides Sub WndProc(ByRef m As Message)
-        'WM_NCRBUTTONDOWN
-        If m.Msg = &HA4 Then
+        If m.Msg = WM_NCRBUTTONDOWN Then
             'show my popup menu
             Me.Activate()
             Me.CtxMenuTitleBar.Show(Cursor.Position.X, Cursor.Position.Y)

@@ -48,8 +48,7 @@ Public Class ModelSettingsTreeView
         ''' AfterCheck.
         ''' </summary>
         Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-            ' WM_LBUTTONDBLCLK
-            If m.Msg = &H203 Then
+            If m.Msg = WM_LBUTTONDBLCLK Then
                 m.Result = IntPtr.Zero
                 Return
             End If
@@ -80,13 +79,13 @@ Public Class ModelSettingsTreeView
             ' Display IDs other than 1 to 3 set no image key, so those nodes fall back to the tree
             ' view's default image.
             Select Case EcoRegionDisplayID
-                Case 1 'Sacramento
+                Case EcoRegionType.SacEFTOnly
                     SelectedImageKey = "SacEFTNodeKey"
                     ImageKey = "SacEFTNodeKey"
-                Case 2
+                Case EcoRegionType.DeltaEFTOnly
                     SelectedImageKey = "DeltaEFTNodeKey"
                     ImageKey = "DeltaEFTNodeKey"
-                Case 3 'Both
+                Case EcoRegionType.SacDeltaEFT
                     SelectedImageKey = "SacDeltaEFTNodeKey"
                     ImageKey = "SacDeltaEFTNodeKey"
             End Select
@@ -398,7 +397,7 @@ Public Class ModelSettingsTreeView
                             EcoRegionNode.Nodes.Add(GroupNode)
                         Else
                             'Add to "Both"
-                            Dim EcoRegionNode As EcoRegionNodeClass = EcoRegionNodes.Item(3)
+                            Dim EcoRegionNode As EcoRegionNodeClass = EcoRegionNodes.Item(EcoRegionType.SacDeltaEFT)
                             EcoRegionNode.Nodes.Add(GroupNode)
                         End If
 

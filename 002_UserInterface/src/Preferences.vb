@@ -98,7 +98,7 @@ Public Class Preferences
         MaxReportsBox.Value = g_AppState.MaxAllowedReports
         ' This runs after Value is set, so a stored count between 21 and the control's default
         ' ceiling is first accepted, then pulled down to 20.
-        MaxReportsBox.Maximum = 20 ' ensures that MaxReportsBox.Max >= MaxReportsBox.Min
+        MaxReportsBox.Maximum = MAX_POSSIBLE_REPORTS ' ensures that MaxReportsBox.Max >= MaxReportsBox.Min
 
     End Sub
 
@@ -345,7 +345,7 @@ Public Class Preferences
     Private Sub InitAnnualGrid()
 
         'Set Column Header Height for proper resizing
-        PrefsAnnualGrid.ColumnHeadersHeight = 34
+        PrefsAnnualGrid.ColumnHeadersHeight = HEADER_ROW_HEIGHT
 
         'Set Preference Mode to hide some signature colors
         PrefsAnnualGrid.PreferencesMode = True
@@ -382,7 +382,7 @@ Public Class Preferences
     Private Sub InitRollupGrid()
 
         'Set Column Header Height for proper resizing
-        PrefsRollupGrid.ColumnHeadersHeight = 34
+        PrefsRollupGrid.ColumnHeadersHeight = HEADER_ROW_HEIGHT
 
         'Set Preference Mode to hide some signature colors
         PrefsRollupGrid.PreferencesMode = True

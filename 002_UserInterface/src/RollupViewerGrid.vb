@@ -201,8 +201,8 @@ Public Class RollupViewerGrid
                 yr_id1 = CType(ThisReportRow("XLReportID"), Integer)
                 ' Diagnostic selections are keyed with indicator -1, the same value given to the
                 ' ReportDefinition.
-                If Me.Document.IsReportSelected(XLReportType.RollupDiagnostic, -1, yr_id1) Then
-                    arep = New ReportDefinition(XLReportType.RollupDiagnostic, yr_id1, run_id, scen, sc_nm, -1, "N/A", yrst, yren)
+                If Me.Document.IsReportSelected(XLReportType.RollupDiagnostic, INDICATOR_NOT_APPLICABLE, yr_id1) Then
+                    arep = New ReportDefinition(XLReportType.RollupDiagnostic, yr_id1, run_id, scen, sc_nm, INDICATOR_NOT_APPLICABLE, "N/A", yrst, yren)
                     lstReportDefinitions.Add(arep)
                 End If
             Next

@@ -83,7 +83,7 @@ Friend Class SRDiagnosticAnnualOrRollupNode
             End If
             ' Diagnostic reports have no indicator, so -1 is stored as the indicator ID. Saving
             ' and restoring selections use this same value, so it must stay -1.
-            reportNode = New SRReportNode(reportName, reportDescription, -1, xlReportID, m_ReportType)
+            reportNode = New SRReportNode(reportName, reportDescription, INDICATOR_NOT_APPLICABLE, xlReportID, m_ReportType)
 
             Me.Nodes.Add(reportNode)
         Next row

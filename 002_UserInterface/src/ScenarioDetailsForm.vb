@@ -194,7 +194,7 @@ Public Class ScenarioDetailsForm
     ''' </summary>
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         If Not g_AppState.ReadOnlyMode Then
-            If m.Msg = 164 Then 'WM_NCRBUTTONDOWN
+            If m.Msg = WM_NCRBUTTONDOWN Then
                 Me.Activate()
                 ' The Save item's state is also set in OnMainFormCtxMenuOpening.
                 Me.CtxMenuItemSaveCurrentChanges.Enabled = CurrentEditorHasChanges()

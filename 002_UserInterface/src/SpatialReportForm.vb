@@ -108,7 +108,7 @@ Public Class SpatialReportForm
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         ' The context menu is shown before MyBase.WndProc, so the message still gets its default
         ' handling afterwards.
-        If ((m.Msg = 164)) Then
+        If m.Msg = WM_NCRBUTTONDOWN Then
             ' The form is activated first so the menu opens over a focused window.
             Me.Activate()
             'The user right clicked on the spatial reports title bar

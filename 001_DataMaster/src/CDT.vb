@@ -262,7 +262,7 @@ Public Class CDT
                 objParamList = Split(sParamList, "|", , CompareMethod.Binary)
                 For Each objParamSet In objParamList
                     Dim sRecList() As String = Split(CType(objParamSet, String), "^", , CompareMethod.Binary)
-                    If (Len(CType(sRecList(0), String)) > 0) Then
+                    If (Len(sRecList(0)) > 0) Then
                         ' The length test keeps short text such as "3/4" from being sent as a
                         ' Date. Values that are not dates are sent as strings, and the server
                         ' does any type conversion.
@@ -347,7 +347,7 @@ Public Class CDT
                 objParamList = Split(sParamList, "|", , CompareMethod.Binary)
                 For Each objParamSet In objParamList
                     Dim sRecList() As String = Split(CType(objParamSet, String), "^", , CompareMethod.Binary)
-                    If (Len(CType(sRecList(0), String)) > 0) Then
+                    If (Len(sRecList(0)) > 0) Then
                         If (IsDate(sRecList(1)) And (Len(sRecList(1)) > 4)) Then
                             dtDate = CDate(sRecList(1))
                             cmd_default.Parameters.Add(New SqlParameter(sRecList(0), dtDate))
@@ -414,7 +414,7 @@ Public Class CDT
                 objParamList = Split(sParamList, "|", , CompareMethod.Binary)
                 For Each objParamSet In objParamList
                     Dim sRecList() As String = Split(CType(objParamSet, String), "^", , CompareMethod.Binary)
-                    If (Len(CType(sRecList(0), String)) > 0) Then
+                    If (Len(sRecList(0)) > 0) Then
                         If (IsDate(sRecList(1)) And (Len(sRecList(1)) > 4)) Then
                             dtDate = CDate(sRecList(1))
                             cmd_default.Parameters.Add(New SqlParameter(sRecList(0), dtDate))
@@ -504,7 +504,7 @@ Public Class CDT
             objParamList = Split(sParamList, "|", , CompareMethod.Binary)
             For Each objParamSet In objParamList
                 Dim sRecList() As String = Split(CType(objParamSet, String), "^", , CompareMethod.Binary)
-                If (Len(CType(sRecList(0), String)) > 0) Then
+                If (Len(sRecList(0)) > 0) Then
                     If (IsDate(sRecList(1)) And (Len(sRecList(1)) > 4)) Then
                         Try
                             Try
@@ -642,7 +642,7 @@ Public Class CDT
             objParamList = Split(sParamList, "|", , CompareMethod.Binary)
             For Each objParamSet In objParamList
                 Dim sRecList() As String = Split(CType(objParamSet, String), "^", , CompareMethod.Binary)
-                If (Len(CType(sRecList(0), String)) > 0) Then
+                If (Len(sRecList(0)) > 0) Then
                     If (IsDate(sRecList(1)) And (Len(sRecList(1)) > 4)) Then
                         Try
                             Try
@@ -758,7 +758,7 @@ Public Class CDT
             objParamList = Split(sParamList, "|", , CompareMethod.Binary)
             For Each objParamSet In objParamList
                 Dim sRecList() As String = Split(CType(objParamSet, String), "^", , CompareMethod.Binary)
-                If (Len(CType(sRecList(0), String)) > 0) Then
+                If (Len(sRecList(0)) > 0) Then
                     If (IsDate(sRecList(1)) And (Len(sRecList(1)) > 4)) Then
                         Try
                             Try

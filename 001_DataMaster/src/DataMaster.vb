@@ -442,12 +442,12 @@ Public Class DataMaster
         ' dtScenarioDetails must already have these six columns, or the assignments throw and the
         ' row is not added.
         Dim drSD As DataRow = dtScenarioDetails.NewRow
-        drSD("RunID") = CInt(RunID)
-        drSD("DataKindID") = CInt(DataKindID)
+        drSD("RunID") = RunID
+        drSD("DataKindID") = DataKindID
         drSD("MetaDataTypeID") = Convert.ToInt32(MetaDataTypeID)
-        drSD("DataInst_ThreshID") = CInt(DataInst_ThreshID)
-        drSD("IsDefinedByDataInstanceID") = Convert.ToBoolean(IsDefinedByDataInstanceID)
-        drSD("IsDefinedByThresholdID") = Convert.ToBoolean(IsDefinedByThresholdID)
+        drSD("DataInst_ThreshID") = DataInst_ThreshID
+        drSD("IsDefinedByDataInstanceID") = IsDefinedByDataInstanceID
+        drSD("IsDefinedByThresholdID") = IsDefinedByThresholdID
         dtScenarioDetails.Rows.Add(drSD)
         drSD = Nothing
       Else
@@ -607,7 +607,7 @@ Public Class DataMaster
         oSQL.DoInsertCommand(CommandType.StoredProcedure, strStoredProc, strSQLCommand, _
                    False, True, _
                    oTransProc, _
-                   CBool(IIf(iLoop = iNumCommandStringsNeeded, True, False)))
+                   iLoop = iNumCommandStringsNeeded)
 
       Next
       Catch
@@ -729,7 +729,7 @@ Public Class DataMaster
         oSQL.DoInsertCommand(CommandType.StoredProcedure, strStoredProc, strSQLCommand, _
                    False, True, _
                    oTransProc, _
-                   CBool(IIf(iLoop = iNumCommandStringsNeeded, True, False)))
+                   iLoop = iNumCommandStringsNeeded)
 
       Next
       Catch
@@ -851,7 +851,7 @@ Public Class DataMaster
         oSQL.DoInsertCommand(CommandType.StoredProcedure, strStoredProc, strSQLCommand, _
                    False, True, _
                    oTransProc, _
-                   CBool(IIf(iLoop = iNumCommandStringsNeeded, True, False)))
+                   iLoop = iNumCommandStringsNeeded)
 
       Next
       Catch
@@ -971,7 +971,7 @@ Public Class DataMaster
         oSQL.DoInsertCommand(CommandType.StoredProcedure, strStoredProc, strSQLCommand, _
                    False, True, _
                    oTransProc, _
-                   CBool(IIf(iLoop = iNumCommandStringsNeeded, True, False)))
+                   iLoop = iNumCommandStringsNeeded)
 
       Next
       Catch

@@ -218,7 +218,7 @@ FindPointRMRange:
                 Next rowBest
                 ' A first LocationID of 0 is treated as no find, and the range falls back to the
                 ' point lookup.
-                bFoundLocations = Convert.ToBoolean(IIf(locFound.arrBestLocIDs(0) = 0, False, True))
+                bFoundLocations = locFound.arrBestLocIDs(0) <> 0
             End If
 
             If Not bFoundLocations Then
@@ -277,7 +277,7 @@ AfterFoundLocations:
                         iArrPosition += 1
                     Next rowBest
                     ' A first LocationID of 0 counts as no find, as in BestLocationForFS.
-                    bFoundLocations = Convert.ToBoolean(IIf(locFound.arrBestLocIDs(0) = 0, False, True))
+                    bFoundLocations = locFound.arrBestLocIDs(0) <> 0
                 End If
 
                 If Not bFoundLocations Then

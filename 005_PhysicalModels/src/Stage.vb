@@ -158,24 +158,19 @@ Public Class Stage
 
     Public Function StageFTtoM(ByVal ST_FEET As Single) As Single
         'Convert FEET to METRES
-        Dim dST_METRES As Single
 
         ' 0.3048 is the exact length of a foot in metres, so 10 ft gives 3.048 m. The product is
         ' computed as Double and narrowed to Single.
-        dST_METRES = ST_FEET * 0.3048
-        Return dST_METRES
+        Return ST_FEET * 0.3048
 
     End Function
 
     Public Function StageMtoFT(ByVal ST_METRES As Single) As Single
         'Convert METRES to FEET
-        Dim dST_FEET As Single
 
         ' This is the inverse of StageFTtoM: 3.048 m gives 10 ft. After Single rounding, a round
         ' trip may differ in the last digits.
-        dST_FEET = ST_METRES / 0.3048
-
-        Return dST_FEET
+        Return ST_METRES / 0.3048
 
     End Function
 

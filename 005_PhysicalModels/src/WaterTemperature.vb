@@ -181,19 +181,15 @@ Public Class WaterTemperature
     End Function
     Public Function FahrenheitToCELSIUS(ByVal sngDegreesF As Single) As Single
 
-        Dim sngDegreesCelsius As Single
         ' Example: 212 °F gives 100 °C, and 32 °F gives 0 °C.
-        sngDegreesCelsius = (sngDegreesF - 32) * 5 / 9
-        Return sngDegreesCelsius
+        Return (sngDegreesF - 32) * 5 / 9
 
     End Function
     Public Function CelsiusToFAHRENHEIT(ByVal sngDegreesC As Single) As Single
 
-        Dim sngDegreesFahrenheit As Single
         ' In VB, 9 / 5 is floating-point division and gives 1.8, not 1. Example: 100 °C gives 212
         ' °F.
-        sngDegreesFahrenheit = (9 / 5 * sngDegreesC) + 32
-        Return sngDegreesFahrenheit
+        Return (9 / 5 * sngDegreesC) + 32
 
     End Function
 

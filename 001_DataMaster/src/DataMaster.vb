@@ -508,7 +508,7 @@ Public Class DataMaster
   ' a given simulation. RunID = 0 is the master control value for all model output results.
   '''
   Public Function SaveModelOutputTemperature(ByRef dsTemperatureModelOutput As DataSet) As enumOutputWriteStatus
-    Dim dsHydrologyModelOutput As New DataSet
+    Dim dsTemperatureModelOutput_Temp As New DataSet
     Dim strSQLCommand As String
     Dim strStoredProc As String = "spXMLBulkInsert_TemperatureOUTPUT"
     '-- only allow one table to be loaded by this string only.
@@ -524,18 +524,18 @@ Public Class DataMaster
 
       '--force there to be only one table in the DataSet, as this implementation is designed to 
       '-- produce that.
-      dsHydrologyModelOutput = dsTemperatureModelOutput
+      dsTemperatureModelOutput_Temp = dsTemperatureModelOutput
       ' These names make GetXml emit InsertRows/R elements, which is the only shape strRowPattern
       ' selects.
-      dsHydrologyModelOutput.DataSetName = "InsertRows"
-      dsHydrologyModelOutput.Tables(0).TableName = "R"
+      dsTemperatureModelOutput_Temp.DataSetName = "InsertRows"
+      dsTemperatureModelOutput_Temp.Tables(0).TableName = "R"
 
       '--Inputs and parameters into XPath formatted string for XML Node to read into Columnname/Data Value Pairs
       ' filter for a single column
       ' = MAX(Col1, Col2...,Coln)
       strRowPattern = "/InsertRows/R"
 
-      strDocumentString = dsHydrologyModelOutput.GetXml
+      strDocumentString = dsTemperatureModelOutput_Temp.GetXml
 
       Dim aXMLDoc As New XmlDocument
       aXMLDoc.PreserveWhitespace = True
@@ -587,7 +587,7 @@ Public Class DataMaster
       Try
       For iLoop = 1 To iNumCommandStringsNeeded
         ' needs only be here in order to view the whole string when debugging
-        strDocumentString = "<" & dsHydrologyModelOutput.DataSetName & ">" & vbCr
+        strDocumentString = "<" & dsTemperatureModelOutput_Temp.DataSetName & ">" & vbCr
         ' This literal is the real batch size. It must stay equal to iNumRowsPerCommandString, or
         ' rows are skipped or batches come out short.
         For idx = 1 To 150
@@ -597,7 +597,7 @@ Public Class DataMaster
             iRdx = iRdx + 1
           End If
         Next
-        strDocumentString = strDocumentString & "</" & dsHydrologyModelOutput.DataSetName & ">"
+        strDocumentString = strDocumentString & "</" & dsTemperatureModelOutput_Temp.DataSetName & ">"
 
         ' The parameters are packed as name^value pairs joined by a bar.
         strSQLCommand = "@RowPattern^" & strRowPattern & "|" & "@XMLdoc^" & strDocumentString
@@ -616,7 +616,7 @@ Public Class DataMaster
       End Try
 
       oTransProc = Nothing
-      dsHydrologyModelOutput = Nothing
+      dsTemperatureModelOutput_Temp = Nothing
 
       '-- good practice to clean up the xmlNodeList after your done using it.
       aNodes = Nothing
@@ -634,7 +634,7 @@ Public Class DataMaster
 
 
   Public Function SaveModelOutputKokanee(ByRef dsKokaneeModelOutput As DataSet) As enumOutputWriteStatus
-    Dim dsHydrologyModelOutput As New DataSet
+    Dim dsKokaneeModelOutput_Temp As New DataSet
     Dim strStoredProc As String = "spXMLBulkInsert_KokaneeOUTPUT"
     Dim strSQLCommand As String
     '-- only allow one table to be loaded by this string only.
@@ -648,16 +648,16 @@ Public Class DataMaster
 
       '--force there to be only one table in the DataSet, as this implementation is 
       '-- designed to produce that.
-      dsHydrologyModelOutput = dsKokaneeModelOutput
-      dsHydrologyModelOutput.DataSetName = "InsertRows"
-      dsHydrologyModelOutput.Tables(0).TableName = "R"
+      dsKokaneeModelOutput_Temp = dsKokaneeModelOutput
+      dsKokaneeModelOutput_Temp.DataSetName = "InsertRows"
+      dsKokaneeModelOutput_Temp.Tables(0).TableName = "R"
 
       '--Inputs and parameters into XPath formatted string for XML Node to read into Columnname/Data Value Pairs
       ' filter for a single column
       ' = MAX(Col1, Col2...,Coln)
       strRowPattern = "/InsertRows/R"
 
-      strDocumentString = dsHydrologyModelOutput.GetXml
+      strDocumentString = dsKokaneeModelOutput_Temp.GetXml
 
       Dim aXMLDoc As New XmlDocument
       aXMLDoc.PreserveWhitespace = True
@@ -710,7 +710,7 @@ Public Class DataMaster
 
       Try
       For iLoop = 1 To iNumCommandStringsNeeded
-        strDocumentString = "<" & dsHydrologyModelOutput.DataSetName & ">" & vbCr
+        strDocumentString = "<" & dsKokaneeModelOutput_Temp.DataSetName & ">" & vbCr
         ' This literal must match iNumRowsPerCommandString (60). The batch count above is computed
         ' from that variable, but rows are taken by this loop.
         For idx = 1 To 60
@@ -720,7 +720,7 @@ Public Class DataMaster
             iRdx = iRdx + 1
           End If
         Next
-        strDocumentString = strDocumentString & "</" & dsHydrologyModelOutput.DataSetName & ">"
+        strDocumentString = strDocumentString & "</" & dsKokaneeModelOutput_Temp.DataSetName & ">"
 
         strSQLCommand = "@RowPattern^" & strRowPattern & "|" & "@XMLdoc^" & strDocumentString
 
@@ -738,7 +738,7 @@ Public Class DataMaster
       End Try
 
       oTransProc = Nothing
-      dsHydrologyModelOutput = Nothing
+      dsKokaneeModelOutput_Temp = Nothing
 
       '-- good practice to clean up the xmlNodeList after your done using it.
       aNodes = Nothing

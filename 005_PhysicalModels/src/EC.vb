@@ -311,14 +311,14 @@ Public Class EC
         Dim dvEcDay As DataView
         Dim drvRegression As DataRowView
         Dim iXLocationID As Integer
-        Dim dEcFromStage As Single
+        Dim dEcFromRegression As Single
         ' This local 0.8 shadows the class-level MinR2 of 0.6, so only regressions with AdjR2
         ' above 0.8 are tried here.
         Dim MinR2 As Single = 0.8
-        Dim X2Intercept As Single
-        Dim X2Coefficient As Single
+        Dim RegIntercept As Single
+        Dim Coeff1 As Single
         Dim YEc_UMHOS_CM As Single
-        Dim X1 As Single
+        Dim Coeff2 As Single
 
         'Get the regressions where the y location is the same as LocationID
         'and AdjR2 is > MinR2
@@ -339,19 +339,19 @@ Public Class EC
 
                 YEc_UMHOS_CM = CType(dvEcDay.Item(0)("EC_UMHOS_CM"), Single)
 
-                X2Intercept = Convert.ToSingle(drvRegression("Intercept"))
-                X2Coefficient = Convert.ToSingle(drvRegression("x1Coefficient"))
-                X1 = Convert.ToSingle(drvRegression("x2Coefficient"))
+                RegIntercept = Convert.ToSingle(drvRegression("Intercept"))
+                Coeff1 = Convert.ToSingle(drvRegression("x1Coefficient"))
+                Coeff2 = Convert.ToSingle(drvRegression("x2Coefficient"))
 
                 'EC= EXP( A + (Coeff1*@ln(YEC)) + (Cooeff2@^2(@Ln(YEC)) )
-                dEcFromStage = CType((X2Intercept + (X2Coefficient * Math.Log(YEc_UMHOS_CM)) + (X1 * (Math.Log(YEc_UMHOS_CM)) ^ 2)), Single)
-                dEcFromStage = CType(Math.Exp(dEcFromStage), Single)
-                If dEcFromStage < 0 Then
-                    dEcFromStage = 0
-                ElseIf Single.IsPositiveInfinity(dEcFromStage) Then
+                dEcFromRegression = CType((RegIntercept + (Coeff1 * Math.Log(YEc_UMHOS_CM)) + (Coeff2 * (Math.Log(YEc_UMHOS_CM)) ^ 2)), Single)
+                dEcFromRegression = CType(Math.Exp(dEcFromRegression), Single)
+                If dEcFromRegression < 0 Then
+                    dEcFromRegression = 0
+                ElseIf Single.IsPositiveInfinity(dEcFromRegression) Then
                     Return MaxEC
                 End If
-                Return dEcFromStage
+                Return dEcFromRegression
             End If 'Found X location EC on day
         Next
         ' NaN means no qualifying neighbour had a reading on that day.
@@ -421,14 +421,14 @@ Public Class EC
         Dim arrLocationID As Integer() = Nothing
         Dim arrRKI As Single()
         Dim iRows As Integer = 0
-        Dim f_thisRowInclMiss As Single = 0.0
+        Dim fX2 As Single = 0.0
         Dim f_thisRowExclMiss As Single = 0.0
-        Dim f_thisPreviousRowExclMiss As Single = 0.0
+        Dim fRightSalinity As Single = 0.0
         Dim out As X2Output
-        Dim kiters As Single(,)
-        Dim previous_rki As Single = 0.0
-        Dim previous_salinity As Single = 0.0
-        Dim NextRkiX2 As Single
+        Dim arrSalinity As Single(,)
+        Dim fLeftRKI As Single = 0.0
+        Dim fLeftSalinity As Single = 0.0
+        Dim fRightRKI As Single
         arrRKI = Nothing
         Dim X2() As Single
         Dim iRow As Integer
@@ -444,8 +444,8 @@ Public Class EC
         ' The scan below walks the stations in the row order returned by GetX2Route, so that order
         ' sets the direction along the river.
         GetX2RouteInformation(arrLocationID, arrRKI) 'RKI is River Kilometer
-        kiters = GetSalinity(FirstDate, LastDate, arrLocationID, arrDates)
-        If kiters Is Nothing Then
+        arrSalinity = GetSalinity(FirstDate, LastDate, arrLocationID, arrDates)
+        If arrSalinity Is Nothing Then
             Throw New InvalidOperationException("Salinity series could not be built for the X2 route.")
         End If
 
@@ -463,15 +463,15 @@ Public Class EC
 
             ' X2 is only computed when both the first and last route stations have salinity that
             ' day. Otherwise every value for the day is NaN and is stored as null.
-            If Double.IsNaN(kiters(iRow, 0)) Or Double.IsNaN(kiters(iRow, arrLocationID.Length - 1)) Then
-                f_thisRowInclMiss = Single.NaN
-                previous_rki = Single.NaN
-                previous_salinity = Single.NaN
-                NextRkiX2 = Single.NaN
-                f_thisPreviousRowExclMiss = Single.NaN
+            If Double.IsNaN(arrSalinity(iRow, 0)) Or Double.IsNaN(arrSalinity(iRow, arrLocationID.Length - 1)) Then
+                fX2 = Single.NaN
+                fLeftRKI = Single.NaN
+                fLeftSalinity = Single.NaN
+                fRightRKI = Single.NaN
+                fRightSalinity = Single.NaN
             Else
                 For iOutIndex = 0 To arrLocationID.Length - 1
-                    fInLoopSalinity = kiters(iRow, iOutIndex)
+                    fInLoopSalinity = arrSalinity(iRow, iOutIndex)
                     ' Stations with NaN or zero or negative salinity are skipped, so a gap in the
                     ' middle of the route widens the interpolation interval.
                     If Not Single.IsNaN(fInLoopSalinity) And fInLoopSalinity > 0 Then
@@ -491,24 +491,24 @@ Public Class EC
                     End If
                 Next
 
-                previous_rki = arrRKI(iLeftIndex)
-                previous_salinity = kiters(iRow, iLeftIndex)
-                NextRkiX2 = arrRKI(iRightIndex)
-                f_thisPreviousRowExclMiss = kiters(iRow, iRightIndex)
+                fLeftRKI = arrRKI(iLeftIndex)
+                fLeftSalinity = arrSalinity(iRow, iLeftIndex)
+                fRightRKI = arrRKI(iRightIndex)
+                fRightSalinity = arrSalinity(iRow, iRightIndex)
 
                 ' When the two stations do not bracket 2, X2 falls back to the left station's RKI
                 ' rather than extrapolating.
-                If previous_salinity < 2 Or f_thisPreviousRowExclMiss > 2 Then
-                    f_thisRowInclMiss = previous_rki 'Default to left index
+                If fLeftSalinity < 2 Or fRightSalinity > 2 Then
+                    fX2 = fLeftRKI 'Default to left index
                 Else
                     ' Linear interpolation of the river kilometre where salinity crosses 2. For
                     ' example, left RKI 60 at salinity 5 and right RKI 80 at salinity 1 give 60 +
                     ' 20 * (5 - 2) / (5 - 1) = 75.
-                    f_thisRowInclMiss = previous_rki + (NextRkiX2 - previous_rki) * (previous_salinity - 2) / (previous_salinity - f_thisPreviousRowExclMiss)
+                    fX2 = fLeftRKI + (fRightRKI - fLeftRKI) * (fLeftSalinity - 2) / (fLeftSalinity - fRightSalinity)
                 End If
             End If
 
-            X2(iRow) = f_thisRowInclMiss
+            X2(iRow) = fX2
 
             CalcDate = arrDates(iRow)
             ' The same structure is reused each day. Every field is reassigned before Add, which
@@ -523,28 +523,28 @@ Public Class EC
                 fsOutX2.X2 = X2(iRow)
             End If
 
-            If Single.IsNaN(previous_rki) Then
+            If Single.IsNaN(fLeftRKI) Then
                 fsOutX2.FromRKI = Nothing
             Else
-                fsOutX2.FromRKI = previous_rki
+                fsOutX2.FromRKI = fLeftRKI
             End If
 
-            If Single.IsNaN(previous_salinity) Then
+            If Single.IsNaN(fLeftSalinity) Then
                 fsOutX2.FromSalinity = Nothing
             Else
-                fsOutX2.FromSalinity = previous_salinity
+                fsOutX2.FromSalinity = fLeftSalinity
             End If
 
-            If Single.IsNaN(NextRkiX2) Then
+            If Single.IsNaN(fRightRKI) Then
                 fsOutX2.ToRKI = Nothing
             Else
-                fsOutX2.ToRKI = NextRkiX2
+                fsOutX2.ToRKI = fRightRKI
             End If
 
-            If Single.IsNaN(f_thisPreviousRowExclMiss) Then
+            If Single.IsNaN(fRightSalinity) Then
                 fsOutX2.ToSalinity = Nothing
             Else
-                fsOutX2.ToSalinity = f_thisPreviousRowExclMiss
+                fsOutX2.ToSalinity = fRightSalinity
             End If
 
             out.Add(fsOutX2)

@@ -254,17 +254,17 @@ Public Class RunController
 
             Dim oFSModel As FSModels.IFSModel
             Dim iPMID As DataMaster.DataMaster.enumPMID
-            Dim lPMsConducted As New List(Of Integer)
+            Dim lPMsAvailable As New List(Of Integer)
 
             ' Only indicators with available data for this scenario can run. Others still show as
             ' N/A in the detail report.
-            lPMsConducted = m_DataMaster.GetPMsAvailable(m_iScenarioID)
+            lPMsAvailable = m_DataMaster.GetPMsAvailable(m_iScenarioID)
             ' Submodels run in the row order of the indicator table, which is the order the stored
             ' procedure returns.
             For Each dr As DataRow In m_dtIndicators.Rows
                 iPMID = dr("IndicatorID") ' as enum vs dr("ID"), this makes the conversion to integer
                 ' An indicator must be both ticked in the UI and have available data.
-                If m_lIncludedPMs.Contains(iPMID) AndAlso lPMsConducted.Contains(iPMID) Then
+                If m_lIncludedPMs.Contains(iPMID) AndAlso lPMsAvailable.Contains(iPMID) Then
                     ' Already included checkbox in runcontroller UI, and has available data
                     ' Check first if the user cancelled
                     bCancelled = m_IRCCallback.IsModelRunCancelled()
@@ -443,7 +443,7 @@ Public Class RunController
         m_oRunLog.WriteLine(sEntry)
     End Sub
 
-    Private Function IsDataExcluded(ByVal Data As enumData) As Boolean
+    Private Function IsDataIncluded(ByVal Data As enumData) As Boolean
         Return m_lIncludedData.Contains(Data)
     End Function
 

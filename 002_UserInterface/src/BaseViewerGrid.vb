@@ -59,7 +59,7 @@ Partial Public Class BaseViewerGrid
 
     Public ReadOnly Property Document() As EFTDocument
         Get
-            Return CType(Me.m_Viewer, EFTViewer).Document
+            Return Me.m_Viewer.Document
         End Get
     End Property
 

@@ -356,7 +356,7 @@ Public Class EFTDocument
         ' reports use indicator -1, giving "T2P-1R7". The keys hold no commas, so they can be
         ' stored as a comma-separated list.
         Return "T" & CStr(CInt(ReportType)) & _
-        "P" & Convert.ToInt32(nPMID).ToString & _
+        "P" & nPMID.ToString & _
         "R" & nReportID.ToString
     End Function
 

@@ -69,8 +69,7 @@ Public Class ErrorDialog
 
     Private Sub OnSupportLinkButtonClicked()
         Try
-            Dim sLink = My.Resources.S_SUPPORT_URL
-            Process.Start(sLink)
+            Process.Start(My.Resources.S_SUPPORT_URL)
         Catch ex As Exception
 
         End Try

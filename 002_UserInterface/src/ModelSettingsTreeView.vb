@@ -293,8 +293,7 @@ Public Class ModelSettingsTreeView
         ' Any failure shows the message and leaves the tabs built so far in place.
         Try
             Dim dt_ParentMenus As DataTable = InternalGlobals.g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "spUIGetFilterParentMenuData", "MenuData", "")
-            Dim dt_PMPhysicalNeeds As DataTable = InternalGlobals.g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "[spUIGetPMPhysicalNeeds]", "PMPhysicalNeeds", "")
-            _PMPhysicalData = dt_PMPhysicalNeeds
+            _PMPhysicalData = InternalGlobals.g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "[spUIGetPMPhysicalNeeds]", "PMPhysicalNeeds", "")
             Dim dt_IndicatorGroup As DataTable = InternalGlobals.g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "spUIGetIndicatorGroups", "IndicatorGroups", "")
             _PMDependencies = InternalGlobals.g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "spUIGetPMDependencies", "PMDependencies", "")
             Dim pmavailbale As List(Of Integer) = GetPMsAvailable()

@@ -714,8 +714,7 @@ AllCheck:
         oBuilder.InitialCatalog = txtDBName.Text.Trim
         oBuilder.UserID = txtDBUserName.Text.Trim
         oBuilder.Password = txtDBPassword.Text.Trim
-        Dim sProvider As String = oBuilder.ConnectionString
-        Dim cn As New SqlConnection(sProvider)
+        Dim cn As New SqlConnection(oBuilder.ConnectionString)
 
         Try
 

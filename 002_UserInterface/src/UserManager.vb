@@ -331,7 +331,7 @@ Public Class UserManager
     Private Function ValueIsNullOrEmpty(ByVal nRowIndex As Integer, ByVal sColName As String) As Boolean
         '/ Verify that the input specified is not null or empty
         '========================================================
-        If CType(UsersDataGrid.Rows(nRowIndex).Cells(sColName).Value, Object) Is Nothing _
+        If UsersDataGrid.Rows(nRowIndex).Cells(sColName).Value Is Nothing _
            OrElse Trim(UsersDataGrid.Rows(nRowIndex).Cells(sColName).Value.ToString) = "" Then
             Return True
         Else

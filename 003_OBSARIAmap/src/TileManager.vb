@@ -67,8 +67,7 @@ Public Class TileManager
     End Sub
 
     Private Sub GetServerSettings()
-        Dim ss As String = Me.RequestServerSettings
-        ParseServerSettings(ss)
+        ParseServerSettings(Me.RequestServerSettings())
 
     End Sub
 

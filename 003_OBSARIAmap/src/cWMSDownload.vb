@@ -38,9 +38,8 @@ Public Class cWMSDownload
 
         Dim objResp As WebResponse = Nothing
 
-        Dim strURL As String = Me._url
         Try
-        Dim objReq As HttpWebRequest = WebRequest.Create(strURL)
+        Dim objReq As HttpWebRequest = WebRequest.Create(Me._url)
         ' With Proxy set to Nothing, the request goes out without a proxy.
         objReq.Proxy = Nothing
         objResp = objReq.GetResponse

@@ -167,11 +167,11 @@ Public Class CCSBase : Inherits CFSBase
 		If oLocation.FS_RM_Interest = 0 Then
 			GetFlowLocations = ""
 
-		ElseIf oLocation.BestLocID = -991199 Then
+		ElseIf oLocation.BestLocID = Global.DataMaster.MUtilitiesGeneral.enumExists.NO Then
 
 			' When BestLocID is -991199, IDs come from arrBestLocIDs. If its first entry is also
 			' -991199, the upstream and downstream IDs are used as a pair instead.
-			If oLocation.arrBestLocIDs.Length > 0 AndAlso Not oLocation.arrBestLocIDs(0) = -991199 Then
+			If oLocation.arrBestLocIDs.Length > 0 AndAlso Not oLocation.arrBestLocIDs(0) = Global.DataMaster.MUtilitiesGeneral.enumExists.NO Then
 				For nCount = 0 To oLocation.arrBestLocIDs.Length - 1
 					If GetFlowLocations.Length > 0 Then GetFlowLocations += ","
 					GetFlowLocations &= oLocation.arrBestLocIDs(nCount).ToString()

@@ -323,7 +323,7 @@ Partial Public Class CEggSurvival
 
                             fsRow.WaterTempC = Convert.ToSingle(dtEmergence.Rows(lngSpn)(mk_sTblColWaterTemp))
                             fsRow.Survival = 0.0
-                            fsRow.ColorID = -1111
+                            fsRow.ColorID = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable
                             fsRow.EmergenceDate = Nothing
 
                             output.Add(fsRow)
@@ -341,7 +341,7 @@ Partial Public Class CEggSurvival
 
                                 fsRow.WaterTempC = Convert.ToSingle(dtEmergence.Rows(lngSpn)(mk_sTblColWaterTemp))
                                 fsRow.Survival = 0.0
-                                fsRow.ColorID = -1111
+                                fsRow.ColorID = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable
                                 fsRow.EmergenceDate = Nothing
 
                             End If

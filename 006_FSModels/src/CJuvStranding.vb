@@ -224,11 +224,11 @@ Public Class CJuvStranding
                         ' emergence day.
                         If nCountDaysBelowTolerance > 0 Then
                             If nWeightedDailyFraction_Sum <= nThreshAnnGoodOk Then
-                                nLossColor = 1
+                                nLossColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
                             ElseIf nWeightedDailyFraction_Sum <= nThreshAnnOkBad Then
-                                nLossColor = 2
+                                nLossColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
                             Else
-                                nLossColor = 3
+                                nLossColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed
                             End If
                             ' Columns are filled by position: location, date, rollup flag,
                             ' water year, flow, weight 1.0, summed loss, grade.
@@ -272,11 +272,11 @@ Public Class CJuvStranding
 
                         ' A value equal to a threshold gets the better grade.
                         If nWeightedDailyFraction <= nThreshGoodOk Then
-                            nLossColor = 1
+                            nLossColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
                         ElseIf nWeightedDailyFraction <= nThreshOkBad Then
-                            nLossColor = 2
+                            nLossColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
                         Else
-                            nLossColor = 3
+                            nLossColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed
                         End If
 
                         dtOutput.Rows.Add(nLocationID, dateStartFlowDay1, False, nLastWY, nFlow, nWeight,
@@ -285,7 +285,7 @@ Public Class CJuvStranding
                         nCountDaysBelowTolerance += 1
                     Else
                         'no emergence on this day so there is no weight to test
-                        dtOutput.Rows.Add(nLocationID, dateStartFlowDay1, False, nLastWY, nFlow, Nothing, nWindowLostSum, CType(-1111, MUtilitiesGeneral.enumSummaryOut_ThresholdColors))
+                        dtOutput.Rows.Add(nLocationID, dateStartFlowDay1, False, nLastWY, nFlow, Nothing, nWindowLostSum, MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable)
                     End If
 
                     rowFlow += 1
@@ -293,11 +293,11 @@ Public Class CJuvStranding
 
                 If nCountDaysBelowTolerance > 0 Then
                     If nWeightedDailyFraction_Sum <= nThreshAnnGoodOk Then
-                        nLossColor = 1
+                        nLossColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
                     ElseIf nWeightedDailyFraction_Sum <= nThreshAnnOkBad Then
-                        nLossColor = 2
+                        nLossColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
                     Else
-                        nLossColor = 3
+                        nLossColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed
                     End If
                     ' This writes the final water year, which no following year change closes.
                     dtOutput.Rows.Add(nLocationID, dateStartStrandTest, True, nLastWY, Nothing, 1.0, nWeightedDailyFraction_Sum, nLossColor)
@@ -459,11 +459,11 @@ Public Class CJuvStranding
                     ' with a rollup row. Then the cumulative total and start date are reset.
                     If tempWaterYear <> nEmergeWY Then
                         If cumProportionStranded <= nThreshAnnGoodOk Then
-                            nWeightedAnnualLoss = 1
+                            nWeightedAnnualLoss = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
                         ElseIf cumProportionStranded <= nThreshAnnOkBad Then
-                            nWeightedAnnualLoss = 2
+                            nWeightedAnnualLoss = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
                         Else
-                            nWeightedAnnualLoss = 3
+                            nWeightedAnnualLoss = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed
                         End If
                         ' The annual rollup row has IsLifeHistRollup True and weight 1.0. Flow
                         ' and PotentialLost are empty, and CumulativePM holds the year total.
@@ -541,11 +541,11 @@ Public Class CJuvStranding
 
                 'create the coloring
                 If cumProportionStranded <= nThreshAnnGoodOk Then
-                    nWeightedAnnualLoss = 1
+                    nWeightedAnnualLoss = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
                 ElseIf cumProportionStranded <= nThreshAnnOkBad Then
-                    nWeightedAnnualLoss = 2
+                    nWeightedAnnualLoss = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
                 Else
-                    nWeightedAnnualLoss = 3
+                    nWeightedAnnualLoss = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed
                 End If
 
                 'finally add the last record in

@@ -400,11 +400,11 @@ Partial Public Class CReddDewater
                             'The cohort is from a new water year.  Store the old audit information and start a new one
                             '--------------  Add a row to the output redd dewater table
                             If dCumPM <= dThCWMax Then
-                                nColorIDCumPM = 1
+                                nColorIDCumPM = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
                             ElseIf dCumPM <= dThDWMax Then
-                                nColorIDCumPM = 2
+                                nColorIDCumPM = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
                             Else
-                                nColorIDCumPM = 3
+                                nColorIDCumPM = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed
                             End If
                             ' The finished year's rollup is appended before row i's loss is
                             ' added to dCumPM, so row i counts toward the new year. By
@@ -577,11 +577,11 @@ Partial Public Class CReddDewater
                         ' The daily colour uses the DayGoodOk and DayOkBad values: 1 up to the
                         ' first, 2 up to the second, 3 above both.
                         If dPropLost <= dThACWMax Then
-                            nColorID = 1
+                            nColorID = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
                         ElseIf dPropLost <= dThADWMax Then
-                            nColorID = 2
+                            nColorID = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
                         Else
-                            nColorID = 3
+                            nColorID = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed
                         End If
                         dt.Rows.Item(i).Item(mk_sTblColOutColorID) = nColorID
 
@@ -595,11 +595,11 @@ Partial Public Class CReddDewater
 
                     '--------------------Add a row to the output redd dewater table
                     If dCumPM <= dThCWMax Then
-                        nColorIDCumPM = 1
+                        nColorIDCumPM = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
                     ElseIf dCumPM <= dThDWMax Then
-                        nColorIDCumPM = 2
+                        nColorIDCumPM = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
                     Else
-                        nColorIDCumPM = 3
+                        nColorIDCumPM = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed
                     End If
                     ' The last water year has no following change to trigger its rollup, so it
                     ' is closed here. Every reach that gets this far gets at least one rollup

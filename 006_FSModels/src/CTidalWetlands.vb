@@ -353,7 +353,7 @@ Public Class CTidalWetlands
     ''' </summary>
     Private Function RunTW1() As CFSBase.eRUN_OUTCOME
         Try
-            Dim colorAnnual As MUtilitiesGeneral.enumSummaryOut_ThresholdColors = -1111
+            Dim colorAnnual As MUtilitiesGeneral.enumSummaryOut_ThresholdColors = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable
             Dim areaWetland(,) As Single = Nothing 'Annual wetland area for each location
             Dim dateStart As Date = Nothing
             Dim dateEnd As Date = Nothing
@@ -514,7 +514,7 @@ Public Class CTidalWetlands
     ''' </summary>
     Private Function RunTW2() As CFSBase.eRUN_OUTCOME
         Try
-            Dim colorAnnual As MUtilitiesGeneral.enumSummaryOut_ThresholdColors = -1111
+            Dim colorAnnual As MUtilitiesGeneral.enumSummaryOut_ThresholdColors = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable
             Dim areaWetland(,) As Single = Nothing 'Annual wetland area for each location
             Dim dateStart As Date = Nothing
             Dim dateEnd As Date = Nothing
@@ -668,7 +668,7 @@ Public Class CTidalWetlands
             Dim DaysInundated2 As Int64
             Dim strCriteria As String
 
-            Dim colorBepDays As MUtilitiesGeneral.enumSummaryOut_ThresholdColors = -1111
+            Dim colorBepDays As MUtilitiesGeneral.enumSummaryOut_ThresholdColors = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable
 
             ' Existing tidal wetland output for this RunID and PMID is deleted before any new
             ' rows are built.

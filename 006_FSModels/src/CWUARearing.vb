@@ -273,11 +273,11 @@ Public Class CWUARearing
                                 ' against the annual thresholds.
                                 dFracDay_SqFtSum = dFracDay_SqFtSum / CType(nCountActualObservations, Single)
                                 If dFracDay_SqFtSum >= fWUA_AnnualThresholdGoodOk Then
-                                    nRating = 1
+                                    nRating = enumSummaryOut_ThresholdColors.colorGreen
                                 ElseIf dFracDay_SqFtSum >= fWUA_AnnualThresholdOkBad Then
-                                    nRating = 2
+                                    nRating = enumSummaryOut_ThresholdColors.colorYellow
                                 Else
-                                    nRating = 3
+                                    nRating = enumSummaryOut_ThresholdColors.colorRed
                                 End If
 
                                 ' Rollup row by column position: Flow is left empty, Weight is
@@ -333,11 +333,11 @@ Public Class CWUARearing
                             ' of checks assumes GoodOk is not below OkBad; otherwise rating 2
                             ' can never be given.
                             If fWeight >= fWUA_DayThresholdGoodOk Then
-                                nRating = 1
+                                nRating = enumSummaryOut_ThresholdColors.colorGreen
                             ElseIf fWeight >= fWUA_DayThresholdOkBad Then
-                                nRating = 2
+                                nRating = enumSummaryOut_ThresholdColors.colorYellow
                             Else
-                                nRating = 3
+                                nRating = enumSummaryOut_ThresholdColors.colorRed
                             End If
 
                             ' Values are placed by column position. Weight holds the cohort
@@ -362,11 +362,11 @@ Public Class CWUARearing
                         'put out life history rollup
                         dFracDay_SqFtSum = dFracDay_SqFtSum / CType(nCountActualObservations, Single)
                         If dFracDay_SqFtSum >= fWUA_AnnualThresholdGoodOk Then
-                            nRating = 1
+                            nRating = enumSummaryOut_ThresholdColors.colorGreen
                         ElseIf dFracDay_SqFtSum >= fWUA_AnnualThresholdOkBad Then
-                            nRating = 2
+                            nRating = enumSummaryOut_ThresholdColors.colorYellow
                         Else
-                            nRating = 3
+                            nRating = enumSummaryOut_ThresholdColors.colorRed
                         End If
 
                         dtWUARearing.Rows.Add(nLocationID, dateRollupStart, True, nWYear, Nothing, 1.0, dFracDay_SqFtSum, nRating)
@@ -548,11 +548,11 @@ Public Class CWUARearing
                             ' 600.
                             If nCountActualObservations > 0 Then
                                 If dFracDay_SqFtSum >= fWUA_AnnualThresholdGoodOk Then
-                                    nRating = 1
+                                    nRating = enumSummaryOut_ThresholdColors.colorGreen
                                 ElseIf dFracDay_SqFtSum >= fWUA_AnnualThresholdOkBad Then
-                                    nRating = 2
+                                    nRating = enumSummaryOut_ThresholdColors.colorYellow
                                 Else
-                                    nRating = 3
+                                    nRating = enumSummaryOut_ThresholdColors.colorRed
                                 End If
 
                                 ' The annual sum goes in both WUA_SqFt and the cumulative
@@ -580,11 +580,11 @@ Public Class CWUARearing
                             dWeight = dWUA_Actual * dWUA
 
                             If dWeight >= fWUA_DayThresholdGoodOk Then
-                                nRating = 1
+                                nRating = enumSummaryOut_ThresholdColors.colorGreen
                             ElseIf dWeight >= fWUA_DayThresholdOkBad Then
-                                nRating = 2
+                                nRating = enumSummaryOut_ThresholdColors.colorYellow
                             Else
-                                nRating = 3
+                                nRating = enumSummaryOut_ThresholdColors.colorRed
                             End If
 
                             ' The cumulative column gets the running sum before this day's
@@ -608,11 +608,11 @@ Public Class CWUARearing
                     If nCountActualObservations > 0 Then
                         'put out life history rollup
                         If dFracDay_SqFtSum >= fWUA_AnnualThresholdGoodOk Then
-                            nRating = 1
+                            nRating = enumSummaryOut_ThresholdColors.colorGreen
                         ElseIf dFracDay_SqFtSum >= fWUA_AnnualThresholdOkBad Then
-                            nRating = 2
+                            nRating = enumSummaryOut_ThresholdColors.colorYellow
                         Else
-                            nRating = 3
+                            nRating = enumSummaryOut_ThresholdColors.colorRed
                         End If
 
                         dtWUARearing.Rows.Add(nLocationID, dateRollupStart, True, nWYear, Nothing, 1.0, dFracDay_SqFtSum, dFracDay_SqFtSum, nRating)

@@ -734,7 +734,7 @@ Public Class DataMasterFSModels
 
     ''' <summary>
     ''' Returns three tables in order: time definitions (life history 1), incubation durations (2)
-    ''' and rearing durations (3). The literals equal enumLifeHistory Eggs, Fry and Juvenile.
+    ''' and rearing durations (3). These are enumLifeHistory Eggs, Fry and Juvenile.
     ''' Returns Nothing on failure.
     ''' </summary>
     Public Function TimeDefs(ByVal nRunID As Integer, ByVal nPMID As Integer, _
@@ -749,19 +749,19 @@ Public Class DataMasterFSModels
         Try
             sParams = "@RunID^" & nRunID.ToString & _
                         "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
-                        "|@LifeHistoryID^" & System.Convert.ToInt32(1).ToString
+                        "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistoryEggs).ToString
             dsAll = oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName1, sTblTimeDefs, sParams)
 
             sParams = "@RunID^" & nRunID.ToString & _
                                     "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
-                                    "|@LifeHistoryID^" & System.Convert.ToInt32(2).ToString
+                                    "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistoryFry).ToString
             ' Incubation and rearing come from the same duration procedure and differ only in
             ' @LifeHistoryID.
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName2, sTblIncubation, sParams).Copy())
 
             sParams = "@RunID^" & nRunID.ToString & _
                                     "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
-                                    "|@LifeHistoryID^" & System.Convert.ToInt32(3).ToString
+                                    "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistoryJuvenile).ToString
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName2, sTblRearing, sParams).Copy())
 
             Return dsAll
@@ -840,7 +840,7 @@ Public Class DataMasterFSModels
         Try
             sParams = "@RunID^" & nRunID.ToString & _
                         "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
-                        "|@LifeHistoryID^" & System.Convert.ToInt32(1).ToString
+                        "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistoryEggs).ToString
             dsAll = oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName1, sTblLocations, sParams)
 
             sParams = "@RunID^" & nRunID.ToString
@@ -849,7 +849,7 @@ Public Class DataMasterFSModels
 
             sParams = "@RunID^" & nRunID.ToString & _
                         "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
-                        "|@LifeHistoryID^" & System.Convert.ToInt32(1).ToString
+                        "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistoryEggs).ToString
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName3, sTblTimeDefs, sParams).Copy())
 
             sParams = "@RunID^" & nRunID.ToString & _
@@ -881,7 +881,7 @@ Public Class DataMasterFSModels
         Try
             sParams = "@RunID^" & nRunID.ToString & _
                         "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
-                        "|@ReachLocationID^" & nLocationID.ToString & "|@LifeHistoryID^" & System.Convert.ToInt32(1).ToString
+                        "|@ReachLocationID^" & nLocationID.ToString & "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistoryEggs).ToString
             dsAll = oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName1, sTblWUAData, sParams)
 
             sParams = "@RunID^" & nRunID.ToString & _
@@ -1096,7 +1096,7 @@ Public Class DataMasterFSModels
 
             ' This appends to the string already used for the thresholds call, so the thresholds
             ' call must come first and never sees @LifeHistoryID.
-            sParams = sParams & "|@LifeHistoryID^" & System.Convert.ToInt32(3).ToString
+            sParams = sParams & "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistoryJuvenile).ToString
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName2, sTblWUAData, sParams).Copy())
 
             Return dsAll
@@ -1707,7 +1707,7 @@ Public Class DataMasterFSModels
         Dim dsReturn As DataSet
 
         Try
-            sParamsDefs = "@RunID^" & Convert.ToString(iRunID) & "|@PMID^" & Convert.ToString(iPMID) & "|@LifeHistoryID^1"
+            sParamsDefs = "@RunID^" & Convert.ToString(iRunID) & "|@PMID^" & Convert.ToString(iPMID) & "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistoryEggs).ToString
 
             sParamsLoc = "@PMID^" & Convert.ToString(iPMID)
 

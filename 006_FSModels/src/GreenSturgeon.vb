@@ -53,7 +53,7 @@ Public Class GreenSturgeon
     Public Sub New(ByVal nRunID As Integer, ByVal dateSimStart As Date, ByVal dateSimEnd As Date, _
      ByVal iGreenSturgeonID As Integer, ByRef oWaterTempsIn As PhysicalModels.WaterTemperature, _
      ByRef dtScenarioDetails As DataTable)
-        MyBase.New(nRunID, dateSimStart, dateSimEnd, 13, dtScenarioDetails)
+        MyBase.New(nRunID, dateSimStart, dateSimEnd, Global.DataMaster.DataMaster.enumPMID.GreenSturgeon, dtScenarioDetails)
         Try
             Me.GreenSturgeonID = iGreenSturgeonID
             Dim dsS As DataSet = Me.DataMaster.GetGreenSturgeonSettings(iGreenSturgeonID, "FS_GreenSturgeonSettings", "FS_GreenSturgeonTiming", "FS_GreenSturgeonLocations")
@@ -78,7 +78,7 @@ Public Class GreenSturgeon
             Me.Location = dsS.Tables("FS_GreenSturgeonLocations").Copy
             Me.o_WaterTemp = oWaterTempsIn
             Me.DataMaster.DocumentScenDetails(dtScenarioDetails, nRunID, ThresholdsForTemperatureKeyPMID, 1, iGSturgeonTimingPMValue, True, False)
-            Me.DataMaster.DocumentScenDetails(dtScenarioDetails, nRunID, 13, 3, Me.ThreshEggHazardID, False, True)
+            Me.DataMaster.DocumentScenDetails(dtScenarioDetails, nRunID, Global.DataMaster.DataMaster.enumPMID.GreenSturgeon, Global.DataMaster.DataMaster.enumMetaDataType.eHazardThresholds, Me.ThreshEggHazardID, False, True)
 
 
             dsS.Dispose()
@@ -244,7 +244,7 @@ Public Class GreenSturgeon
         Dim dateTempTimesThisYear As DateTime
         Dim iModelStartYear As Integer = Me.SimStart.Year + 1
         Dim iModelEndYear As Integer = Me.SimEnd.Year
-        Dim s_oScreenAnnual As DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors = -1111
+        Dim s_oScreenAnnual As DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable
         Dim iLocationID As Integer
         Dim iNumEggMortallyRows As Integer
         'Phase 1: 
@@ -311,10 +311,10 @@ Public Class GreenSturgeon
                     ' When BestLocID is not -991199, the temperatures of that single location are
                     ' used directly. When the first of arrBestLocIDs is -991199, they are
                     ' interpolated between the upstream and downstream locations.
-                    If Not bestLocation.BestLocID = -991199 Then
+                    If Not bestLocation.BestLocID = Global.DataMaster.MUtilitiesGeneral.enumExists.NO Then
                         sThermographThisYear = Me.MakeThermograph(GreenSturgeon.enumNeedsInterpolation.NO, bestLocation, iWY, Me.ModelStartDate, _
                                                                   dateTempTimesThisYear, Me.o_WaterTemp.WaterTemperatures, arrTempTimes)
-                    ElseIf bestLocation.arrBestLocIDs(0) = -991199 Then
+                    ElseIf bestLocation.arrBestLocIDs(0) = Global.DataMaster.MUtilitiesGeneral.enumExists.NO Then
                         sThermographThisYear = Me.MakeThermograph(GreenSturgeon.enumNeedsInterpolation.YES, bestLocation, iWY, Me.ModelStartDate, _
                                                                   dateTempTimesThisYear, Me.o_WaterTemp.WaterTemperatures, arrTempTimes)
                     End If
@@ -363,7 +363,7 @@ Public Class GreenSturgeon
                         For iModelDay = iNumModelDays To iNumModelDays + EGG_PERIOD - 1
                             oItem.Date = arrTempTimes(iModelDay)
                             oItem.WaterTemperature = sThermographThisYear(iModelDay)
-                            oItem.ColorID = -1111
+                            oItem.ColorID = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable
                             oItem.Weight = 0
                             oItem.DailyMortality = Nothing
                             oItem.CumulativeMortality = Nothing
@@ -412,7 +412,7 @@ Public Class GreenSturgeon
     Private Function AssignAnnualCategory(ByRef sAnnualSurvival As Single) As DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors
         ' NaN means no location had a usable thermograph, and it gets the -1111 category.
         If Single.IsNaN(sAnnualSurvival) Then
-            AssignAnnualCategory = -1111
+            AssignAnnualCategory = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable
         Else
             Select Case sAnnualSurvival
                 ' The comparisons are strict, so a value equal to AHighThresholdSurvival falls to

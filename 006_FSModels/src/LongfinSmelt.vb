@@ -263,7 +263,7 @@ Private disposed As Boolean = False
         Try
 
             ' This value is always overwritten inside the loop before it is used.
-            tcolorT2b = -1111
+            tcolorT2b = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable
 
             myThresholdMgr = New Threshold_RollupMgr(HazardThresholdID, Me.DataMaster)
 
@@ -293,13 +293,13 @@ Private disposed As Boolean = False
                 dtSimEnd = New DateTime(iYearCounter, HabitatLastMonth, HabitatLastDay)
 
                 fThisValue = o_EC.GetAverageX2(dtSimStart, dtSimEnd)
-                ' -9999 is not a threshold color. It marks a year with no rating and is what
-                ' reaches AnnualRollup when the X2 average is NaN.
-                tcolorT2b = -9999
+                ' colorGrey_Invalid (-9999) marks a year with no rating and is what reaches
+                ' AnnualRollup when the X2 average is NaN.
+                tcolorT2b = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGrey_Invalid
 
                 If Single.IsNaN(fThisValue) Then
                     fabundindex = Single.NaN
-                     tcolorT2b = -9999
+                     tcolorT2b = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGrey_Invalid
                 Else
                     '2013-04-03
                     fabundindex = Math.Pow(10, (AbundanceEquationParamA + (fThisValue * AbundanceEquationParamB)))

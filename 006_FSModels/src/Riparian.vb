@@ -5,9 +5,9 @@ Public Class Riparian
     Implements IFSModel
     ''' <summary>
     ''' Passed to DocumentScenDetails as the model ID; the base constructor gets
-    ''' enumPMID.pmidLwdWaterway instead.
+    ''' the same enumPMID.pmidLwdWaterway.
     ''' </summary>
-    Const nPMID = 76
+    Const nPMID As Integer = Global.DataMaster.DataMaster.enumPMID.pmidLwdWaterway
 
     Public Sub New(ByVal nRunID As Integer, ByVal dateSimStart As Date, ByVal dateSimEnd As Date, ByRef dtScenarioDetails As DataTable)
         MyBase.New(nRunID, dateSimStart, dateSimEnd, Global.DataMaster.DataMaster.enumPMID.pmidLwdWaterway, dtScenarioDetails)

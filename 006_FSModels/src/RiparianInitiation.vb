@@ -623,7 +623,7 @@ Public Class RiparianInitiation
                     ' -991199 is the no-single-location marker from BestLocationForFS. When
                     ' arrBestLocIDs(0) also holds it, the flows are interpolated between the
                     ' upstream and downstream locations.
-                    If bestLocation.BestLocID <> -991199 Then
+                    If bestLocation.BestLocID <> Global.DataMaster.MUtilitiesGeneral.enumExists.NO Then
                         arrHydrograph = Me.MakeHydrograph(iNeedsInterpolation:=enumNeedsInterpolation.NO, _
                     bestLocation:=bestLocation, _
                     WaterYr:=iYearOfOriginThisSeedling, _
@@ -631,7 +631,7 @@ Public Class RiparianInitiation
                     dtEnd:=Me.ModelEndDate, _
                     oFlows:=oFlows.Flows, _
                     arrDatesReturned:=arrDates)
-                    ElseIf (bestLocation.arrBestLocIDs(0) = -991199) Then
+                    ElseIf (bestLocation.arrBestLocIDs(0) = Global.DataMaster.MUtilitiesGeneral.enumExists.NO) Then
                         arrHydrograph = Me.MakeHydrograph(iNeedsInterpolation:=enumNeedsInterpolation.YES, _
                     bestLocation:=bestLocation, _
                     WaterYr:=iYearOfOriginThisSeedling, _

@@ -280,7 +280,7 @@ Public Class SplittailSpawningExtent
     ''' <summary>
     ''' Checks run from the top, so if ARollGoodOkTransValue is below ARollOkBadTransValue, tcOk can
     ''' never be returned. Boundaries are strict: with 0.5 and 0.2, a total of 0.5 is tcOk and 0.2
-    ''' is tcBad. A negative or NaN total fails every test and returns -1111 cast to the enum.
+    ''' is tcBad. A negative or NaN total fails every test and returns colorNone_NotApplicable (-1111).
     ''' </summary>
     Public Function AssignAnnualCategory(ByVal cummulativePM As Single) As enumSummaryOut_ThresholdColors
         If cummulativePM > Me.ARollGoodOkTransValue Then
@@ -290,7 +290,7 @@ Public Class SplittailSpawningExtent
         ElseIf cummulativePM >= 0 Then
             Return enumSummaryOut_ThresholdColors.tcBad
         End If
-        Return CType(-1111, enumSummaryOut_ThresholdColors)
+        Return enumSummaryOut_ThresholdColors.colorNone_NotApplicable
     End Function
 
     Private Sub UpdateDailyOutput(ByVal locationId As Integer, _

@@ -393,7 +393,7 @@ Public Class Threshold_RollupMgr
     ''' <summary>
     ''' Do annual rollup for selected FS Model type
     ''' </summary>
-    Public Function AnnualRollup(ByVal iRunID As Integer, ByVal iType As FSModels.Threshold_RollupMgr.enumFSModelIs, Optional ByRef Result As DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors = -1111, Optional ByVal Year As Integer = 0, Optional ByVal NotApplicableYrs() As Integer = Nothing) As FSModels.Threshold_RollupMgr.enumOUTCOME
+    Public Function AnnualRollup(ByVal iRunID As Integer, ByVal iType As FSModels.Threshold_RollupMgr.enumFSModelIs, Optional ByRef Result As DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors = enumSummaryOut_ThresholdColors.colorNone_NotApplicable, Optional ByVal Year As Integer = 0, Optional ByVal NotApplicableYrs() As Integer = Nothing) As FSModels.Threshold_RollupMgr.enumOUTCOME
 
         'code here goes through each possible FSModel type, processes rollup,
         ' and returns success/failure for each model separately.
@@ -521,7 +521,7 @@ Public Class Threshold_RollupMgr
             End Try
 
             ' The save reports success with 0. Any other value is treated as a failed save.
-            If Me.DataMaster.SaveFSOut_ARollColors(DS) = 0 Then
+            If Me.DataMaster.SaveFSOut_ARollColors(DS) = Global.DataMaster.DataMaster.enumOutputWriteStatus.SUCCESS Then
                 DoARoll_Riparian = enumOUTCOME.SUCCESS
             Else
                 DoARoll_Riparian = enumOUTCOME.FAILURE
@@ -561,7 +561,7 @@ Public Class Threshold_RollupMgr
             MyNewRow("AnnualColorID") = Result
             DS.Tables(0).Rows.Add(MyNewRow)
 
-            If Me.DataMaster.SaveFSOut_ARollColors(DS) = 0 Then
+            If Me.DataMaster.SaveFSOut_ARollColors(DS) = Global.DataMaster.DataMaster.enumOutputWriteStatus.SUCCESS Then
                 DoARoll_GreenSturgeon = enumOUTCOME.SUCCESS
             Else
                 DoARoll_GreenSturgeon = enumOUTCOME.FAILURE
@@ -613,7 +613,7 @@ Public Class Threshold_RollupMgr
             MyNewRow("AnnualColorID") = Result
             DS.Tables(0).Rows.Add(MyNewRow)
 
-            If Me.DataMaster.SaveFSOut_ARollColors(DS) = 0 Then
+            If Me.DataMaster.SaveFSOut_ARollColors(DS) = Global.DataMaster.DataMaster.enumOutputWriteStatus.SUCCESS Then
                 DoARoll_ReddScour = enumOUTCOME.SUCCESS
             Else
                 DoARoll_ReddScour = enumOUTCOME.FAILURE
@@ -649,7 +649,7 @@ Public Class Threshold_RollupMgr
             MyNewRow("AnnualColorID") = Result
             DS.Tables(0).Rows.Add(MyNewRow)
 
-            If Me.DataMaster.SaveFSOut_ARollColors(DS) = 0 Then
+            If Me.DataMaster.SaveFSOut_ARollColors(DS) = Global.DataMaster.DataMaster.enumOutputWriteStatus.SUCCESS Then
                 DoARoll_DeltaSmelt = enumOUTCOME.SUCCESS
             Else
                 DoARoll_DeltaSmelt = enumOUTCOME.FAILURE
@@ -685,7 +685,7 @@ Public Class Threshold_RollupMgr
             MyNewRow("AnnualColorID") = Result
             DS.Tables(0).Rows.Add(MyNewRow)
 
-            If Me.DataMaster.SaveFSOut_ARollColors(DS) = 0 Then
+            If Me.DataMaster.SaveFSOut_ARollColors(DS) = Global.DataMaster.DataMaster.enumOutputWriteStatus.SUCCESS Then
                 DoARoll_InvasiveDeterrence = enumOUTCOME.SUCCESS
             Else
                 DoARoll_InvasiveDeterrence = enumOUTCOME.FAILURE
@@ -721,7 +721,7 @@ Public Class Threshold_RollupMgr
             MyNewRow("AnnualColorID") = Result
             DS.Tables(0).Rows.Add(MyNewRow)
 
-            If Me.DataMaster.SaveFSOut_ARollColors(DS) = 0 Then
+            If Me.DataMaster.SaveFSOut_ARollColors(DS) = Global.DataMaster.DataMaster.enumOutputWriteStatus.SUCCESS Then
                 DoARoll_Splittail = enumOUTCOME.SUCCESS
             Else
                 DoARoll_Splittail = enumOUTCOME.FAILURE
@@ -756,7 +756,7 @@ Public Class Threshold_RollupMgr
             MyNewRow("AnnualColorID") = Result
             DS.Tables(0).Rows.Add(MyNewRow)
 
-            If Me.DataMaster.SaveFSOut_ARollColors(DS) = 0 Then
+            If Me.DataMaster.SaveFSOut_ARollColors(DS) = Global.DataMaster.DataMaster.enumOutputWriteStatus.SUCCESS Then
                 DoARoll_TidalWetlands = enumOUTCOME.SUCCESS
             Else
                 DoARoll_TidalWetlands = enumOUTCOME.FAILURE
@@ -792,7 +792,7 @@ Public Class Threshold_RollupMgr
             MyNewRow("AnnualColorID") = Result
             DS.Tables(0).Rows.Add(MyNewRow)
 
-            If Me.DataMaster.SaveFSOut_ARollColors(DS) = 0 Then
+            If Me.DataMaster.SaveFSOut_ARollColors(DS) = Global.DataMaster.DataMaster.enumOutputWriteStatus.SUCCESS Then
                 DoARoll_LongfinSmelt = enumOUTCOME.SUCCESS
             Else
                 DoARoll_LongfinSmelt = enumOUTCOME.FAILURE

@@ -444,7 +444,7 @@ Partial Public Class CEggSurvival
                             fsRow.Date = Convert.ToDateTime(dtEmergence.Rows(lngSpn)(mk_sTblColSpawnDate))
 
                             nDaysToEmerge = Convert.ToInt32(dtEmergence.Rows(lngSpn)(mk_sTblColDaysToEmerge))
-                            dateEmerge = DateAdd(DateInterval.Day, nDaysToEmerge, CDate(fsRow.Date))
+                            dateEmerge = DateAdd(DateInterval.Day, nDaysToEmerge, fsRow.Date)
                             ' This emergence date becomes the cut-off for the unweighted-row test
                             ' until the next weighted spawn row replaces it.
                             dateSpwn = dateEmerge
@@ -532,7 +532,7 @@ Partial Public Class CEggSurvival
 
             ' NaN, infinite survival or an Undefined starting category always yield Undefined.
             If Not Single.IsNaN(fSurvival) AndAlso Not Single.IsInfinity(fSurvival) AndAlso Not _
-                CurrentCategory = CInt(MUtilitiesGeneral.enumSummaryOut_ThresholdColors.Undefined) Then
+                CurrentCategory = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.Undefined Then
 
                     If fSurvival <= dfOKBadTransValue Then
 
@@ -542,7 +542,7 @@ Partial Public Class CEggSurvival
 
                         'if the WUA proportion was Good then demote it to OK
 
-                        If CurrentCategory = CInt(MUtilitiesGeneral.enumSummaryOut_ThresholdColors.Bad) Then
+                        If CurrentCategory = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.Bad Then
 
                             ' A Bad starting category stays Bad; any other becomes OK.
                             Return CurrentCategory
@@ -558,8 +558,8 @@ Partial Public Class CEggSurvival
                         'If the WUA proportion was Bad or OK then preseve it 
                         'and set all Good to the highest reported category.
 
-                        If CurrentCategory = CInt(MUtilitiesGeneral.enumSummaryOut_ThresholdColors.Bad) Or _
-                            CurrentCategory = CInt(MUtilitiesGeneral.enumSummaryOut_ThresholdColors.OK) Then
+                        If CurrentCategory = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.Bad Or _
+                            CurrentCategory = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.OK Then
 
                             ' Bad or OK starting categories are kept, so survival above the
                             ' Good/OK threshold never raises the color.

@@ -66,11 +66,9 @@ Public Class CFSBase
             m_dateSimStart = dateSimStart
             m_dateSimEnd = dateSimEnd
 
-            Dim m_dsLoc As DataSet
             ' Locations are loaded for this run and PMID. If the load fails, the exception is
             ' logged and FSLocations returns Nothing.
-            m_dsLoc = m_DataMaster.FSDataSet(RunID, PMID, mk_sTblLocations)
-            m_dtLocations = m_dsLoc.Tables(mk_sTblLocations)
+            m_dtLocations = m_DataMaster.FSDataSet(RunID, PMID, mk_sTblLocations).Tables(mk_sTblLocations)
 
         Catch ex As Exception
             MUtilitiesGeneral.ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)

@@ -685,15 +685,12 @@ Public Class CInvasiveSpDeterrence : Inherits CFSBase : Implements IFSModel
     Private Function AssignDailyCategory(ByVal dSalinity As Single) As enumSummaryOut_ThresholdColors
 
         Dim summaryOut_ThresholdColor As enumSummaryOut_ThresholdColors
-        Dim tmpNum As Single
 
-        tmpNum = dSalinity
-
-        If tmpNum < 3 Then
+        If dSalinity < 3 Then
             summaryOut_ThresholdColor = enumSummaryOut_ThresholdColors.Good
-        ElseIf tmpNum > 10 Then
+        ElseIf dSalinity > 10 Then
             summaryOut_ThresholdColor = enumSummaryOut_ThresholdColors.HighRisk
-        ElseIf tmpNum >= 3 Then
+        ElseIf dSalinity >= 3 Then
             summaryOut_ThresholdColor = enumSummaryOut_ThresholdColors.LowRisk
         Else
             summaryOut_ThresholdColor = enumSummaryOut_ThresholdColors.No_Data

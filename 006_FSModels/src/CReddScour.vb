@@ -891,7 +891,6 @@ NoData:
 
         Dim arrReturnDates() As Date
         Dim arrStartDates() As Date
-        Dim out As Single(,)
 
         Dim summRows As DataRow
         Dim j As Integer = 0
@@ -932,9 +931,7 @@ NoData:
                 Next
             Next
 
-            out = arrTdPropReturn 'return the calculated day weight for each location.
-
-            Return out
+            Return arrTdPropReturn 'return the calculated day weight for each location.
 
         Catch ex As Exception
             ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)

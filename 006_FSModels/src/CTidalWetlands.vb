@@ -787,7 +787,7 @@ Public Class CTidalWetlands
                                         ' the window bounds are equal, the Double division
                                         ' gives NaN or infinity; AddInundation stores NaN as
                                         ' NODATASng.
-                                        pctInundated = CType((CType(hoursInundated, Double) / CType(DaysInundated2, Double)), Single)
+                                        pctInundated = CType(hoursInundated / DaysInundated2, Single)
 
                                         'Add values to output object
                                         With outInundation

@@ -748,19 +748,19 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
+                        "|@PMID^" & nPMID.ToString & _
                         "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistoryEggs).ToString
             dsAll = oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName1, sTblTimeDefs, sParams)
 
             sParams = "@RunID^" & nRunID.ToString & _
-                                    "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
+                                    "|@PMID^" & nPMID.ToString & _
                                     "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistoryFry).ToString
             ' Incubation and rearing come from the same duration procedure and differ only in
             ' @LifeHistoryID.
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName2, sTblIncubation, sParams).Copy())
 
             sParams = "@RunID^" & nRunID.ToString & _
-                                    "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
+                                    "|@PMID^" & nPMID.ToString & _
                                     "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistoryJuvenile).ToString
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName2, sTblRearing, sParams).Copy())
 
@@ -787,7 +787,7 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                       "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                       "|@PMID^" & nPMID.ToString
             ds = oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName, sTblEmergence, sParams)
             Return ds
 
@@ -839,7 +839,7 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
+                        "|@PMID^" & nPMID.ToString & _
                         "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistoryEggs).ToString
             dsAll = oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName1, sTblLocations, sParams)
 
@@ -848,12 +848,12 @@ Public Class DataMasterFSModels
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName2, sTblTUGSYears, sParams).Copy())
 
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
+                        "|@PMID^" & nPMID.ToString & _
                         "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistoryEggs).ToString
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName3, sTblTimeDefs, sParams).Copy())
 
             sParams = "@RunID^" & nRunID.ToString & _
-                                    "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                                    "|@PMID^" & nPMID.ToString
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName4, sTblThresholds, sParams).Copy())
 
             'for spawning there is no time index; there is only location
@@ -880,12 +880,12 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
+                        "|@PMID^" & nPMID.ToString & _
                         "|@ReachLocationID^" & nLocationID.ToString & "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistoryEggs).ToString
             dsAll = oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName1, sTblWUAData, sParams)
 
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
+                        "|@PMID^" & nPMID.ToString & _
                         "|@ReachLocationID^" & nLocationID.ToString
             ' The scalar call sends no @LifeHistoryID.
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName2, sTblWUAScalars, sParams).Copy())
@@ -1056,7 +1056,7 @@ Public Class DataMasterFSModels
 
         Try
             sSPName = "spCSWUASpawningRollup"
-            sParams = "@RunID^" & nRunID.ToString & "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+            sParams = "@RunID^" & nRunID.ToString & "|@PMID^" & nPMID.ToString
             nRet = oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName, "Junk", sParams)
             Return FSSUCCESS
 
@@ -1091,7 +1091,7 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
             dsAll = oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName1, sTblThresholds, sParams)
 
             ' This appends to the string already used for the thresholds call, so the thresholds
@@ -1460,7 +1460,7 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
+                        "|@PMID^" & nPMID.ToString & _
                         "|@SpeciesID^" & nSpeciesID.ToString
 
             oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName, "Junk", sParams)
@@ -1481,7 +1481,7 @@ Public Class DataMasterFSModels
         Try
             'Set up the paramaters for the call
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
 
             'make the call
             oSQL.DoGeneralCommand(CommandType.StoredProcedure, sSPName, sParams, True, False, Nothing, False)
@@ -1514,7 +1514,7 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
 
             dsAll = oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName1, sTblThresholds, sParams)
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName2, sTblData, sParams).Copy())
@@ -1663,7 +1663,7 @@ Public Class DataMasterFSModels
 
             'rollup data
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
             ' The rollup uses nPMID, which the blocks never send.
             oSQL.DoInsertCommand(CommandType.StoredProcedure, sSPName2, sParams, False, True, sqlTransaction, True)   '6 change
 
@@ -1872,7 +1872,7 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
+                        "|@PMID^" & nPMID.ToString & _
                         "|@SpeciesID^" & nSpeciesID.ToString
 
             oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName, "Junk", sParams)
@@ -1893,7 +1893,7 @@ Public Class DataMasterFSModels
         Try
             'Set up the paramaters for the call
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
+                        "|@PMID^" & nPMID.ToString & _
                         "|@GoodOKFlow^" & fGoodOKFlow.ToString & _
                         "|@OKBadFlow^" & fOKBadFlow.ToString
 
@@ -1923,7 +1923,7 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
 
             ds = oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName, sTblThresholds, sParams)
             Return ds
@@ -2063,7 +2063,7 @@ Public Class DataMasterFSModels
 
             'rollup data
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
             ' The rollup gets nPMID and must follow all blocks.
             oSQL.DoInsertCommand(CommandType.StoredProcedure, sSPName2, sParams, False, True, sqlTransaction, True)   '6 change
 
@@ -2111,29 +2111,29 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
             dsAll = oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName1, sTblThresholds_7, sParams)
 
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName2, sTblThresholds_9, sParams).Copy())
 
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName3, sTblThresholds_10, sParams).Copy())
 
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString & _
+                        "|@PMID^" & nPMID.ToString & _
                         "|@LifeHistoryID^" & System.Convert.ToInt32(enumLifeHistory.eLifeHistorySmolt).ToString
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName4, sTblTiming, sParams).Copy())
 
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
             ' sTblData is filled here, before sTblRoutes.
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName5, sTblData, sParams).Copy())
 
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
             dsAll.Tables.Add(oSQL.MakeDataTable(CommandType.StoredProcedure, sSPName6, sTblRoutes, sParams).Copy())
 
             ' Velocity and temperature come from the same procedure with different data instance
@@ -2542,7 +2542,7 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
 
             oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName, "Junk", sParams)
         Catch ex As Exception
@@ -2707,7 +2707,7 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
 
             oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName, "Junk", sParams)
         Catch ex As Exception
@@ -2732,7 +2732,7 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
 
             oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName, "Junk", sParams)
         Catch ex As Exception
@@ -3071,7 +3071,7 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
 
             oSQL.CreateDataSet(CommandType.StoredProcedure, PROCEDURE_NAME, "Junk", sParams)
         Catch ex As Exception
@@ -3185,7 +3185,7 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
 
             oSQL.CreateDataSet(CommandType.StoredProcedure, PROCEDURE_NAME, "Junk", sParams)
         Catch ex As Exception
@@ -3212,7 +3212,7 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
 
             oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName, "Junk", sParams)
         Catch ex As Exception
@@ -3647,7 +3647,7 @@ Public Class DataMasterFSModels
 
         Try
             sParams = "@RunID^" & nRunID.ToString & _
-                        "|@PMID^" & System.Convert.ToInt32(nPMID).ToString
+                        "|@PMID^" & nPMID.ToString
 
             oSQL.CreateDataSet(CommandType.StoredProcedure, sSPName, "Junk", sParams)
         Catch ex As Exception

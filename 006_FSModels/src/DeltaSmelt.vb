@@ -1409,7 +1409,6 @@ Public Class DeltaSmelt
         Dim oDS4EI As DeltaSmeltEntrainmentOutput
         Dim ResultEI As Single
 
-        Dim arRollout_Entrainment As Single
         Dim tempArollout_Entrainment As Single
         Dim tempRollupManager As Threshold_RollupMgr
         Dim dateTransientStart As DateTime
@@ -1548,9 +1547,7 @@ Public Class DeltaSmelt
                 Next
 
 
-                arRollout_Entrainment = tempArollout_Entrainment
-
-                Summarized_ARollDS4 = AssignAnnualDS4EntrainmentCategory(arRollout_Entrainment)
+                Summarized_ARollDS4 = AssignAnnualDS4EntrainmentCategory(tempArollout_Entrainment)
 
 
                 arRollupManager.AnnualRollup(RunID, Threshold_RollupMgr.enumFSModelIs.DeltaSmelt, Summarized_ARollDS4, iYear, Nothing)

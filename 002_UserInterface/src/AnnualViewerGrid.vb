@@ -71,11 +71,11 @@ Public Class AnnualViewerGrid
             End With
         Next
 
-        Dim nFirestColumnIndex As Integer = -1
+        Dim nFirstColumnIndex As Integer = -1
         For Each dr As DataRow In Me.Viewer.YearsTable.Rows
             With Me.Columns(CStr(dr("YearValue")))
                 If (.Visible = True) Then
-                    nFirestColumnIndex = .Index
+                    nFirstColumnIndex = .Index
                     Exit For
                 End If
             End With
@@ -85,7 +85,7 @@ Public Class AnnualViewerGrid
         ' selection.
         For Each dgvr As DataGridViewRow In Me.Rows
             If Me.IsValidSelectionRow(dgvr.Index) Then
-                Me.SetCurrentCellInPlace(Me.Item(nFirestColumnIndex, dgvr.Index))
+                Me.SetCurrentCellInPlace(Me.Item(nFirstColumnIndex, dgvr.Index))
                 Return
             End If
         Next
@@ -413,7 +413,7 @@ Public Class AnnualViewerGrid
             ' now put a checkbox in the middle
             Dim nOverSize As Integer = 1
 
-            Dim br As Color = GetColorByThresholdValue(e)
+            Dim clrCheckBack As Color = GetColorByThresholdValue(e)
 
             If m_CurZoomStep >= ZOOM_STEP_NOT_ZOOMED Then
                 ' The checkmark is inset by one pixel on each side so the grid lines stay visible.
@@ -421,7 +421,7 @@ Public Class AnnualViewerGrid
                     e.CellBounds.Width - (2 * nOverSize), e.CellBounds.Height - (2 * nOverSize))
 
                 ControlPaint.DrawMenuGlyph(e.Graphics, rectCheckbox, System.Windows.Forms.MenuGlyph.Checkmark,
-                    Color.Black, br)
+                    Color.Black, clrCheckBack)
             End If
 
         End If

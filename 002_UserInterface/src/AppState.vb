@@ -982,7 +982,7 @@ Public Class AppState
     ''' Returns 0 when the data instance is not found or its IndicatorID cannot be converted.
     ''' The name and description lookups then search for indicator 0.
     ''' </summary>
-    Private Function GetIndictorByDataInstanceID(ByVal dataInstanceID As Integer) As Integer
+    Private Function GetIndicatorIDByDataInstanceID(ByVal dataInstanceID As Integer) As Integer
         Dim indicatorID As Integer
 
         Try
@@ -1024,7 +1024,7 @@ Public Class AppState
     Public Function GetIndicatorNameByDataInstanceID(ByVal dataInstanceID As Integer) As String
         Dim s As String
         Try
-            Dim indicatorID As Integer = GetIndictorByDataInstanceID(dataInstanceID)
+            Dim indicatorID As Integer = GetIndicatorIDByDataInstanceID(dataInstanceID)
             s = GetIndicatorName(indicatorID)
         Catch ex As Exception
             s = ""
@@ -1036,7 +1036,7 @@ Public Class AppState
     Public Function GetIndicatorDescriptionByDataInstanceID(ByVal dataInstanceID As Integer) As String
         Dim s As String
         Try
-            Dim indicatorID As Integer = GetIndictorByDataInstanceID(dataInstanceID)
+            Dim indicatorID As Integer = GetIndicatorIDByDataInstanceID(dataInstanceID)
             s = GetIndicatorDescription(indicatorID)
         Catch ex As Exception
             s = ""
@@ -1646,19 +1646,19 @@ Public Class AppState
         Next
 
         ' Set years before/after the start/end years of output data.
-        Dim nY1 As Integer
-        Dim nY2 As Integer
+        Dim nWaterYearStart As Integer
+        Dim nWaterYearEnd As Integer
         For Each dr As DataRow In m_dtBaseAnnualData.Rows
             ' Separator rows carry no water-year range, and converting their null
             ' WaterYearStart to Integer would fail.
             If CBool(dr("ScenarioSeparator")) Then Continue For
-            nY1 = dr("WaterYearStart")
-            nY2 = dr("WaterYearEnd")
+            nWaterYearStart = dr("WaterYearStart")
+            nWaterYearEnd = dr("WaterYearEnd")
             For nYear = g_AppState.OutputDataYearMin To g_AppState.OutputDataYearMax
                 ' This pass runs after the colour pass, so a year outside the run's water-year
                 ' span becomes -2222 even where a colour was stored. Example: water years 1995
                 ' to 2000 with output years 1990 to 2005 mark 1990-1994 and 2001-2005.
-                If nYear < nY1 Or nYear > nY2 Then
+                If nYear < nWaterYearStart Or nYear > nWaterYearEnd Then
                     dr(nYear.ToString) = -2222
                 End If
             Next

@@ -7,8 +7,8 @@ Friend MustInherit Class BaseEcoRegionTreeNode
 
     Private m_EcoRegionID As Integer
 
-    Public Sub New(ByVal runID As Integer, ByVal scenarioID As Integer, ecoRegionID As Integer, ByVal ecoRegionName As String, ByVal ecoRegionDisplayName As String, ByVal ecoRegionDescription As String)
-        MyBase.New(runID, scenarioID, ecoRegionName, ecoRegionDisplayName, ecoRegionDescription)
+    Public Sub New(ByVal runID As Integer, ByVal scenarioID As Integer, ecoRegionID As Integer, ByVal nodeName As String, ByVal displayName As String, ByVal description As String)
+        MyBase.New(runID, scenarioID, nodeName, displayName, description)
         m_EcoRegionID = ecoRegionID
     End Sub
 

@@ -193,15 +193,15 @@ Public Class DataReviewControl
         Me.m_IsLoading = True
         Try
 
-        Dim sufaceDt As Data.DataTable
+        Dim dtReviewInfo As Data.DataTable
 
-        sufaceDt = g_AppState.DataMaster.oSQL.MakeDataTable(Data.CommandType.StoredProcedure, _
+        dtReviewInfo = g_AppState.DataMaster.oSQL.MakeDataTable(Data.CommandType.StoredProcedure, _
                                                             "spUIGetReviewInfo", "ReviewInfo", _
                                                             "@InReviewID^" + Me.m_ReviewID.ToString())
 
         ' Expects at least one row. An unknown review ID throws here, and a DBNull in any column
         ' read below fails the CInt or CDate.
-        Dim mainData As DataRow = sufaceDt.Rows(0)
+        Dim mainData As DataRow = dtReviewInfo.Rows(0)
 
         SetTextboxText(Me.TextBoxSubject, mainData, "Subject")
         SetTextboxText(Me.TextBoxComments, mainData, "Comments")

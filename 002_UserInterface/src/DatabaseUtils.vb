@@ -12,7 +12,7 @@ Public Module DatabaseUtils
     ''' </summary>
     Public Sub DownloadVarbinaryFromSQLDB(ByVal sDestFileName As String, ByVal SQLCmd As SqlCommand)
 
-        Dim bConnectionIsClosed As Boolean = False
+        Dim bOpenedHere As Boolean = False
         Dim ALine() As Byte
         Dim LineLen As Integer
         Dim OutFile As FileStream = Nothing
@@ -21,7 +21,7 @@ Public Module DatabaseUtils
         'Open the cmd object
         If SQLCmd.Connection.State = ConnectionState.Closed Then
             SQLCmd.Connection.Open()
-            bConnectionIsClosed = True
+            bOpenedHere = True
         End If
 
         'Read in the media chunk by chunk
@@ -52,7 +52,7 @@ Public Module DatabaseUtils
             If (Not OutFile Is Nothing) Then OutFile.Close()
             If (Not RDR Is Nothing) Then RDR.Close()
             'Close the cmd object
-            If bConnectionIsClosed Then SQLCmd.Connection.Close()
+            If bOpenedHere Then SQLCmd.Connection.Close()
         End Try
 
     End Sub

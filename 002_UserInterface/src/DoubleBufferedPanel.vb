@@ -6,9 +6,9 @@ Class DoubleBufferedPanel
     Protected Overrides ReadOnly Property CreateParams() As CreateParams
 
         Get
-            Dim paramemeters As CreateParams = MyBase.CreateParams
-            paramemeters.ExStyle = paramemeters.ExStyle Or WS_EX_COMPOSITED
-            Return paramemeters
+            Dim cp As CreateParams = MyBase.CreateParams
+            cp.ExStyle = cp.ExStyle Or WS_EX_COMPOSITED
+            Return cp
         End Get
     End Property
 End Class

@@ -695,8 +695,8 @@ Public Class EFTDocument
 
   Private Sub XMLWriteViewerWindowBounds(ByVal Viewer As EFTViewer, ByVal Writer As Xml.XmlTextWriter)
 
-    Dim bMinimized As String
-    Dim bRestoreBounds As String
+    Dim sMinimized As String
+    Dim sRestoreBounds As String
 
     Dim ViewerForm As EFTViewerForm = GetViewerForm(Viewer.Name)
 
@@ -704,13 +704,13 @@ Public Class EFTDocument
     Dim nBoundsY As Integer = -1
     Dim nBoundsWidth As Integer = -1
     Dim nBoundsHeight As Integer = -1
-    bRestoreBounds = "False"
-    bMinimized = "False"
+    sRestoreBounds = "False"
+    sMinimized = "False"
 
     'write out the bounds - only if we are in normal or minimized state.
     If ViewerForm.WindowState = FormWindowState.Normal _
     Or ViewerForm.WindowState = FormWindowState.Minimized Then
-      bRestoreBounds = "True"
+      sRestoreBounds = "True"
       nBoundsX = ViewerForm.NormalBounds.X
       nBoundsY = ViewerForm.NormalBounds.Y
       nBoundsWidth = ViewerForm.NormalBounds.Width
@@ -718,12 +718,12 @@ Public Class EFTDocument
       ' A minimized window still records its normal bounds, so it can be restored at that size
       ' later.
       If ViewerForm.WindowState = FormWindowState.Minimized Then
-        bMinimized = "True"
+        sMinimized = "True"
       End If
     End If
 
-    Writer.WriteElementString(EFT_DOCUMENT_VIEWER_ELEMENT_RESTORE_BOUNDS, bRestoreBounds)
-    Writer.WriteElementString(EFT_DOCUMENT_VIEWER_ELEMENT_MINIMIZED, bMinimized)
+    Writer.WriteElementString(EFT_DOCUMENT_VIEWER_ELEMENT_RESTORE_BOUNDS, sRestoreBounds)
+    Writer.WriteElementString(EFT_DOCUMENT_VIEWER_ELEMENT_MINIMIZED, sMinimized)
     Writer.WriteElementString(EFT_DOCUMENT_VIEWER_ELEMENT_BOUNDS_X, CStr(nBoundsX))
     Writer.WriteElementString(EFT_DOCUMENT_VIEWER_ELEMENT_BOUNDS_Y, CStr(nBoundsY))
     Writer.WriteElementString(EFT_DOCUMENT_VIEWER_ELEMENT_BOUNDS_WIDTH, CStr(nBoundsWidth))
@@ -859,12 +859,12 @@ Public Class EFTDocument
     Dim ReportsNode As Xml.XmlNode = FindReportsXMLNode(ContentNode)
 
     'load
-    XLMLoadViewers(ViewersNode)
+    XMLLoadViewers(ViewersNode)
     XMLLoadReportSelections(ReportsNode)
 
   End Sub
 
-  Private Sub XLMLoadViewers(ByVal ViewersNode As Xml.XmlNode)
+  Private Sub XMLLoadViewers(ByVal ViewersNode As Xml.XmlNode)
 
     For Each node As Xml.XmlNode In ViewersNode.ChildNodes
       XMLLoadViewerNode(node)

@@ -195,14 +195,14 @@ Public Class EFTViewer
     ''' </summary>
     Public Function GetRunChoices() As Dictionary(Of Integer, Boolean)
 
-        Dim dtRunChoices As New Dictionary(Of Integer, Boolean)
+        Dim dictRunChoices As New Dictionary(Of Integer, Boolean)
         For Each row As DataRow In RunsTable.Rows
             If CBool(row.Item("RunSelected")) = True Then
-                dtRunChoices.Add(CInt(row.Item("RunID")), True)
+                dictRunChoices.Add(CInt(row.Item("RunID")), True)
             End If
         Next
 
-        Return dtRunChoices
+        Return dictRunChoices
 
     End Function
 
@@ -212,14 +212,14 @@ Public Class EFTViewer
     ''' </summary>
     Public Function GetIndicatorChoices() As Dictionary(Of Integer, Boolean)
 
-        Dim dtIndicatorChoices As New Dictionary(Of Integer, Boolean)
+        Dim dictIndicatorChoices As New Dictionary(Of Integer, Boolean)
         For Each row As DataRow In IndicatorsTable.Rows
             If CBool(row.Item("IndicatorSelected")) = True Then
-                dtIndicatorChoices.Add(CInt(row.Item("IndicatorID")), True)
+                dictIndicatorChoices.Add(CInt(row.Item("IndicatorID")), True)
             End If
         Next
 
-        Return dtIndicatorChoices
+        Return dictIndicatorChoices
 
     End Function
 
@@ -246,11 +246,8 @@ Public Class EFTViewer
         Return False
     End Function
 
-    ''' <summary>
-    ''' Checks the years table even though the name says date.
-    ''' </summary>
-    Public Function AtLeastOneDate() As Boolean
-        'returns true if at least one date has been selected
+    Public Function AtLeastOneYear() As Boolean
+        'returns true if at least one year has been selected
         For Each drYearChoices As DataRow In m_dtYears.Rows
             If CBool(drYearChoices.Item("YearSelected")) = True Then
                 Return True
@@ -272,7 +269,7 @@ Public Class EFTViewer
         If AtLeastOneIndicator() = False Then
             Return False
         End If
-        If AtLeastOneDate() = False Then
+        If AtLeastOneYear() = False Then
             Return False
         End If
         Return True

@@ -432,14 +432,14 @@ Public Class EFTViewerForm
         Next
 
         ' Determine if data is complete for all selected criteria (only works when all selected criteria are loaded)
-        Dim ts As Integer = 1
-        Dim n As Integer = 3
-        Dim np As Integer = 2
+        Dim nGood As Integer = 1
+        Dim nBad As Integer = 3
+        Dim nWorrisome As Integer = 2
         Dim yearColumn As DataColumn
         Dim cellValue As Integer
-        Dim nTSCount As Integer
-        Dim nN_PLUSCount As Integer
-        Dim nNONECount As Integer
+        Dim nWorrisomeCount As Integer
+        Dim nGoodCount As Integer
+        Dim nBadCount As Integer
         Dim bAllDataShown As Boolean
 
         For Each rowColorData As DataRow In Me.Viewer.ColorDataTable.Rows
@@ -450,9 +450,9 @@ Public Class EFTViewerForm
             If CBool(rowColorData("ScenarioSeparator")) Then Continue For
 
             bAllDataShown = True
-            nTSCount = 0
-            nN_PLUSCount = 0
-            nNONECount = 0
+            nWorrisomeCount = 0
+            nGoodCount = 0
+            nBadCount = 0
 
 
             ' Every year from OutputDataYearMin to OutputDataYearMax is read, not just the
@@ -461,18 +461,18 @@ Public Class EFTViewerForm
                 yearColumn = Me.Viewer.ColorDataTable.Columns(nYear.ToString)
                 cellValue = CInt(rowColorData(yearColumn))
 
-                ' Only cells holding ts, np or n are counted. Such a cell in a selected year adds
-                ' to one counter, and in an unselected year it clears bAllDataShown instead. ts
-                ' adds to nN_PLUSCount and np adds to nTSCount, which feeds ThresholdGood and
-                ' leaves nTSCount in the worrisome remainder.
-                If cellValue = ts Or cellValue = np Or cellValue = n Then
+                ' Only cells holding nGood, nWorrisome or nBad are counted. Such a cell in a
+                ' selected year adds to its counter, and in an unselected year it clears
+                ' bAllDataShown instead. nWorrisomeCount only adds to the total, because the
+                ' worrisome share is the remainder.
+                If cellValue = nGood Or cellValue = nWorrisome Or cellValue = nBad Then
                     If yearSelectionMap.ContainsKey(nYear) Then
-                        If cellValue = ts Then
-                            nN_PLUSCount = nN_PLUSCount + 1
-                        ElseIf cellValue = np Then
-                            nTSCount = nTSCount + 1
-                        ElseIf cellValue = n Then
-                            nNONECount = nNONECount + 1
+                        If cellValue = nGood Then
+                            nGoodCount = nGoodCount + 1
+                        ElseIf cellValue = nWorrisome Then
+                            nWorrisomeCount = nWorrisomeCount + 1
+                        ElseIf cellValue = nBad Then
+                            nBadCount = nBadCount + 1
                         End If
                     Else
                         bAllDataShown = False
@@ -490,7 +490,7 @@ Public Class EFTViewerForm
                 rowColorData("AllDataShownImage") = My.Resources.Warning16x16
             End If
 
-            Dim nTotal As Integer = nNONECount + nN_PLUSCount + nTSCount
+            Dim nTotal As Integer = nBadCount + nGoodCount + nWorrisomeCount
             Dim nThresholdGood As Integer = 0
             Dim nThresholdBad As Integer = 0
             Dim nThresholdWorrisome As Integer = 0
@@ -499,8 +499,8 @@ Public Class EFTViewerForm
             ' gives total 3, good 33, bad 33, worrisome 34. With 1 good out of 8, 12.5 rounds to
             ' 12. A row with no counted cells keeps all three at zero.
             If nTotal <> 0 Then
-                nThresholdGood = CInt(nN_PLUSCount / nTotal * 100)
-                nThresholdBad = CInt(nNONECount / nTotal * 100)
+                nThresholdGood = CInt(nGoodCount / nTotal * 100)
+                nThresholdBad = CInt(nBadCount / nTotal * 100)
                 nThresholdWorrisome = 100 - (nThresholdGood + nThresholdBad)
             End If
 

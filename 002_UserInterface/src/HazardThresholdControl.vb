@@ -141,39 +141,39 @@ Public Class HazardThresholdControl
         End If
 
         Try
-            Dim strUpdate As New SqlCommand("spUIUpdateHazardThresholds", myConn)
-            strUpdate.CommandType = CommandType.StoredProcedure
+            Dim cmdUpdate As New SqlCommand("spUIUpdateHazardThresholds", myConn)
+            cmdUpdate.CommandType = CommandType.StoredProcedure
 
-            strUpdate.Parameters.Add(New SqlParameter("@InHazardThresholdsID", m_HazardThresholdsID))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InHazardThresholdsID", m_HazardThresholdsID))
 
             ' A blank value cell is sent as DBNull. Any other value is sent as trimmed text, and
             ' the stored procedure converts it to the column type.
-            strUpdate.Parameters.Add(New SqlParameter("@InDayGoodOk", GetTransitionInfoGridRowValue("DayGoodOk")))
-            strUpdate.Parameters.Add(New SqlParameter("@InDayOkBad", GetTransitionInfoGridRowValue("DayOkBad")))
-            strUpdate.Parameters.Add(New SqlParameter("@InGoodOkTransValue", GetTransitionInfoGridRowValue("GoodOkTransValue")))
-            strUpdate.Parameters.Add(New SqlParameter("@InOkBadTransValue", GetTransitionInfoGridRowValue("OkBadTransValue")))
-            strUpdate.Parameters.Add(New SqlParameter("@InTransNumStDev", GetTransitionInfoGridRowValue("TransNumStDev")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InDayGoodOk", GetTransitionInfoGridRowValue("DayGoodOk")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InDayOkBad", GetTransitionInfoGridRowValue("DayOkBad")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InGoodOkTransValue", GetTransitionInfoGridRowValue("GoodOkTransValue")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InOkBadTransValue", GetTransitionInfoGridRowValue("OkBadTransValue")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InTransNumStDev", GetTransitionInfoGridRowValue("TransNumStDev")))
 
-            strUpdate.Parameters.Add(New SqlParameter("@InARollGoodCountAssignGood", GetAnnualRollupGridRowValue("ARollGoodCountAssignGood")))
-            strUpdate.Parameters.Add(New SqlParameter("@InARollGoodCountAssignOK", GetAnnualRollupGridRowValue("ARollGoodCountAssignOK")))
-            strUpdate.Parameters.Add(New SqlParameter("@InARollGoodCountAssignBad", GetAnnualRollupGridRowValue("ARollGoodCountAssignBad")))
-            strUpdate.Parameters.Add(New SqlParameter("@InARollOKCountAssignGood", GetAnnualRollupGridRowValue("ARollOKCountAssignGood")))
-            strUpdate.Parameters.Add(New SqlParameter("@InARollOKCountAssignOK", GetAnnualRollupGridRowValue("ARollOKCountAssignOK")))
-            strUpdate.Parameters.Add(New SqlParameter("@InARollOKCountAssignBad", GetAnnualRollupGridRowValue("ARollOKCountAssignBad")))
-            strUpdate.Parameters.Add(New SqlParameter("@InARollBadCountAssignGood", GetAnnualRollupGridRowValue("ARollBadCountAssignGood")))
-            strUpdate.Parameters.Add(New SqlParameter("@InARollBadCountAssignOK", GetAnnualRollupGridRowValue("ARollBadCountAssignOK")))
-            strUpdate.Parameters.Add(New SqlParameter("@InARollBadCountAssignBad", GetAnnualRollupGridRowValue("ARollBadCountAssignBad")))
-            strUpdate.Parameters.Add(New SqlParameter("@InARollGoodOkTransValue", GetAnnualRollupGridRowValue("ARollGoodOkTransValue")))
-            strUpdate.Parameters.Add(New SqlParameter("@InARollOkBadTransValue", GetAnnualRollupGridRowValue("ARollOkBadTransValue")))
-            strUpdate.Parameters.Add(New SqlParameter("@InARollNumStDev", GetAnnualRollupGridRowValue("ARollNumStDev")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InARollGoodCountAssignGood", GetAnnualRollupGridRowValue("ARollGoodCountAssignGood")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InARollGoodCountAssignOK", GetAnnualRollupGridRowValue("ARollGoodCountAssignOK")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InARollGoodCountAssignBad", GetAnnualRollupGridRowValue("ARollGoodCountAssignBad")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InARollOKCountAssignGood", GetAnnualRollupGridRowValue("ARollOKCountAssignGood")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InARollOKCountAssignOK", GetAnnualRollupGridRowValue("ARollOKCountAssignOK")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InARollOKCountAssignBad", GetAnnualRollupGridRowValue("ARollOKCountAssignBad")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InARollBadCountAssignGood", GetAnnualRollupGridRowValue("ARollBadCountAssignGood")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InARollBadCountAssignOK", GetAnnualRollupGridRowValue("ARollBadCountAssignOK")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InARollBadCountAssignBad", GetAnnualRollupGridRowValue("ARollBadCountAssignBad")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InARollGoodOkTransValue", GetAnnualRollupGridRowValue("ARollGoodOkTransValue")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InARollOkBadTransValue", GetAnnualRollupGridRowValue("ARollOkBadTransValue")))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InARollNumStDev", GetAnnualRollupGridRowValue("ARollNumStDev")))
 
             ' Text box values are sent as they are, so an empty box is saved as an empty string,
             ' not NULL.
-            strUpdate.Parameters.Add(New SqlParameter("@InPrecedenceDescr", TextBoxPrecedenceDescription.Text))
-            strUpdate.Parameters.Add(New SqlParameter("@InGoodYearsWere", TextBoxGoodYears.Text))
-            strUpdate.Parameters.Add(New SqlParameter("@InBadYearsWere", TextBoxBadYears.Text))
-            strUpdate.Parameters.Add(New SqlParameter("@InNote", TextBoxNote.Text))
-            strUpdate.ExecuteNonQuery()
+            cmdUpdate.Parameters.Add(New SqlParameter("@InPrecedenceDescr", TextBoxPrecedenceDescription.Text))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InGoodYearsWere", TextBoxGoodYears.Text))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InBadYearsWere", TextBoxBadYears.Text))
+            cmdUpdate.Parameters.Add(New SqlParameter("@InNote", TextBoxNote.Text))
+            cmdUpdate.ExecuteNonQuery()
 
             ' HasChanges is cleared only after the update and the change announcement both
             ' succeed. If either throws, the edits stay flagged.

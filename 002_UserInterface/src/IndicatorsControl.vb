@@ -163,14 +163,14 @@ Public Class IndicatorsControl
     ''' Matches the grid row's IndicatorID against each scenario detail row; an empty view gives
     ''' False.
     ''' </summary>
-    Private Function IsIndicatorForScenario(ByVal dvInd As DataView, ByVal drv As DataGridViewRow) As Boolean
+    Private Function IsIndicatorForScenario(ByVal dvInd As DataView, ByVal dgvRow As DataGridViewRow) As Boolean
         For Each drowInd As DataRowView In dvInd
             Dim drow As DataRow = drowInd.Row
             ' Get the related indicator id
-            Dim currentEcoRegionDisplayID As Integer = CInt(drow("IndicatorID"))
-            Dim indicatorId As Integer = CInt(drv.Cells("IndicatorID").Value)
+            Dim rowIndicatorID As Integer = CInt(drow("IndicatorID"))
+            Dim indicatorId As Integer = CInt(dgvRow.Cells("IndicatorID").Value)
 
-            If currentEcoRegionDisplayID = indicatorId Then
+            If rowIndicatorID = indicatorId Then
                 Return True
             End If
         Next

@@ -899,7 +899,7 @@ Public Class MainWindowForm
     End Sub
 
     ' Toggles the edit mode of the active scenario details form
-    Public Sub OnEditScenarioDetailsAndPreferences()
+    Public Sub OnToggleScenarioDetailsEditMode()
         ' DirectCast throws unless the active child is a ScenarioDetailsForm. The menu item is
         ' enabled only in that case, by EnableEditScenarioDetails and OnEditMenuOpening.
         Dim f = DirectCast(Me.ActiveMdiChild, ScenarioDetailsForm)
@@ -1307,7 +1307,7 @@ Public Class MainWindowForm
     End Sub
 
     Private Sub MenuEditScenarioDetailsAndReviews_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuEditScenarioDetails.Click
-        Call OnEditScenarioDetailsAndPreferences()
+        Call OnToggleScenarioDetailsEditMode()
     End Sub
 
     Private Sub MenuShowToolbar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewToolbar.Click

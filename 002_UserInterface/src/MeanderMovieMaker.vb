@@ -7,8 +7,8 @@ Public Class MeanderMovieMaker
     Private m_bMovieLoaded As Boolean = False
     Private m_bMoviePlaying As Boolean = False
     Private m_bMoviePaused As Boolean = False
-    Private m_nOldScenID As Integer = -1
-    Private m_nOldSegmentID As Integer = -1
+    Private m_nOldScenIndex As Integer = -1
+    Private m_nOldSegmentIndex As Integer = -1
 
 #Region "Form Handlers"
     Private Sub MeanderMovieMaker_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -88,21 +88,21 @@ Public Class MeanderMovieMaker
     Private Sub ChangeScenarioIndex()
         ' Setting SelectedIndex from code also raises this event. Comparing against the stored
         ' index skips work when nothing changed.
-        If cmbScenarios.SelectedIndex = m_nOldScenID Then Exit Sub
+        If cmbScenarios.SelectedIndex = m_nOldScenIndex Then Exit Sub
         StopMovie()
         ResetPlayer()
         ' LoadSegmentData selects segment 0, which raises ChangeSegmentIndex and resets the player
         ' again.
         LoadSegmentData()
-        m_nOldScenID = cmbScenarios.SelectedIndex
+        m_nOldScenIndex = cmbScenarios.SelectedIndex
     End Sub
 
     Private Sub ChangeSegmentIndex()
         ' Changing the segment only clears the player, and the next Start loads the new movie.
-        If cmbSegments.SelectedIndex = m_nOldSegmentID Then Exit Sub
+        If cmbSegments.SelectedIndex = m_nOldSegmentIndex Then Exit Sub
         StopMovie()
         ResetPlayer()
-        m_nOldSegmentID = cmbSegments.SelectedIndex
+        m_nOldSegmentIndex = cmbSegments.SelectedIndex
     End Sub
 
     Private Sub DoRewind()
@@ -150,12 +150,12 @@ Public Class MeanderMovieMaker
     Private Function LoadSegmentData() As Boolean
         cmbSegments.Items.Clear()
         'Get the selected scenario
-        Dim m_cmbScenComboItem As MMComboItem = CType(Me.cmbScenarios.Items.Item(cmbScenarios.SelectedIndex), MMComboItem)
+        Dim scenComboItem As MMComboItem = CType(Me.cmbScenarios.Items.Item(cmbScenarios.SelectedIndex), MMComboItem)
         Dim bContinue As Boolean = True
         Dim ds As DataSet = Nothing
         Try
             ' Parameters are passed as name^value, with pairs separated by "|" as in LoadMovie.
-            ds = g_AppState.DataMaster.oSQL.CreateDataSet(CommandType.StoredProcedure, "spUIGetMSLocations", "MSLocations", "@InDataInstanceID^" & m_cmbScenComboItem.m_nID.ToString)
+            ds = g_AppState.DataMaster.oSQL.CreateDataSet(CommandType.StoredProcedure, "spUIGetMSLocations", "MSLocations", "@InDataInstanceID^" & scenComboItem.m_nID.ToString)
         Catch ex As Exception
             ErrorHandling.UIHandleException(ex, System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod.Name, False)
             bContinue = False
@@ -208,7 +208,7 @@ Public Class MeanderMovieMaker
     End Function
 
     Private Sub PrepareMovieImage(ByVal dr As DataRow)
-        Dim bContinue As Boolean
+        Dim bNoImageData As Boolean
         Dim bmpImg As Bitmap
         Dim datFrameDate As DateTime
 
@@ -240,8 +240,8 @@ Public Class MeanderMovieMaker
         Dim fInfo As New System.IO.FileInfo(strOutputFileName)
         ' A zero-length file means the download gave no bytes for this row, so the placeholder
         ' image is used instead of opening the file.
-        bContinue = (0 = fInfo.Length)
-        If bContinue Then
+        bNoImageData = (0 = fInfo.Length)
+        If bNoImageData Then
             bmpImg = My.Resources.noimageavailable
         Else
             'Create image object
@@ -266,11 +266,11 @@ Public Class MeanderMovieMaker
 
     Private Sub LoadMovie()
         'Get the selected scenario
-        Dim m_cmbScenComboItem As MMComboItem = CType(Me.cmbScenarios.Items.Item(cmbScenarios.SelectedIndex), MMComboItem)
+        Dim scenComboItem As MMComboItem = CType(Me.cmbScenarios.Items.Item(cmbScenarios.SelectedIndex), MMComboItem)
         'Get the selected segment
-        Dim m_cmbSegComboItem As MMComboItem = CType(Me.cmbSegments.Items.Item(cmbSegments.SelectedIndex), MMComboItem)
+        Dim segComboItem As MMComboItem = CType(Me.cmbSegments.Items.Item(cmbSegments.SelectedIndex), MMComboItem)
         'Load the Meander data into the dataset
-        m_dsMovieData = g_AppState.DataMaster.oSQL.CreateDataSet(CommandType.StoredProcedure, "spUIGetMeanderVisualizationData", "MVData", "@InDataInstanceID^" & m_cmbScenComboItem.m_nID.ToString & "|@InLocationID^" & m_cmbSegComboItem.m_nID.ToString)
+        m_dsMovieData = g_AppState.DataMaster.oSQL.CreateDataSet(CommandType.StoredProcedure, "spUIGetMeanderVisualizationData", "MVData", "@InDataInstanceID^" & scenComboItem.m_nID.ToString & "|@InLocationID^" & segComboItem.m_nID.ToString)
 
         ' This runs after the query, so if the query throws, the previous frames are still held.
         ResetPlayerState()

@@ -296,7 +296,7 @@ Public Class ModelSettingsTreeView
             _PMPhysicalData = InternalGlobals.g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "[spUIGetPMPhysicalNeeds]", "PMPhysicalNeeds", "")
             Dim dt_IndicatorGroup As DataTable = InternalGlobals.g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "spUIGetIndicatorGroups", "IndicatorGroups", "")
             _PMDependencies = InternalGlobals.g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "spUIGetPMDependencies", "PMDependencies", "")
-            Dim pmavailbale As List(Of Integer) = GetPMsAvailable()
+            Dim pmAvailable As List(Of Integer) = GetPMsAvailable()
 
             ' Initialize to saved data
             Dim pmList_ As String = My.Settings.IncludedPMs
@@ -369,7 +369,7 @@ Public Class ModelSettingsTreeView
                         AlternateName = IndicatorRow("AlternateName")
                         IndicatorID = IndicatorRow("IndicatorID")
 
-                        If pmavailbale.Contains(IndicatorID) Then
+                        If pmAvailable.Contains(IndicatorID) Then
                             Dim CombinedIndicatorName As String = AlternateName & " - " & IndicatorName
                             Dim IndicatorNode As New IndicatorNodeClass(CombinedIndicatorName, IndicatorID)
                             GroupNode.Nodes.Add(IndicatorNode)

@@ -509,19 +509,19 @@ Public Class ReportDefinition
     Dim nTableOffset As Integer
     Dim nTargetCol As Integer
     Dim nTargetRow As Integer
-    Dim nTargetSheet As String
+    Dim sTargetSheet As String
     Dim tmpTable As DataTable
 
     For Each row As DataRow In dsQueries.Tables(0).Rows
       dsData = GetDataSetForQuery(row)
-      nTargetSheet = CStr(row("XLTargetSheet"))
+      sTargetSheet = CStr(row("XLTargetSheet"))
       nTargetCol = CInt(row("XLTargetCol"))
       nTargetRow = CInt(row("XLTargetRow"))
 
 
       nTableOffset = 0
       For Each tmpTable In dsData.Tables
-        ExportTableToExcel(tmpTable, nTargetSheet, nTargetCol + nTableOffset, nTargetRow)
+        ExportTableToExcel(tmpTable, sTargetSheet, nTargetCol + nTableOffset, nTargetRow)
         ' Tables from a single procedure sit side by side with one blank column between them.
         ' Example: anchor column 2 with a 3-column first table puts the next table at column 6, in
         ' the same row.

@@ -27,9 +27,9 @@ Public Class RollupViewerGrid
     Public Sub UpdateUIForNewState()
         Dim cm As DataGridViewColumn
         Dim cb As DataGridViewColumn
-        Dim p1 As DataGridViewColumn        'poor
-        Dim p2 As DataGridViewColumn        'good
-        Dim p3 As DataGridViewColumn        'worrisome
+        Dim colPoor As DataGridViewColumn        'poor
+        Dim colGood As DataGridViewColumn        'good
+        Dim colWorrisome As DataGridViewColumn        'worrisome
         Dim st As DataGridViewColumn
         Dim yr As DataGridViewColumn
         Dim r As DataRow
@@ -62,32 +62,32 @@ Public Class RollupViewerGrid
         cb.FillWeight = 100
         ' The three percentage columns are fixed at PERCENT_COLUMN_WIDTH and cannot be resized, so
         ' the Fill colour bar takes all remaining width.
-        p1 = Me.Columns("ThresholdBad")
-        p1.Visible = True
-        p1.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-        p1.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
-        p1.HeaderText = "% Poor"
-        p1.Width = PERCENT_COLUMN_WIDTH
-        p1.MinimumWidth = PERCENT_COLUMN_WIDTH
-        p1.Resizable = DataGridViewTriState.False
+        colPoor = Me.Columns("ThresholdBad")
+        colPoor.Visible = True
+        colPoor.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+        colPoor.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
+        colPoor.HeaderText = "% Poor"
+        colPoor.Width = PERCENT_COLUMN_WIDTH
+        colPoor.MinimumWidth = PERCENT_COLUMN_WIDTH
+        colPoor.Resizable = DataGridViewTriState.False
 
-        p2 = Me.Columns("ThresholdGood")
-        p2.Visible = True
-        p2.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-        p2.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
-        p2.HeaderText = "% Good"
-        p2.Width = PERCENT_COLUMN_WIDTH
-        p2.MinimumWidth = PERCENT_COLUMN_WIDTH
-        p2.Resizable = DataGridViewTriState.False
+        colGood = Me.Columns("ThresholdGood")
+        colGood.Visible = True
+        colGood.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+        colGood.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
+        colGood.HeaderText = "% Good"
+        colGood.Width = PERCENT_COLUMN_WIDTH
+        colGood.MinimumWidth = PERCENT_COLUMN_WIDTH
+        colGood.Resizable = DataGridViewTriState.False
 
-        p3 = Me.Columns("ThresholdWorrisome")
-        p3.Visible = True
-        p3.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-        p3.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
-        p3.HeaderText = "% Worrisome"
-        p3.Width = PERCENT_COLUMN_WIDTH
-        p3.MinimumWidth = PERCENT_COLUMN_WIDTH
-        p3.Resizable = DataGridViewTriState.False
+        colWorrisome = Me.Columns("ThresholdWorrisome")
+        colWorrisome.Visible = True
+        colWorrisome.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+        colWorrisome.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
+        colWorrisome.HeaderText = "% Worrisome"
+        colWorrisome.Width = PERCENT_COLUMN_WIDTH
+        colWorrisome.MinimumWidth = PERCENT_COLUMN_WIDTH
+        colWorrisome.Resizable = DataGridViewTriState.False
 
         ' The boolean column stays hidden and its image column is shown instead; the tooltip still
         ' reads the boolean.
@@ -149,7 +149,7 @@ Public Class RollupViewerGrid
         Dim sc_nm, ind_nm As String
         Dim rt As XLReportType
         Dim ThisRow() As DataRow
-        Dim yr_id1 As Integer
+        Dim nReportID As Integer
         Dim irow As DataRow
         Dim arep As ReportDefinition
 
@@ -186,9 +186,9 @@ Public Class RollupViewerGrid
             For Each rt In theTypes
                 drRepData = InternalGlobals.g_AppState.GetAvailableIndicatorReports(rt, ind)
                 For Each irow In drRepData
-                    yr_id1 = CType(irow("XLReportID"), Integer)
-                    If Me.Document.IsReportSelected(rt, ind, yr_id1) Then
-                        arep = New ReportDefinition(rt, yr_id1, run_id, scen, sc_nm, ind, ind_nm, yrst, yren)
+                    nReportID = CType(irow("XLReportID"), Integer)
+                    If Me.Document.IsReportSelected(rt, ind, nReportID) Then
+                        arep = New ReportDefinition(rt, nReportID, run_id, scen, sc_nm, ind, ind_nm, yrst, yren)
                         lstReportDefinitions.Add(arep)
                     End If
                 Next
@@ -198,11 +198,11 @@ Public Class RollupViewerGrid
             rtypes.Add(XLReportType.RollupDiagnostic)
             ThisRow = InternalGlobals.g_AppState.GetAvailableDiagnosticReports(rtypes, reg)
             For Each ThisReportRow As DataRow In ThisRow
-                yr_id1 = CType(ThisReportRow("XLReportID"), Integer)
+                nReportID = CType(ThisReportRow("XLReportID"), Integer)
                 ' Diagnostic selections are keyed with indicator -1, the same value given to the
                 ' ReportDefinition.
-                If Me.Document.IsReportSelected(XLReportType.RollupDiagnostic, INDICATOR_NOT_APPLICABLE, yr_id1) Then
-                    arep = New ReportDefinition(XLReportType.RollupDiagnostic, yr_id1, run_id, scen, sc_nm, INDICATOR_NOT_APPLICABLE, "N/A", yrst, yren)
+                If Me.Document.IsReportSelected(XLReportType.RollupDiagnostic, INDICATOR_NOT_APPLICABLE, nReportID) Then
+                    arep = New ReportDefinition(XLReportType.RollupDiagnostic, nReportID, run_id, scen, sc_nm, INDICATOR_NOT_APPLICABLE, "N/A", yrst, yren)
                     lstReportDefinitions.Add(arep)
                 End If
             Next
@@ -287,11 +287,11 @@ Public Class RollupViewerGrid
     ''' so each must hold an integer.
     ''' </summary>
     Private Function AnyDataInRow(ByVal nRow As Integer) As Boolean
-        Dim t, tPoor, tWorrisome As Integer
-        t = CType(Me.Rows(nRow).Cells("ThresholdGood").Value.ToString, Integer)
+        Dim tGood, tPoor, tWorrisome As Integer
+        tGood = CType(Me.Rows(nRow).Cells("ThresholdGood").Value.ToString, Integer)
         tPoor = CType(Me.Rows(nRow).Cells("ThresholdBad").Value.ToString, Integer)
         tWorrisome = CType(Me.Rows(nRow).Cells("ThresholdWorrisome").Value.ToString, Integer)
-        If t = 0 And tPoor = 0 And tWorrisome = 0 Then
+        If tGood = 0 And tPoor = 0 And tWorrisome = 0 Then
             Return False
         Else
             Return True
@@ -303,15 +303,15 @@ Public Class RollupViewerGrid
     ''' keep the no-data colour.
     ''' </summary>
     Private Sub DrawPercentages(ByVal e As DataGridViewCellPaintingEventArgs)       'only needed here
-        Dim t As Integer
-        Dim t1 As Integer
+        Dim tGood As Integer
+        Dim tPoor As Integer
         Dim tWorrisome As Integer
-        t = CType(Me.Rows(e.RowIndex).Cells("ThresholdGood").Value.ToString, Integer)
+        tGood = CType(Me.Rows(e.RowIndex).Cells("ThresholdGood").Value.ToString, Integer)
         tWorrisome = CType(Me.Rows(e.RowIndex).Cells("ThresholdWorrisome").Value.ToString, Integer)
-        t1 = CType(Me.Rows(e.RowIndex).Cells("ThresholdBad").Value.ToString, Integer)
-        Dim wG As Integer = CType(((t * e.CellBounds.Width) / 100), Integer)
+        tPoor = CType(Me.Rows(e.RowIndex).Cells("ThresholdBad").Value.ToString, Integer)
+        Dim wG As Integer = CType(((tGood * e.CellBounds.Width) / 100), Integer)
         Dim wW As Integer = CType(((tWorrisome * e.CellBounds.Width) / 100), Integer)
-        Dim wB As Integer = CType(((t1 * e.CellBounds.Width) / 100), Integer)
+        Dim wB As Integer = CType(((tPoor * e.CellBounds.Width) / 100), Integer)
 
         Dim r2 As New Rectangle
         r2.Height = e.CellBounds.Height

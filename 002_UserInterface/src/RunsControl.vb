@@ -254,17 +254,17 @@ Public Class RunsControl
         End If
 
         Dim currentRow As DataGridViewRow
-        Dim iYear1, iYear2, iRunID As Integer
+        Dim iYearMin, iYearMax, iRunID As Integer
         currentRow = Me.RunsDataGrid.SelectedRows(0)
 
         'Update the highlights in the timeline control for the selected scenario
-        iYear1 = currentRow.Cells("YearMin").Value
+        iYearMin = currentRow.Cells("YearMin").Value
         ' YearMin, YearMax and RunID are hidden columns, but they are still bound and hold the
         ' row's values.
-        iYear2 = currentRow.Cells("YearMax").Value
+        iYearMax = currentRow.Cells("YearMax").Value
         iRunID = currentRow.Cells("RunID").Value
 
-        m_UCYearsCtrl.HighlightYearRange(iYear1, iYear2)
+        m_UCYearsCtrl.HighlightYearRange(iYearMin, iYearMax)
         m_UCIndicators.HighlightIndicatorsForRunID(iRunID)
 
     End Sub

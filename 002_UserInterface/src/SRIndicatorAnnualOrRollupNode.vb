@@ -32,15 +32,15 @@ Friend Class SRIndicatorAnnualOrRollupNode
         For Each dataRow As DataRow In rowArr
             Dim indicatorID As Integer = CInt(dataRow("IndicatorID"))
             Dim xlReportID As Integer = CInt(dataRow("XLReportID"))
-            Dim indicatorName As String = CStr(dataRow("XLReportName"))
-            Dim indicatorDescription As String = Nothing
+            Dim reportName As String = CStr(dataRow("XLReportName"))
+            Dim reportDescription As String = Nothing
             ' A null description is left as Nothing rather than passed to CStr.
             If dataRow("XLReportDescription") IsNot DBNull.Value Then
-                indicatorDescription = CStr(dataRow("XLReportDescription"))
+                reportDescription = CStr(dataRow("XLReportDescription"))
             End If
 
-            Dim indicatorNode = New SRReportNode(indicatorName, indicatorDescription, indicatorID, xlReportID, m_ReportType)
-            Me.Nodes.Add(indicatorNode)
+            Dim reportNode = New SRReportNode(reportName, reportDescription, indicatorID, xlReportID, m_ReportType)
+            Me.Nodes.Add(reportNode)
         Next dataRow
 
     End Sub

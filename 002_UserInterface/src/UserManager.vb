@@ -347,16 +347,16 @@ Public Class UserManager
         Dim sValue As String = UsersDataGrid.Rows(nRowIndex).Cells("UserName").Value.ToString
 
         '// Now verify that none of the other rows have this name
-        For Each dc As DataGridViewRow In UsersDataGrid.Rows
+        For Each row As DataGridViewRow In UsersDataGrid.Rows
             ' The comparison trims both names and ignores case, so " Admin" and "admin" clash.
             ' Both cells are marked red, and InputIsValid stops at the first duplicate pair.
-            If dc.Index <> nRowIndex Then
-                If Not ValueIsNullOrEmpty(dc.Index, "UserName") Then
+            If row.Index <> nRowIndex Then
+                If Not ValueIsNullOrEmpty(row.Index, "UserName") Then
                     Dim s1 As String = Trim(sValue)
-                    Dim s2 As String = Trim(dc.Cells("UserName").Value.ToString)
+                    Dim s2 As String = Trim(row.Cells("UserName").Value.ToString)
                     If String.Equals(s1, s2, StringComparison.InvariantCultureIgnoreCase) Then
                         UsersDataGrid.Rows(nRowIndex).Cells("UserName").Style.BackColor = Color.Red
-                        UsersDataGrid.Rows(dc.Index).Cells("UserName").Style.BackColor = Color.Red
+                        UsersDataGrid.Rows(row.Index).Cells("UserName").Style.BackColor = Color.Red
                         UsersDataGrid.CurrentCell = Nothing
                         Return False
                     End If

@@ -64,13 +64,13 @@ Public Class CacheManager
 
 			' Once over the limit, tiles are removed down to 75% of it, so a limit of 100,000,000
 			' gives a target of 75,000,000.
-			Dim MaxSize As Long = Me._MaxCacheSize * Me._CacheSizeTargetFraction
+			Dim TargetSize As Long = Me._MaxCacheSize * Me._CacheSizeTargetFraction
 			Dim ZoomLevel = Me.GetMaxZoomlevel()
 
 			' Deletes whole zoom levels from the highest down, stopping once under the target.
 			' Tiles in use are kept, so the target may not be reached.
 			For z As Integer = ZoomLevel To 1 Step -1
-				If dCacheSize < MaxSize Or Me._CachedTiles.Count = 0 Then
+				If dCacheSize < TargetSize Or Me._CachedTiles.Count = 0 Then
 					Exit For
 				Else
 					Me.DeleteTilesAtZoomlevel(z)

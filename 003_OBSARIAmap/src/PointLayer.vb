@@ -114,9 +114,9 @@ Public Class PointLayer
             Dim pGeoProjection As New MapWinGIS.GeoProjection
             pGeoProjection.ImportFromEPSG(_map.ProjectionEPSG)
             pGeoProjection.ImportFromWKT(_map.ProjectionWKT)
-            Dim bReprojected As Integer = 0
+            Dim nReprojectedCount As Integer = 0
 
-            _ReprojectedShapefile = pShapefile.Reproject(pGeoProjection, bReprojected)
+            _ReprojectedShapefile = pShapefile.Reproject(pGeoProjection, nReprojectedCount)
             pShapefile.Close()
             If (_ReprojectedShapefile Is Nothing) Then
                 Throw New Exception("The shapefile could not be reprojected to EPSG:" & _map.ProjectionEPSG)

@@ -70,19 +70,19 @@ Public Class cPopupGraphics
 
         Dim radius As Integer = 25
         ' Passed as the tail's base width. Width 400 gives 400*0.1 - 5 = 35; width 60 gives 1.
-        Dim ShadowRadius As Integer = CType(_rectanglewidth * 0.1, Integer) - 5
+        Dim tailWidth As Integer = CType(_rectanglewidth * 0.1, Integer) - 5
         ' Passed as how far the tail tip lies below the body, so the tip reaches the fixed point.
-        Dim shadowVerticalRadius As Integer = _FixedPoint.Y - (topleftY + _rectangleheight - 20)
+        Dim tailHeight As Integer = _FixedPoint.Y - (topleftY + _rectangleheight - 20)
 
         ' The body is inset 20 pixels on each side, and the corner arcs bulge out by radius 25.
         ' The outline therefore spans from topleftX - 5 to topleftX + rectanglewidth + 5.
         Dim oGraphicsPath As Drawing2D.GraphicsPath = CreateRoundedRectanglePath(topleftX + 20, topleftY + 20, _
                                                                                  _rectanglewidth - 40, _rectangleheight - 40, _
-                                                                                 ShadowRadius, shadowVerticalRadius, radius)
+                                                                                 tailWidth, tailHeight, radius)
         ' The same shape shifted 15 pixels right and down serves as the drop shadow.
         Dim ShadowGrPath As Drawing2D.GraphicsPath = CreateRoundedRectanglePath(topleftX + 35, topleftY + 35, _
                                                                                 _rectanglewidth - 40, _rectangleheight - 40, _
-                                                                                ShadowRadius, shadowVerticalRadius, radius)
+                                                                                tailWidth, tailHeight, radius)
 
         Dim shadowRegion As New Region(ShadowGrPath)
 

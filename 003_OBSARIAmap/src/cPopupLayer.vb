@@ -220,8 +220,8 @@ Public Class cPopupLayer
             ' geometry are compared in the same units. This needs _map, which is why Initialize
             ' runs from the map setter.
             pGeoProjection.ImportFromWKT(Me.map.ProjectionWKT)
-            Dim tag As Integer = 0
-            _ReprojectedShapefile = pShapefileReset.Reproject(pGeoProjection, tag)
+            Dim nReprojectedCount As Integer = 0
+            _ReprojectedShapefile = pShapefileReset.Reproject(pGeoProjection, nReprojectedCount)
             pShapefile.Close()
             DeleteUnnecessaryShapes()
         End If
@@ -493,37 +493,37 @@ Public Class cPopupLayer
                 Dim boxLocation As Drawing.Point = New Drawing.Point(CInt(_screenX), CInt(_screenY))
                 Dim popupGraphics As cPopupGraphics
 
-                ' With the default 300 x 300 popup, this gives a table height of 180 and an arrow
-                ' height of 90.
-                Dim popupTableHeight As Integer = CInt(_PopupHeight * 0.6)
-                Dim arrowHeight As Integer = CInt(_PopupWidth * 0.3)
-                popupGraphics = New cPopupGraphics(boxLocation, _PopupWidth, _PopupHeight, popupTableHeight, arrowHeight)
+                ' With the default 300 x 300 popup, this gives an arrow length of 180 and an arrow
+                ' width of 90.
+                Dim arrowLength As Integer = CInt(_PopupHeight * 0.6)
+                Dim arrowWidth As Integer = CInt(_PopupWidth * 0.3)
+                popupGraphics = New cPopupGraphics(boxLocation, _PopupWidth, _PopupHeight, arrowLength, arrowWidth)
                 popupGraphics.DrawPopup(g)
 
                 ' With the defaults, the combo box sits 90 px left of the click and 320 px above
                 ' it. The grid and chart sit at 295 px above it and measure 280 x 260.
                 Dim xPos As Integer = CInt(_screenX - _PopupWidth / 2 + 60) 'indicates the distance from the left side of the popup
-                Dim yPos As Integer = CInt(_screenY - popupTableHeight - _PopupHeight / 2 + 10) 'indicates the distance from the top of the popup
+                Dim yPos As Integer = CInt(_screenY - arrowLength - _PopupHeight / 2 + 10) 'indicates the distance from the top of the popup
 
                 _cbPopup.Location = New Drawing.Point(xPos, yPos)
                 _cbPopup.Visible = True
-                _label.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - popupTableHeight - _PopupHeight / 2 + 13))
+                _label.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - arrowLength - _PopupHeight / 2 + 13))
                 _label.Visible = True
 
-                _dgvPopupTable.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - popupTableHeight - _PopupHeight / 2 + 35))
-                Dim chartZise As Integer
-                chartZise = _PopupWidth - 20
+                _dgvPopupTable.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - arrowLength - _PopupHeight / 2 + 35))
+                Dim chartWidth As Integer
+                chartWidth = _PopupWidth - 20
                 Dim chartHeight As Integer
                 chartHeight = _PopupHeight - 40
                 ' The grid and chart share one location and size; only one of them is visible at a
                 ' time.
-                _dgvPopupTable.Size = New Size(chartZise, chartHeight)
+                _dgvPopupTable.Size = New Size(chartWidth, chartHeight)
 
                 Dim chart As GraphControl = _popupChart.GraphControl
 
                 chart = _popupChart.GraphControl
-                chart.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - popupTableHeight - _PopupHeight / 2 + 35))
-                chart.Size = New Size(chartZise, chartHeight)
+                chart.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - arrowLength - _PopupHeight / 2 + 35))
+                chart.Size = New Size(chartWidth, chartHeight)
 
                 If _SelectedPopup = My.Resources.ChartTableTitle Then
                     _dgvPopupTable.Visible = True

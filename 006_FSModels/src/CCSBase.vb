@@ -768,14 +768,14 @@ Public Class CCSBase : Inherits CFSBase
 	''' The column order matters, because rows are added with positional Rows.Add values, with
 	''' Weight last.
 	''' </summary>
-	Private Sub SetupJuvenileTable(ByRef dtEmergence As DataTable)
+	Private Sub SetupJuvenileTable(ByRef dtJuvenile As DataTable)
 
-		dtEmergence.Columns.Add(mk_sTblColEmergeDate, GetType(System.DateTime))
-		dtEmergence.Columns.Add(mk_sTblColWaterYear, GetType(Integer))
-		dtEmergence.Columns.Add(mk_sTblColCohortWeight, GetType(Double))
-		dtEmergence.Columns.Add(mk_sTblColCohortDotWUAPropSum, GetType(Double))
-		dtEmergence.Columns.Add(mk_sTblColWUAPropSum, GetType(Double))
-		dtEmergence.Columns.Add(mk_sTblColWeight, GetType(Double))
+		dtJuvenile.Columns.Add(mk_sTblColEmergeDate, GetType(System.DateTime))
+		dtJuvenile.Columns.Add(mk_sTblColWaterYear, GetType(Integer))
+		dtJuvenile.Columns.Add(mk_sTblColCohortWeight, GetType(Double))
+		dtJuvenile.Columns.Add(mk_sTblColCohortDotWUAPropSum, GetType(Double))
+		dtJuvenile.Columns.Add(mk_sTblColWUAPropSum, GetType(Double))
+		dtJuvenile.Columns.Add(mk_sTblColWeight, GetType(Double))
 
 	End Sub
 

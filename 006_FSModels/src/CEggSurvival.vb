@@ -267,21 +267,21 @@ Partial Public Class CEggSurvival
         Dim nWY_Check As Integer = 0
         Dim fEggtoFrySurvivalWYA As Single
         Dim fAverageTemp As Single
-        Dim fAverageStrtegctWYA As Single
+        Dim fWeightSumWYA As Single
         Dim fAveWUAWtd As Single
 
         Dim lngSpn, lngLoc, nLocationID As Integer
         Dim lngLife, nRow As Integer
 
         fEggSurvivalDaily = 1.0
-        fAverageStrtegctWYA = 1.0
+        fWeightSumWYA = 1.0
 
         Dim output As New CEggSurvivalOutput(DataMaster)
         ' FSOut_EggFrySurvival is a Structure and Add takes it ByVal, so each Add stores the
         ' values as they were at the call. Fields not set in a branch carry over from the previous
         ' row.
         Dim fsRow As FSOut_EggFrySurvival
-        Dim dateSpwn As Date = New Date
+        Dim dateLastEmerge As Date = New Date
 
         Try
             'Delete any existing survival model outputs
@@ -305,7 +305,7 @@ Partial Public Class CEggSurvival
                 End If
                 ' Resetting to the default Date means the date test below skips unweighted rows
                 ' that come before the first weighted spawn at this location.
-                dateSpwn = New Date
+                dateLastEmerge = New Date
                 For lngSpn = 0 To dtEmergence.Rows.Count - 1
 
                     'Check if Weight is there or not
@@ -315,7 +315,7 @@ Partial Public Class CEggSurvival
                     If dtEmergence.Rows(lngSpn)(mk_sTblColWeight).Equals(DBNull.Value) Then
                         ' Unweighted rows get a zero-survival output row only when their spawn
                         ' date is on or before the emergence date of the last weighted spawn here.
-                        If Convert.ToDateTime(dtEmergence.Rows(lngSpn)(mk_sTblColSpawnDate)) <= dateSpwn Then
+                        If Convert.ToDateTime(dtEmergence.Rows(lngSpn)(mk_sTblColSpawnDate)) <= dateLastEmerge Then
                             fsRow.WaterYear = Convert.ToInt32(dtEmergence.Rows(lngSpn)(mk_sTblColWaterYear))
                             fsRow.Date = Convert.ToDateTime(dtEmergence.Rows(lngSpn)(mk_sTblColSpawnDate))
                             fsRow.IsLifeHistoryRollup = False
@@ -333,7 +333,7 @@ Partial Public Class CEggSurvival
 
                     Else
                         If dtEmergence.Rows(lngSpn)(mk_sTblColDaysToEmerge).Equals(DBNull.Value) Then
-                            If Convert.ToDateTime(dtEmergence.Rows(lngSpn)(mk_sTblColSpawnDate)) <= dateSpwn Then
+                            If Convert.ToDateTime(dtEmergence.Rows(lngSpn)(mk_sTblColSpawnDate)) <= dateLastEmerge Then
                                 fsRow.WaterYear = Convert.ToInt32(dtEmergence.Rows(lngSpn)(mk_sTblColWaterYear))
                                 fsRow.Date = Convert.ToDateTime(dtEmergence.Rows(lngSpn)(mk_sTblColSpawnDate))
                                 fsRow.IsLifeHistoryRollup = False
@@ -356,10 +356,10 @@ Partial Public Class CEggSurvival
                                 ' is skipped when the weights already total 1 within 0.00001. For
                                 ' example, weights 0.6 and 0.4 with survivals 0.9 and 0.5 give
                                 ' 0.54 + 0.2 = 0.74 with no division.
-                                If Not EMath.IsEqual(1.0, fAverageStrtegctWYA, 0.00001) Then
-                                    fEggtoFrySurvivalWYA = fEggtoFrySurvivalWYA / fAverageStrtegctWYA
-                                    fAveWUAWtd = fAveWUAWtd / fAverageStrtegctWYA
-                                    fAverageTemp = fAverageTemp / fAverageStrtegctWYA
+                                If Not EMath.IsEqual(1.0, fWeightSumWYA, 0.00001) Then
+                                    fEggtoFrySurvivalWYA = fEggtoFrySurvivalWYA / fWeightSumWYA
+                                    fAveWUAWtd = fAveWUAWtd / fWeightSumWYA
+                                    fAverageTemp = fAverageTemp / fWeightSumWYA
                                 End If
                                 ' nWY_Check is 0 until the first weighted spawn row, so no rollup
                                 ' is written before a year has been accumulated. A year with no
@@ -390,7 +390,7 @@ Partial Public Class CEggSurvival
 
                                 nWY_Check = Convert.ToInt32(dtEmergence.Rows(lngSpn)(mk_sTblColWaterYear))
                                 fEggtoFrySurvivalWYA = 0.0
-                                fAverageStrtegctWYA = 0.0
+                                fWeightSumWYA = 0.0
                                 fAverageTemp = 0.0
                                 fAveWUAWtd = 0.0
                             End If
@@ -436,7 +436,7 @@ Partial Public Class CEggSurvival
                             ' WUA proportion.
                             fEggtoFrySurvivalWYA = fEggtoFrySurvivalWYA + fEggSurvivalDaily * Convert.ToSingle(dtEmergence.Rows(lngSpn)(mk_sTblColWeight))
                             fAverageTemp = fAverageTemp + Convert.ToSingle(dtEmergence.Rows(lngSpn)(mk_sTblColWaterTemp)) * Convert.ToSingle(dtEmergence.Rows(lngSpn)(mk_sTblColWeight))
-                            fAverageStrtegctWYA = fAverageStrtegctWYA + Convert.ToSingle(dtEmergence.Rows(lngSpn)(mk_sTblColWeight))
+                            fWeightSumWYA = fWeightSumWYA + Convert.ToSingle(dtEmergence.Rows(lngSpn)(mk_sTblColWeight))
                             If Not dtEmergence.Rows(lngSpn)(mk_sTblColWUAProp).Equals(DBNull.Value) Then
                                 fAveWUAWtd = fAveWUAWtd + Convert.ToSingle(dtEmergence.Rows(lngSpn)(mk_sTblColWeight)) * Convert.ToSingle(dtEmergence.Rows(lngSpn)(mk_sTblColWUAProp))
                             End If
@@ -447,7 +447,7 @@ Partial Public Class CEggSurvival
                             dateEmerge = DateAdd(DateInterval.Day, nDaysToEmerge, fsRow.Date)
                             ' This emergence date becomes the cut-off for the unweighted-row test
                             ' until the next weighted spawn row replaces it.
-                            dateSpwn = dateEmerge
+                            dateLastEmerge = dateEmerge
                             fsRow.IsLifeHistoryRollup = False
                             fsRow.Weight = Convert.ToSingle(dtEmergence.Rows(lngSpn)(mk_sTblColWeight))
                             fsRow.WaterTempC = Convert.ToSingle(dtEmergence.Rows(lngSpn)(mk_sTblColWaterTemp))
@@ -465,10 +465,10 @@ Partial Public Class CEggSurvival
                 Next
                 ' The location's last water year is closed here, as a change of water year closes the
                 ' ones before it, so it is written under its own location.
-                If Not EMath.IsEqual(1.0, fAverageStrtegctWYA, 0.00001) Then
-                    fEggtoFrySurvivalWYA = fEggtoFrySurvivalWYA / fAverageStrtegctWYA
-                    fAveWUAWtd = fAveWUAWtd / fAverageStrtegctWYA
-                    fAverageTemp = fAverageTemp / fAverageStrtegctWYA
+                If Not EMath.IsEqual(1.0, fWeightSumWYA, 0.00001) Then
+                    fEggtoFrySurvivalWYA = fEggtoFrySurvivalWYA / fWeightSumWYA
+                    fAveWUAWtd = fAveWUAWtd / fWeightSumWYA
+                    fAverageTemp = fAverageTemp / fWeightSumWYA
                 End If
                 If (nWY_Check > 0 AndAlso fAveWUAWtd > 0.0) Then
                     fsRow.WaterYear = nWY_Check

@@ -332,7 +332,7 @@ Public Class CJuvStranding
             Dim dtFlow As DataTable
             Dim dtThresholds As DataTable
             Dim dtOutput As DataTable
-            Dim nWeightedAnnualLoss As Integer
+            Dim nAnnualColor As Integer
             Dim nThreshAnnGoodOk As Single
             Dim nThreshAnnOkBad As Single
             Dim nThreshGoodOk As Single
@@ -459,15 +459,15 @@ Public Class CJuvStranding
                     ' with a rollup row. Then the cumulative total and start date are reset.
                     If tempWaterYear <> nEmergeWY Then
                         If cumProportionStranded <= nThreshAnnGoodOk Then
-                            nWeightedAnnualLoss = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
+                            nAnnualColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
                         ElseIf cumProportionStranded <= nThreshAnnOkBad Then
-                            nWeightedAnnualLoss = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
+                            nAnnualColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
                         Else
-                            nWeightedAnnualLoss = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed
+                            nAnnualColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed
                         End If
                         ' The annual rollup row has IsLifeHistRollup True and weight 1.0. Flow
                         ' and PotentialLost are empty, and CumulativePM holds the year total.
-                        dtOutput.Rows.Add(nLocationID, lastStrandDate, True, nEmergeWY, DBNull.Value, 1.0, DBNull.Value, cumProportionStranded, nWeightedAnnualLoss)
+                        dtOutput.Rows.Add(nLocationID, lastStrandDate, True, nEmergeWY, DBNull.Value, 1.0, DBNull.Value, cumProportionStranded, nAnnualColor)
                         nEmergeWY = tempWaterYear
                         lastStrandDate = thisDate
                         cumProportionStranded = 0
@@ -541,15 +541,15 @@ Public Class CJuvStranding
 
                 'create the coloring
                 If cumProportionStranded <= nThreshAnnGoodOk Then
-                    nWeightedAnnualLoss = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
+                    nAnnualColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
                 ElseIf cumProportionStranded <= nThreshAnnOkBad Then
-                    nWeightedAnnualLoss = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
+                    nAnnualColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
                 Else
-                    nWeightedAnnualLoss = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed
+                    nAnnualColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed
                 End If
 
                 'finally add the last record in
-                dtOutput.Rows.Add(nLocationID, lastStrandDate, True, nEmergeWY, DBNull.Value, 1.0, DBNull.Value, cumProportionStranded, nWeightedAnnualLoss)
+                dtOutput.Rows.Add(nLocationID, lastStrandDate, True, nEmergeWY, DBNull.Value, 1.0, DBNull.Value, cumProportionStranded, nAnnualColor)
                 'combine into a single table.
                 dcopy1.Columns.Remove(mk_sTblColCohortWeight)
                 dcopy1.Columns.Remove(mk_sTblColCohortDotWUAPropSum)

@@ -181,10 +181,10 @@ Partial Public Class CReddDewater
         Dim tblTemp As DataTable
         Dim dtDewater As DataTable
         Dim tblThresholds As DataTable
-        Dim dThDWMax As Single
-        Dim dThCWMax As Single
-        Dim dThADWMax As Single
-        Dim dThACWMax As Single
+        Dim dThreshAnnualOkBad As Single
+        Dim dThreshAnnualGoodOk As Single
+        Dim dThreshDayOkBad As Single
+        Dim dThreshDayGoodOk As Single
         Dim dDefaultRMUp As Single
         Dim nRowCount As Integer
         Dim drReach As DataRow
@@ -228,10 +228,10 @@ Partial Public Class CReddDewater
             End If
 
             'Fetch the Threshold values and convert to single.  Threshold values are % as integers (b/c left table factor = 100)
-            dThACWMax = Convert.ToSingle(tblThresholds.Rows(0).Item(mk_sTblColThreshDayGoodOk))
-            dThADWMax = Convert.ToSingle(tblThresholds.Rows(0).Item(mk_sTblColThreshDayOkBad))
-            dThCWMax = Convert.ToSingle(tblThresholds.Rows(0).Item(mk_sTblColThreshAnnualGoodOk))
-            dThDWMax = Convert.ToSingle(tblThresholds.Rows(0).Item(mk_sTblColThreshAnnualOkBad))
+            dThreshDayGoodOk = Convert.ToSingle(tblThresholds.Rows(0).Item(mk_sTblColThreshDayGoodOk))
+            dThreshDayOkBad = Convert.ToSingle(tblThresholds.Rows(0).Item(mk_sTblColThreshDayOkBad))
+            dThreshAnnualGoodOk = Convert.ToSingle(tblThresholds.Rows(0).Item(mk_sTblColThreshAnnualGoodOk))
+            dThreshAnnualOkBad = Convert.ToSingle(tblThresholds.Rows(0).Item(mk_sTblColThreshAnnualOkBad))
 
             'Keep this data in a module level structure for the remainder of this model run (for when looping through each location)
             m_dtDistinctSpawnFlow = dsTempRtn.Tables(mk_sTblDistinctSpawningQ)
@@ -399,9 +399,9 @@ Partial Public Class CReddDewater
                         If nWaterYear <> nCurrentWaterYear Then
                             'The cohort is from a new water year.  Store the old audit information and start a new one
                             '--------------  Add a row to the output redd dewater table
-                            If dCumPM <= dThCWMax Then
+                            If dCumPM <= dThreshAnnualGoodOk Then
                                 nColorIDCumPM = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
-                            ElseIf dCumPM <= dThDWMax Then
+                            ElseIf dCumPM <= dThreshAnnualOkBad Then
                                 nColorIDCumPM = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
                             Else
                                 nColorIDCumPM = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed
@@ -452,12 +452,12 @@ Partial Public Class CReddDewater
                             'Initialize values for the loop
                             Dim dZ3Prev As Double = 0
                             Dim dPMLocMin As Double = Double.MaxValue
-                            ' dRemainingWeight stays fixed while dWeight shrinks, so every
+                            ' dStartWeight stays fixed while dWeight shrinks, so every
                             ' loss step is charged on the starting weight. Example: weight 10
                             ' with loss values 0.2 and then 0.5 gives losses of 2 and then 3.
                             ' The total is 5, which is 10 times 0.5, and the surviving weight
                             ' goes 8 and then 5.
-                            Dim dRemainingWeight As Double = dWeight
+                            Dim dStartWeight As Double = dWeight
 
                             ' The days to emerge, or IncubationDuration when that is null, are
                             ' clipped to the rows left and reduced by one to give the last z
@@ -555,7 +555,7 @@ Partial Public Class CReddDewater
                                     ' each increase over the peak is charged once.
                                     If (dPL >= dZ3Prev) Then
                                         'Adjust the Proportion dead and weight for the current day
-                                        Dim dP As Double = (dPL - dZ3Prev) * dRemainingWeight
+                                        Dim dP As Double = (dPL - dZ3Prev) * dStartWeight
                                         dt.Rows.Item(i + z).Item(mk_sTblColOutPropLost) = Convert.ToDouble(dt.Rows.Item(i + z).Item(mk_sTblColOutPropLost)) + dP
                                         dWeight = dWeight - dP
                                         dZ3Prev = dPL
@@ -576,9 +576,9 @@ Partial Public Class CReddDewater
                         dPropLost = Convert.ToDouble(dt.Rows.Item(i).Item(mk_sTblColOutPropLost))
                         ' The daily colour uses the DayGoodOk and DayOkBad values: 1 up to the
                         ' first, 2 up to the second, 3 above both.
-                        If dPropLost <= dThACWMax Then
+                        If dPropLost <= dThreshDayGoodOk Then
                             nColorID = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
-                        ElseIf dPropLost <= dThADWMax Then
+                        ElseIf dPropLost <= dThreshDayOkBad Then
                             nColorID = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
                         Else
                             nColorID = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed
@@ -594,9 +594,9 @@ Partial Public Class CReddDewater
                     'Close off the last row
 
                     '--------------------Add a row to the output redd dewater table
-                    If dCumPM <= dThCWMax Then
+                    If dCumPM <= dThreshAnnualGoodOk Then
                         nColorIDCumPM = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGreen
-                    ElseIf dCumPM <= dThDWMax Then
+                    ElseIf dCumPM <= dThreshAnnualOkBad Then
                         nColorIDCumPM = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorYellow
                     Else
                         nColorIDCumPM = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorRed

@@ -501,7 +501,7 @@ Public Class CReddScour
             Next
             'The following code will write the most recent outputs to the daily output table
             daily.WriteToDB()
-            daily.s.Tables(0).Clear()
+            daily.OutputDataSet.Tables(0).Clear()
             RunByCohort = eRUN_OUTCOME.SUCCESS
         Catch ex As Exception
             ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
@@ -523,11 +523,11 @@ GetOut:
     Public Function Run() As eRUN_OUTCOME Implements IFSModel.Run
         Dim nWaterYear As Int32 = 0
         Dim nIndex As Int32 = 0
-        Dim lSusceptableFlow As Single = 0.0!
+        Dim fWeightSum As Single = 0.0!
         Dim FlowMax As Single = 0.0!
         Dim tblFlow As Data.DataTable
         Dim dateCurrentFlow As Date
-        Dim FlowDate As Date
+        Dim dateSpawn As Date
         Dim cumPM As Single
         Dim avgFlow As Single
         Dim result As Single
@@ -569,7 +569,7 @@ GetOut:
                     nIndex = 0
                     ' nWaterYear is not reset, but the zero weight stops the previous location's
                     ' year from being rolled up under this location.
-                    lSusceptableFlow = 0.0!
+                    fWeightSum = 0.0!
                     cumPM = 0.0!
 
                     Call IncubationDistribution(nLocationID, Me.dtIncubation)
@@ -580,10 +580,10 @@ GetOut:
                     ' Merge walk over two ascending date sequences: incubation rows by spawn date
                     ' and flow rows by date. nIndex is never reset, so both must be sorted.
                     For nIncubationIndex = 0 To Me.dtIncubation.Rows.Count - 1
-                        FlowDate = Convert.ToDateTime(Me.dtIncubation.Rows(nIncubationIndex).Item(mk_sTblColSpawnDate))
+                        dateSpawn = Convert.ToDateTime(Me.dtIncubation.Rows(nIncubationIndex).Item(mk_sTblColSpawnDate))
                         dateCurrentFlow = Convert.ToDateTime(dvFlows.Item(nIndex).Item("Date"))
                         'Move forward to the first flow on or after the spawn date
-                        Do While FlowDate > dateCurrentFlow AndAlso dateCurrentFlow <> Date.MinValue
+                        Do While dateSpawn > dateCurrentFlow AndAlso dateCurrentFlow <> Date.MinValue
                             nIndex += 1
                             If nIndex > dvFlows.Count - 1 Then
                                 'NO MORE FLOW RECORDS FOR THIS REACH.
@@ -594,9 +594,9 @@ GetOut:
                         Loop
 
                         'Move forward to the first spawn date on or after the flow date
-                        Do While dateCurrentFlow > FlowDate AndAlso dateCurrentFlow <> Date.MinValue
+                        Do While dateCurrentFlow > dateSpawn AndAlso dateCurrentFlow <> Date.MinValue
                             nIncubationIndex += 1
-                            FlowDate = Convert.ToDateTime(Me.dtIncubation.Rows(nIncubationIndex).Item(mk_sTblColSpawnDate))
+                            dateSpawn = Convert.ToDateTime(Me.dtIncubation.Rows(nIncubationIndex).Item(mk_sTblColSpawnDate))
                         Loop
 
                         'Skip days without a weight
@@ -607,11 +607,11 @@ GetOut:
                         'Rollup the information through the life history, if applicable
                         If nWaterYear <> Convert.ToInt32(Me.dtIncubation.Rows(nIncubationIndex).Item(mk_sTblColWaterYear)) Then
                             'Rollup last water year's results:
-                            If nWaterYear > 0 AndAlso lSusceptableFlow > 0.0! Then
+                            If nWaterYear > 0 AndAlso fWeightSum > 0.0! Then
                                 .WaterYear = nWaterYear
                                 .Date = DateSerial(nWaterYear - 1, 10, 1) 'the beginning of the rollup interval
                                 .IsLifeHistoryRollup = True
-                                .Weight = lSusceptableFlow
+                                .Weight = fWeightSum
                                 .Flow = FlowMax
                                 .CumulativePM = cumPM
                                 ' The yearly category compares the summed weighted flow with the
@@ -622,7 +622,7 @@ GetOut:
                                 dayOutput.Add(oneRecord)
                             End If
                             nWaterYear = Convert.ToInt32(Me.dtIncubation.Rows(nIncubationIndex).Item(mk_sTblColWaterYear))
-                            lSusceptableFlow = 0.0!
+                            fWeightSum = 0.0!
                             FlowMax = 0.0!
                             cumPM = 0.0!
                         End If
@@ -635,7 +635,7 @@ GetOut:
                         avgFlow = Convert.ToSingle(dvFlows.Item(nIndex).Item("FlowAvg"))
                         wta = Convert.ToSingle(Me.dtIncubation.Rows(nIncubationIndex).Item(mk_sTblColWeight))
                         ' Only flows at or above FlowGoodOK add to cumPM, but every weight adds to
-                        ' lSusceptableFlow. Example: flow 500 with weight 0.02 adds 10.
+                        ' fWeightSum. Example: flow 500 with weight 0.02 adds 10.
                         If avgFlow >= Me.FlowGoodOK Then
                             cumPM = cumPM + (avgFlow * wta)
                             result = avgFlow * wta
@@ -643,11 +643,11 @@ GetOut:
                             result = 0.0!
                         End If
                         If avgFlow > FlowMax Then FlowMax = avgFlow
-                        lSusceptableFlow = lSusceptableFlow + wta
+                        fWeightSum = fWeightSum + wta
 
                         .IsLifeHistoryRollup = False
                         .WaterYear = nWaterYear
-                        .Date = FlowDate
+                        .Date = dateSpawn
                         .Flow = avgFlow
                         .Weight = wta
                         .CumulativePM = cumPM
@@ -660,11 +660,11 @@ GetOut:
                     Next
                     ' The location's last water year is rolled up here, as a change of water year rolls
                     ' up the ones before it, so it is written under its own location.
-                    If nWaterYear > 0 AndAlso lSusceptableFlow > 0.0! Then
+                    If nWaterYear > 0 AndAlso fWeightSum > 0.0! Then
                         .WaterYear = nWaterYear
                         .Date = DateSerial(nWaterYear - 1, 10, 1)
                         .IsLifeHistoryRollup = True
-                        .Weight = lSusceptableFlow
+                        .Weight = fWeightSum
                         .Flow = FlowMax
                         .CumulativePM = cumPM
                         .ColorID = Me.AssignCategory(enumSummaryOut_ThresholdColors.Good, cumPM, False, FlowMax)
@@ -678,7 +678,7 @@ NextLocation:
 
             'The following code will write the most recent outputs...
             dayOutput.WriteToDB()
-            dayOutput.s.Tables(0).Clear()
+            dayOutput.OutputDataSet.Tables(0).Clear()
             ' Passes the flow limits to the database rollup after the daily rows are saved.
             Me.DataMaster.ReddScourRollup(Me.RunID, Me.PMID, Me.FlowGoodOK, Me.FlowOKBad)
 
@@ -889,7 +889,7 @@ NoData:
         Dim i As Integer = 0
         Dim start As Integer = 0
 
-        Dim arrReturnDates() As Date
+        Dim arrEndDates() As Date
         Dim arrStartDates() As Date
 
         Dim summRows As DataRow
@@ -897,7 +897,7 @@ NoData:
 
         ReDim arrTdProp(Timing.Rows.Count - 1)
         ReDim arrStartDates(Timing.Rows.Count - 1)
-        ReDim arrReturnDates(Timing.Rows.Count - 1)
+        ReDim arrEndDates(Timing.Rows.Count - 1)
         ' Rows follow the returned dates, while arrLocationWeights is filled by spawn row, relying
         ' on the same one-row-per-day alignment.
         ReDim arrTdPropReturn(arrDatesReturned.Length - 1, Me.Location.Rows.Count - 1)
@@ -912,7 +912,7 @@ NoData:
                 ' end month comes before its start month then ends before it starts and matches no
                 ' day.
                 arrStartDates(i) = DateSerial(arrDatesReturned(0).Year, Convert.ToInt32(Convert.ToDateTime(summRows.Item("StartDate")).Month), Convert.ToInt32(Convert.ToDateTime(summRows.Item("StartDate")).Day))
-                arrReturnDates(i) = DateSerial(arrDatesReturned(0).Year, Convert.ToInt32(Convert.ToDateTime(summRows.Item("EndDate")).Month), Convert.ToInt32(Convert.ToDateTime(summRows.Item("EndDate")).Day))
+                arrEndDates(i) = DateSerial(arrDatesReturned(0).Year, Convert.ToInt32(Convert.ToDateTime(summRows.Item("EndDate")).Month), Convert.ToInt32(Convert.ToDateTime(summRows.Item("EndDate")).Day))
                 arrTdProp(i) = Convert.ToSingle(summRows.Item("Proportion")) / Convert.ToSingle(DateDiff(DateInterval.Day, Convert.ToDateTime(summRows.Item("StartDate")), Convert.ToDateTime(summRows.Item("EndDate"))) + 1)
                 i = i + 1
             Next
@@ -922,7 +922,7 @@ NoData:
                 For i = 0 To arrDatesReturned.Length - 1
                     For start = 0 To arrTdProp.Length - 1
                         ' A day takes the first period that contains it.
-                        If arrDatesReturned(i) >= arrStartDates(start) And arrDatesReturned(i) <= arrReturnDates(start) Then
+                        If arrDatesReturned(i) >= arrStartDates(start) And arrDatesReturned(i) <= arrEndDates(start) Then
                             arrTdPropReturn(i, j) = (arrTdProp(start) * arrLocationWeights(i, j))
                             sum = sum + arrTdPropReturn(i, j)
                             Exit For
@@ -1010,7 +1010,7 @@ NoData:
                 Return m_DM
             End Get
         End Property
-        Public ReadOnly Property s() As Data.DataSet
+        Public ReadOnly Property OutputDataSet() As Data.DataSet
             Get
                 Return m_dsReddScourHazard
             End Get

@@ -657,7 +657,7 @@ Public Class CTidalWetlands
             Dim maxDateInundation As Date
             Dim daysInundated, hoursInundated As Int64
             Dim numYears As Integer
-            Dim stratumLowerElev As Single
+            Dim stratumMaxElevFT As Single
             Dim iDateStartMonth, iDateStartDay, iDateEndMonth, iDateEndDay As Integer
             Dim iLocation As Integer
             Dim iLocationID As Integer
@@ -665,7 +665,7 @@ Public Class CTidalWetlands
             Dim out = New TidalWetlandsOutput(Me.DataMaster)
             Dim outInundation As FSOut_TWInundation
             Dim pctInundated As Single
-            Dim DaysInundated2 As Int64
+            Dim hoursInWindow As Int64
             Dim strCriteria As String
 
             Dim colorBepDays As MUtilitiesGeneral.enumSummaryOut_ThresholdColors = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable
@@ -766,28 +766,28 @@ Public Class CTidalWetlands
                                         ' The flood test uses the stratum's MaxElev, converted
                                         ' to feet to match Stage_FT. A stratum counts as
                                         ' flooded only when water reaches its top.
-                                        stratumLowerElev = o_Stage.StageMtoFT(stratumMaxElevM)
+                                        stratumMaxElevFT = o_Stage.StageMtoFT(stratumMaxElevM)
 
                                         strCriteria = "LocationID = '" & iNearestStationID.ToString & "' AND (Date >= #" & dateStart.ToString(System.Globalization.DateTimeFormatInfo.InvariantInfo) _
-                                        & "# AND Date <= #" & dateEnd.ToString(System.Globalization.DateTimeFormatInfo.InvariantInfo) & "#) AND (Stage_FT >= " & stratumLowerElev.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
+                                        & "# AND Date <= #" & dateEnd.ToString(System.Globalization.DateTimeFormatInfo.InvariantInfo) & "#) AND (Stage_FT >= " & stratumMaxElevFT.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
 
                                         Dim dv As DataView = New DataView(o_Stage.STTable, strCriteria, "Date ASC", DataViewRowState.CurrentRows)
                                         ' Each matching stage row counts as one hour, so this
                                         ' equals hours only for an hourly series.
                                         hoursInundated = dv.Count
-                                        daysInundated = Me.GetDaysInundated(iNearestStationID, stratumLowerElev, dateStart, dateEnd)
+                                        daysInundated = Me.GetDaysInundated(iNearestStationID, stratumMaxElevFT, dateStart, dateEnd)
 
 
                                         ' Hours between the window bounds, used as the
                                         ' denominator for the flooded fraction. Example:
                                         ' 2000-10-01 to 2001-09-30 is 364 days, or 8736 hours.
-                                        DaysInundated2 = DateDiff(DateInterval.Hour, dateStart, dateEnd)
+                                        hoursInWindow = DateDiff(DateInterval.Hour, dateStart, dateEnd)
                                         ' The result is a fraction from 0 to 1, not multiplied
                                         ' by 100; 4368 flooded hours out of 8736 gives 0.5. If
                                         ' the window bounds are equal, the Double division
                                         ' gives NaN or infinity; AddInundation stores NaN as
                                         ' NODATASng.
-                                        pctInundated = CType(hoursInundated / DaysInundated2, Single)
+                                        pctInundated = CType(hoursInundated / hoursInWindow, Single)
 
                                         'Add values to output object
                                         With outInundation

@@ -164,7 +164,7 @@ Public Class CWUARearing
             Dim fDepRearMax As Single
             Dim nCountRows As Integer
             Dim OneRow As DataRow
-            Dim dtNaturalBeings As DataTable
+            Dim dtEmergeDist As DataTable
 
             fDepRearMax = CType(oLocationTable.Rows(0)(mk_sColRMUp), Single)
 
@@ -176,14 +176,14 @@ Public Class CWUARearing
 
                 ' If no cohorts emerge at this location, the overload without a location is
                 ' tried. If that is empty too, the location is skipped and writes no rows.
-                Dim nCohortCount As Integer = EmergenceDistribution(nLocationID, dtNaturalBeings)
+                Dim nCohortCount As Integer = EmergenceDistribution(nLocationID, dtEmergeDist)
 
                 If nCohortCount <= 0 Then
                     'If the passMigration table is empty for this location then a big fish must have already passed the location in a previous run.
                     'Grab another cohort and set the RM parameters to those of the first modeling location
                     'If no other modeling locations were provided then go back to the first location (this effectively a single location or big river run) 
                     'and run this segment.  If this is not done then the big fish from another run may pass through the big river during the rearing also
-                    nCohortCount = EmergenceDistribution(dtNaturalBeings)
+                    nCohortCount = EmergenceDistribution(dtEmergeDist)
                     If nCohortCount <= 0 Then
                         Continue For
                     Else
@@ -239,12 +239,12 @@ Public Class CWUARearing
                         bDoProcess = False
 
                         'Do Nothing until >=
-                        While nPointer < dtNaturalBeings.Rows.Count
-                            dateOld = CType(dtNaturalBeings.Rows(nPointer).Item(mk_sTblColEmergeDate), Date)
+                        While nPointer < dtEmergeDist.Rows.Count
+                            dateOld = CType(dtEmergeDist.Rows(nPointer).Item(mk_sTblColEmergeDate), Date)
                             If dateOld >= dateStart Then
                                 If dateOld = dateStart Then
                                     bDoProcess = True
-                                    nWYearCohort = CType(dtNaturalBeings.Rows(nPointer).Item(mk_sTblColWaterYear), Integer)
+                                    nWYearCohort = CType(dtEmergeDist.Rows(nPointer).Item(mk_sTblColWaterYear), Integer)
                                 End If
                                 If bFirstCohortFound Then
                                     Exit While
@@ -325,7 +325,7 @@ Public Class CWUARearing
                             ' nPointer still points at the matched cohort row, whose weight
                             ' scales the window average. A weight of 0.25 and a window average
                             ' of 800 give 200.
-                            fWUA_Actual = CType(dtNaturalBeings.Rows(nPointer).Item(mk_sTblColWeight), Single)
+                            fWUA_Actual = CType(dtEmergeDist.Rows(nPointer).Item(mk_sTblColWeight), Single)
 
                             fWeight = fWUA_Actual * fDurationWinDay
 
@@ -454,7 +454,7 @@ Public Class CWUARearing
             Dim fDepRearMax As Single
             Dim nCountRows As Integer
             Dim OneRow As DataRow
-            Dim dtNaturalBeings As DataTable
+            Dim dtJuvenileDist As DataTable
 
             Dim fDepRearMaxLocation As Single
             fDepRearMax = CType(oLocationTable.Rows(0)(mk_sColRMUp), Single)
@@ -466,14 +466,14 @@ Public Class CWUARearing
 
                 ' If no juveniles are found for this location, the overload without a location
                 ' is tried. If that is empty too, the location is skipped and writes no rows.
-                Dim nCohortCount As Integer = JuvenileDistribution(nLocationID, dtNaturalBeings)
+                Dim nCohortCount As Integer = JuvenileDistribution(nLocationID, dtJuvenileDist)
 
                 If nCohortCount <= 0 Then
                     'If the passMigration table is empty for this location then a big fish must have already passed the location in a previous run.
                     'Grab another cohort and set the RM parameters to those of the first modeling location
                     'If no other modeling locations were provided then go back to the first location (this effectively a single location or big river run) 
                     'and run this segment.  If this is not done then the big fish from another run may pass through the big river during the rearing also
-                    nCohortCount = JuvenileDistribution(dtNaturalBeings)
+                    nCohortCount = JuvenileDistribution(dtJuvenileDist)
                     If nCohortCount <= 0 Then
                         Continue For
                     Else
@@ -524,12 +524,12 @@ Public Class CWUARearing
                         bDoProcess = False
 
                         'Do Nothing until >=
-                        While nPointer < dtNaturalBeings.Rows.Count
-                            dateOld = CType(dtNaturalBeings.Rows(nPointer).Item(mk_sTblColEmergeDate), Date)
+                        While nPointer < dtJuvenileDist.Rows.Count
+                            dateOld = CType(dtJuvenileDist.Rows(nPointer).Item(mk_sTblColEmergeDate), Date)
                             If dateOld >= dateStart Then
                                 If dateOld = dateStart Then
                                     bDoProcess = True
-                                    nWYearCohort = CType(dtNaturalBeings.Rows(nPointer).Item(mk_sTblColWaterYear), Integer)
+                                    nWYearCohort = CType(dtJuvenileDist.Rows(nPointer).Item(mk_sTblColWaterYear), Integer)
                                 End If
                                 If bFirstCohortFound Then
                                     Exit While
@@ -573,7 +573,7 @@ Public Class CWUARearing
                         'calc rating: >= good ok, >= ok bad else <,  -1111 when no cohort
                         If bDoProcess Then
 
-                            dWUA_Actual = CDbl(dtNaturalBeings.Rows(nPointer).Item(mk_sTblColWeight))
+                            dWUA_Actual = CDbl(dtJuvenileDist.Rows(nPointer).Item(mk_sTblColWeight))
 
                             ' Uses the day's own ValInterp, not a window average as
                             ' RunByCohort does. A weight of 0.25 and a WUA of 800 give 200.

@@ -647,7 +647,7 @@ Public Class DeltaSmelt
         Dim consecOKDays As Integer = 0
         Dim maxOKDays As Integer = 0
         Dim oOutput As DeltaSmeltSpawningOutput
-        Dim tempFlow As Single = 0
+        Dim fLocationSA As Single = 0
         Dim totalSA As Single = 0
 
         Dim bSuccess As eRUN_OUTCOME = FAILURE
@@ -837,10 +837,10 @@ Public Class DeltaSmelt
                     'We need to count the number of valid Spawning Activity 2 Cummulative Cells.
                     'Find the value for the last day of the spawning period on each year.
                     If Not Single.IsNaN(cumDS1Spawning(Num_Annual_SpawningDateEndActivity2 - 1, k)) Then
-                        tempFlow = cumDS1Spawning(Num_Annual_SpawningDateEndActivity2 - 1, k)
-                        totalSA = totalSA + tempFlow
+                        fLocationSA = cumDS1Spawning(Num_Annual_SpawningDateEndActivity2 - 1, k)
+                        totalSA = totalSA + fLocationSA
                         iCountValid = iCountValid + 1
-                        Summarized_ARollDS1 = AssignAnnualDS1SpawningCategory(tempFlow)
+                        Summarized_ARollDS1 = AssignAnnualDS1SpawningCategory(fLocationSA)
 
                         iLOCATION = System.Convert.ToInt32(FSLocations.Rows(k)(LOCATIONID))
                         m_DataMaster.SaveFSOut_ARollColorSpatial(RunID, iYear, PMID, iLOCATION, Summarized_ARollDS1, -1)
@@ -1385,14 +1385,14 @@ Public Class DeltaSmelt
         Dim bQTidallyFilteredValid As Boolean
 
         Dim current_EI As Single
-        Dim Average_OMRFlows As Single
+        Dim EIRatio As Single
 
         Dim dictQTidallyFiltered As Dictionary(Of Date, Single)
         Dim dictOMRFlows As Dictionary(Of Date, Single)
         Dim dictTemporalWeights As Dictionary(Of Date, Single)
 
-        Dim EntrainmnetOMRFlowNumerator As Single
-        Dim EntrianmentOMRFlowDenominator As Single
+        Dim EntrainmentOMRFlowNumerator As Single
+        Dim EntrainmentOMRFlowDenominator As Single
         Dim CurrentOMRFlow As Single
         Dim CurrentQTidallyFiltered As Single
         Dim CurrentTemporalWeight As Single
@@ -1477,8 +1477,8 @@ Public Class DeltaSmelt
                 ' spans Feb 29 needs a Feb 29 row in the template.
                 dictTemporalWeights = CreateDateLookup(Me.m_dtTemporalWeights, "Date", "TemporalWeight", iYear)
 
-                EntrainmnetOMRFlowNumerator = 0  ' Sum of OMRFlow * TemporalWeight
-                EntrianmentOMRFlowDenominator = 0 ' Sum of TemporalWeight
+                EntrainmentOMRFlowNumerator = 0  ' Sum of OMRFlow * TemporalWeight
+                EntrainmentOMRFlowDenominator = 0 ' Sum of TemporalWeight
 
 
                 iNumDaysInSet = CInt(DateAndTime.DateDiff(DateInterval.Day, startCY_TempWeights_DS4, endCY_TempWeights_DS4) + 1)
@@ -1490,8 +1490,8 @@ Public Class DeltaSmelt
                     ' Try, so the exception reaches the caller.
                     CurrentOMRFlow = dictOMRFlows(currDay) + dictQTidallyFiltered(currDay)
                     CurrentTemporalWeight = dictTemporalWeights(currDay)
-                    EntrainmnetOMRFlowNumerator = EntrainmnetOMRFlowNumerator + CurrentOMRFlow * CurrentTemporalWeight
-                    EntrianmentOMRFlowDenominator = EntrianmentOMRFlowDenominator + CurrentTemporalWeight
+                    EntrainmentOMRFlowNumerator = EntrainmentOMRFlowNumerator + CurrentOMRFlow * CurrentTemporalWeight
+                    EntrainmentOMRFlowDenominator = EntrainmentOMRFlowDenominator + CurrentTemporalWeight
 
                     With outOMRFlowRecord
                         .Date = currDay
@@ -1502,7 +1502,7 @@ Public Class DeltaSmelt
 
                 'Determine Annual OMRFlow/EI Season
                 'Estimate the Entrainment Index for this year's OMR Flow Season
-                Average_OMRFlows = OMRFlowEIRegressionIntercept * Exp(OMRFlowEIRegressionSlope * (EntrainmnetOMRFlowNumerator))
+                EIRatio = OMRFlowEIRegressionIntercept * Exp(OMRFlowEIRegressionSlope * (EntrainmentOMRFlowNumerator))
 
 
                 outDS4EntrainmentRecord.RunID = RunID
@@ -1510,8 +1510,8 @@ Public Class DeltaSmelt
                 ' The yearly entrainment rows are dated to Oct 1 of the previous calendar year.
                 ' For example, iYear 2010 is stored as 2009-10-01.
                 outDS4EntrainmentRecord.Date = startCY_wateryear
-                outDS4EntrainmentRecord.WeightedOMRFlow = EntrainmnetOMRFlowNumerator
-                outDS4EntrainmentRecord.EIRatio = Average_OMRFlows
+                outDS4EntrainmentRecord.WeightedOMRFlow = EntrainmentOMRFlowNumerator
+                outDS4EntrainmentRecord.EIRatio = EIRatio
 
                 tempArollout_Entrainment = 0
 
@@ -1524,7 +1524,7 @@ Public Class DeltaSmelt
 
                     'Determine the Daily Entrainment Index 
 
-                    current_EI = (Exp(ptm_LOGB0 + ptm_LOGB1 * Average_OMRFlows)) / (1 + Exp(ptm_LOGB0 + ptm_LOGB1 * Average_OMRFlows))
+                    current_EI = (Exp(ptm_LOGB0 + ptm_LOGB1 * EIRatio)) / (1 + Exp(ptm_LOGB0 + ptm_LOGB1 * EIRatio))
 
 
                     'Save the Entrainment Index

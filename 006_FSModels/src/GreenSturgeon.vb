@@ -244,9 +244,9 @@ Public Class GreenSturgeon
         Dim dateTempTimesThisYear As DateTime
         Dim iModelStartYear As Integer = Me.SimStart.Year + 1
         Dim iModelEndYear As Integer = Me.SimEnd.Year
-        Dim s_oScreenAnnual As DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable
+        Dim eAnnualColor As DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors = Global.DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable
         Dim iLocationID As Integer
-        Dim iNumEggMortallyRows As Integer
+        Dim iNumMissingTempDays As Integer
         'Phase 1: 
         'Get first and last days of timing
         'loop water years between those dates
@@ -274,7 +274,7 @@ Public Class GreenSturgeon
             For iWY = iModelStartYear To iModelEndYear
                 ' Clearing per water year means WriteToDB saves only this year's rows, so rows are
                 ' not written twice.
-                Call oOutGS.m.Tables(0).Clear()
+                Call oOutGS.OutputDataSet.Tables(0).Clear()
                 ' Water year iWY runs from October 1 of iWY - 1 to September 30 of iWY.
                 dateEggInStream = DateSerial(iWY - 1, 10, 1)
                 dateEggOutOfStream = DateSerial(iWY, 9, 30)
@@ -320,14 +320,14 @@ Public Class GreenSturgeon
                     End If
                     arrDayWeights = Me.MakeDayWeights(Me.Timing, arrTempTimes)
                     '---------------------------------------------------
-                    iNumEggMortallyRows = 0
+                    iNumMissingTempDays = 0
                     For iTemp = 0 To sThermographThisYear.Length - 1
-                        If Single.IsNaN(sThermographThisYear(iTemp)) Then iNumEggMortallyRows = iNumEggMortallyRows + 1
+                        If Single.IsNaN(sThermographThisYear(iTemp)) Then iNumMissingTempDays = iNumMissingTempDays + 1
                     Next
                     ' Mortality and output rows are produced only when at least one day has a
                     ' temperature. Otherwise this location's column stays all NaN and writes no
                     ' rows.
-                    If iNumEggMortallyRows < sThermographThisYear.Length Then
+                    If iNumMissingTempDays < sThermographThisYear.Length Then
 
                         'Rare case specific to 2007: NOTE:  If the thermograph is all NA, skip mortality calcula!
                         If Me.o_WaterTemp.MyUnitsAre = PhysicalModels.WaterTemperature.enumTEMPERATURE_UNITS.F_FAHRENHEIT Then
@@ -378,8 +378,8 @@ Public Class GreenSturgeon
                 dValAnnualSurvival = CalculateAnnualSurvival(arrMortality_Annual, arrDayWeights)
                 ' The matrix holds mortality, so this passes 1 minus the mean weighted mortality
                 ' to the category thresholds.
-                s_oScreenAnnual = Me.AssignAnnualCategory(1 - dValAnnualSurvival)
-                oT.AnnualRollup(Me.RunID, Threshold_RollupMgr.enumFSModelIs.GSturgeon, s_oScreenAnnual, iWY, Nothing)
+                eAnnualColor = Me.AssignAnnualCategory(1 - dValAnnualSurvival)
+                oT.AnnualRollup(Me.RunID, Threshold_RollupMgr.enumFSModelIs.GSturgeon, eAnnualColor, iWY, Nothing)
             Next
             Run = CFSBase.eRUN_OUTCOME.SUCCESS
         Catch ex As Exception
@@ -431,33 +431,33 @@ Public Class GreenSturgeon
     ''' Callers pass the mortality matrix, with rows as days and columns as locations, plus one
     ''' weight per day row. The result is -9999 if an error occurs.
     ''' </summary>
-    Private Function CalculateAnnualSurvival(ByRef DailySurvival(,) As Single, ByRef arrDayWeights() As Single) As Single
+    Private Function CalculateAnnualSurvival(ByRef DailyMortality(,) As Single, ByRef arrDayWeights() As Single) As Single
         Dim iRowW, iColL, iRowWidth, iColLength, iRowLength, numRows As Integer
         Dim SpeciesSurvival As Double = 0
         Dim dSurvivalTotal As Double = 0
-        Dim daySurvival As Double
+        Dim dayMortality As Double
         Try
-            iColLength = DailySurvival.GetUpperBound(1)
-            iRowWidth = DailySurvival.GetLength(1)
-            iRowLength = DailySurvival.GetUpperBound(0)
+            iColLength = DailyMortality.GetUpperBound(1)
+            iRowWidth = DailyMortality.GetLength(1)
+            iRowLength = DailyMortality.GetUpperBound(0)
             numRows = 0
             For iColL = 0 To iColLength
-                daySurvival = 0
+                dayMortality = 0
                 For iRowW = 0 To iRowLength
-                    If Single.IsNaN(DailySurvival(iRowW, iColL)) Then
+                    If Single.IsNaN(DailyMortality(iRowW, iColL)) Then
                         numRows = numRows + 1
                     Else
-                        daySurvival = daySurvival + (DailySurvival(iRowW, iColL) * arrDayWeights(iRowW))
+                        dayMortality = dayMortality + (DailyMortality(iRowW, iColL) * arrDayWeights(iRowW))
                     End If
                 Next
                 ' Each location's weighted sum is divided by the number of locations, giving their
                 ' mean. For example, two locations with sums 0.2 and 0.4 give 0.1 + 0.2 = 0.3. An
                 ' all-NaN column adds 0 but still counts in the divisor.
-                dSurvivalTotal = dSurvivalTotal + (daySurvival / iRowWidth)
+                dSurvivalTotal = dSurvivalTotal + (dayMortality / iRowWidth)
             Next
             ' numRows counts NaN cells across every column, so NaN is returned only when the whole
             ' matrix is NaN. Otherwise the result is rounded to 3 decimals.
-            If numRows = DailySurvival.Length Then Return Single.NaN
+            If numRows = DailyMortality.Length Then Return Single.NaN
             CalculateAnnualSurvival = CSng(Math.Round(dSurvivalTotal, 3))
         Catch ex As Exception
             Global.DataMaster.MUtilitiesGeneral.ProcessException(ex, Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, _
@@ -536,7 +536,7 @@ Public Class GreenSturgeon
                                      ByVal dtEnd As DateTime, ByRef oTemps As DataSet, ByRef arrDatesReturned2() As DateTime) As Single()
         Dim arrDatesThermo() As DateTime = Nothing
         Dim sSetThermo() As Single = Nothing
-        Dim sReturnDeckWorks() As Single = Nothing
+        Dim sReturnThermograph() As Single = Nothing
         Dim sReturnThermo() As Single = Nothing
         Dim iCounter1, iCounter3, iCounterA, iCounterBTemp, nrowsUpstrData, nrowsDowntrData As Integer
         Try
@@ -638,16 +638,16 @@ Public Class GreenSturgeon
                     End If
                 Next
             Next
-            sReturnDeckWorks = sReturnThermo
+            sReturnThermograph = sReturnThermo
         Catch ex As Exception
             ' On error the result is Nothing. Run then fails on sThermographThisYear.Length and
             ' returns FAILURE from its own handler.
             sSetThermo = Nothing
             Global.DataMaster.MUtilitiesGeneral.ProcessException(ex, Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, _
              Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
-            sReturnDeckWorks = sSetThermo
+            sReturnThermograph = sSetThermo
         End Try
-        Return sReturnDeckWorks
+        Return sReturnThermograph
     End Function
     ''' <summary>
     ''' Sets ModelStartDate and ModelEndDate to the overlap of the water year and this year's egg
@@ -656,30 +656,30 @@ Public Class GreenSturgeon
     Private Sub SetModelStartEndDates(ByVal dtTempStart As DateTime, ByVal dtTempEnd As DateTime, _
                                  ByVal dtEggStart As DateTime, ByVal dtEggEnd As DateTime, ByVal iYr As Integer)
 
-        Dim dt1, dtTemp2 As DateTime
+        Dim dtWindowEnd, dtWindowStart As DateTime
         If dtTempStart > dtEggStart Then
-            dtTemp2 = dtTempStart
+            dtWindowStart = dtTempStart
         Else
-            dtTemp2 = dtEggStart
+            dtWindowStart = dtEggStart
         End If
         If dtTempEnd < dtEggEnd Then
-            dt1 = dtTempEnd
+            dtWindowEnd = dtTempEnd
         Else
-            dt1 = dtEggEnd
+            dtWindowEnd = dtEggEnd
         End If
 
-        If DateDiff(DateInterval.Day, dtTemp2, dt1) < 0 Then 'this is correcting for the rare case when the end date is before the start date and the Thermograph is all NA.
+        If DateDiff(DateInterval.Day, dtWindowStart, dtWindowEnd) < 0 Then 'this is correcting for the rare case when the end date is before the start date and the Thermograph is all NA.
             ' Both dates are set to the same value, so the day count in Run and MakeThermograph
             ' becomes 1.
-            dtTemp2 = DateTime.FromOADate(-1)
-            dt1 = DateTime.FromOADate(-1)
+            dtWindowStart = DateTime.FromOADate(-1)
+            dtWindowEnd = DateTime.FromOADate(-1)
         Else
             ' Only the start is clamped to the water year. When the window is not empty, the end
             ' is always the egg end date in iYr, even if that is later than dtTempEnd.
-            dt1 = DateSerial(iYr, Month(dtEggEnd), Day(dtEggEnd))
+            dtWindowEnd = DateSerial(iYr, Month(dtEggEnd), Day(dtEggEnd))
         End If
-        Me.ModelStartDate = dtTemp2
-        Me.ModelEndDate = dt1
+        Me.ModelStartDate = dtWindowStart
+        Me.ModelEndDate = dtWindowEnd
 
     End Sub
 
@@ -709,7 +709,7 @@ Public Class GreenSturgeon
             End Get
         End Property
 
-        ReadOnly Property m() As DataSet
+        ReadOnly Property OutputDataSet() As DataSet
             Get
                 Return Me.m_dsGreenSturgeonEggHazard
             End Get

@@ -246,10 +246,10 @@ Private disposed As Boolean = False
 
         Dim fThisValue As Single
         Dim fabundindex As Single
-        Dim x() As Single
-        Dim abind() As Single
-        Dim dtSimStart As DateTime
-        Dim dtSimEnd As DateTime
+        Dim afAverageX2() As Single
+        Dim afAbundanceIndex() As Single
+        Dim dtWindowStart As DateTime
+        Dim dtWindowEnd As DateTime
         Dim iStartYear As Integer
         Dim iEndYear As Integer
         Dim i As Integer
@@ -258,12 +258,12 @@ Private disposed As Boolean = False
         Dim outLS1AbundanceIndex As LongfinSmeltAbundanceIndexOutput
         Dim myThresholdMgr As Threshold_RollupMgr
         Dim eRetVal As eRUN_OUTCOME
-        Dim tcolorT2b As DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors
+        Dim eYearColor As DataMaster.MUtilitiesGeneral.enumSummaryOut_ThresholdColors
 
         Try
 
             ' This value is always overwritten inside the loop before it is used.
-            tcolorT2b = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable
+            eYearColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorNone_NotApplicable
 
             myThresholdMgr = New Threshold_RollupMgr(HazardThresholdID, Me.DataMaster)
 
@@ -275,10 +275,10 @@ Private disposed As Boolean = False
             ' ReDim takes an upper bound rather than a count, so the arrays hold iLastIndex + 1
             ' elements, one per year. Example: 2003 - 2001 = 2 gives three slots.
             iLastIndex = iEndYear - iStartYear
-            ReDim x(iLastIndex)
-            ReDim abind(iLastIndex)
-            dtSimStart = DateTime.MinValue
-            dtSimEnd = DateTime.MinValue
+            ReDim afAverageX2(iLastIndex)
+            ReDim afAbundanceIndex(iLastIndex)
+            dtWindowStart = DateTime.MinValue
+            dtWindowEnd = DateTime.MinValue
 
             'perform DB CLEANUP
             m_DataMaster.LS1AbundanceIndexDelete(RunID, PMID)
@@ -289,34 +289,34 @@ Private disposed As Boolean = False
                 ' The window lies inside one calendar year. A stored day that does not exist in
                 ' that year, such as 29 February in a non-leap year, makes New DateTime throw, and
                 ' the whole run returns FAILURE.
-                dtSimStart = New DateTime(iYearCounter, HabitatFirstMonth, HabitatFirstDay)
-                dtSimEnd = New DateTime(iYearCounter, HabitatLastMonth, HabitatLastDay)
+                dtWindowStart = New DateTime(iYearCounter, HabitatFirstMonth, HabitatFirstDay)
+                dtWindowEnd = New DateTime(iYearCounter, HabitatLastMonth, HabitatLastDay)
 
-                fThisValue = o_EC.GetAverageX2(dtSimStart, dtSimEnd)
+                fThisValue = o_EC.GetAverageX2(dtWindowStart, dtWindowEnd)
                 ' colorGrey_Invalid (-9999) marks a year with no rating and is what reaches
                 ' AnnualRollup when the X2 average is NaN.
-                tcolorT2b = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGrey_Invalid
+                eYearColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGrey_Invalid
 
                 If Single.IsNaN(fThisValue) Then
                     fabundindex = Single.NaN
-                     tcolorT2b = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGrey_Invalid
+                     eYearColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.colorGrey_Invalid
                 Else
                     '2013-04-03
                     fabundindex = Math.Pow(10, (AbundanceEquationParamA + (fThisValue * AbundanceEquationParamB)))
                     ' The comparisons are strict. An index exactly equal to the good/ok value is
                     ' rated MODERATE, and one equal to the ok/bad value is rated POOR.
                     If fabundindex > ARollGoodOkTransValue Then
-                        tcolorT2b = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.GOOD
+                        eYearColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.GOOD
                     ElseIf fabundindex > ARollOkBadTransValue Then
-                        tcolorT2b = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.MODERATE
+                        eYearColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.MODERATE
                     Else
-                        tcolorT2b = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.POOR
+                        eYearColor = MUtilitiesGeneral.enumSummaryOut_ThresholdColors.POOR
                     End If
 
                 End If
 
-                x(i) = fThisValue
-                abind(i) = fabundindex
+                afAverageX2(i) = fThisValue
+                afAbundanceIndex(i) = fabundindex
 
                 ' Out is reused across years. Every field is assigned on each pass, so no value
                 ' carries over from the previous year.
@@ -338,7 +338,7 @@ Private disposed As Boolean = False
 
                 ' The rollup receives a color for every year, including the -9999 marker for years
                 ' without a valid X2 average.
-                myThresholdMgr.AnnualRollup(RunID, Threshold_RollupMgr.enumFSModelIs.LongfinSmelt, tcolorT2b, iYearCounter, Nothing)
+                myThresholdMgr.AnnualRollup(RunID, Threshold_RollupMgr.enumFSModelIs.LongfinSmelt, eYearColor, iYearCounter, Nothing)
 
             Next
 

@@ -100,26 +100,26 @@ Public Class RiparianInitiation
             m_iFremontCottonID = iFremontCottonID
             ' Only the first settings row is read. No rows makes the indexing throw, and the
             ' fields that read the column directly need non-null values.
-            Dim dsStuff As System.Data.DataSet = Me.DataMaster.GetRiparianSettings(iFremontCottonID, "FS_Riparian")
+            Dim dsRiparianSettings As System.Data.DataSet = Me.DataMaster.GetRiparianSettings(iFremontCottonID, "FS_Riparian")
 
-            mSpeciesName = dsStuff.Tables(0).Rows(0)("SpeciesName")
-            m_iSpeciesID = dsStuff.Tables(0).Rows(0)("SpeciesID")
-            m_iFCRulesID = dsStuff.Tables(0).Rows(0)("FCRulesID")
-            mSeedDispersalOnset = dsStuff.Tables(0).Rows(0)("SeedDispersalOnset")
-            mSeedDispersalEnd = dsStuff.Tables(0).Rows(0)("SeedDispersalEnd")
-            mDailyRootingDepth = dsStuff.Tables(0).Rows(0)("DailyRootingDepth")
-            mDroughtTolerance = NullSafetyWrap(dsStuff.Tables(0).Rows(0)("DroughtTolerance"), enumTYPES.enumInteger)
-            mCapillaryFringeHeight = NullSafetyWrap(dsStuff.Tables(0).Rows(0)("CapillaryFringeHeight"), enumTYPES.enumSingle)
-            mMinViabilityDate = dsStuff.Tables(0).Rows(0)("MinViabilityDate")
-            m_ViableRootDepth = dsStuff.Tables(0).Rows(0)("ViableRootDepth")
-            m_sngFC2ScourQRedThreshold = NullSafetyWrap(dsStuff.Tables(0).Rows(0)("FC2ScourQRedThreshold"), enumTYPES.enumSingle)
-            m_sngFC2ScourQYellowThreshold = NullSafetyWrap(dsStuff.Tables(0).Rows(0)("FC2ScourQYellowThreshold"), enumTYPES.enumSingle)
-            m_iFC2YrsVulnerable = NullSafetyWrap(dsStuff.Tables(0).Rows(0)("FC2YrsVulnerable"), enumTYPES.enumInteger)
-            m_iDataInstanceFC2 = NullSafetyWrap(dsStuff.Tables(0).Rows(0)("DataInstanceFC2"), enumTYPES.enumInteger)
-            m_iThreshSeedlingStatusID = NullSafetyWrap(dsStuff.Tables(0).Rows(0)("ThreshSeedlingStatusID"), enumTYPES.enumInteger)
-            m_iCrossSectionDataInstance = dsStuff.Tables(0).Rows(0)("CrossSectionDataInstance")
-            dsStuff.Dispose()
-            dsStuff = Nothing
+            mSpeciesName = dsRiparianSettings.Tables(0).Rows(0)("SpeciesName")
+            m_iSpeciesID = dsRiparianSettings.Tables(0).Rows(0)("SpeciesID")
+            m_iFCRulesID = dsRiparianSettings.Tables(0).Rows(0)("FCRulesID")
+            mSeedDispersalOnset = dsRiparianSettings.Tables(0).Rows(0)("SeedDispersalOnset")
+            mSeedDispersalEnd = dsRiparianSettings.Tables(0).Rows(0)("SeedDispersalEnd")
+            mDailyRootingDepth = dsRiparianSettings.Tables(0).Rows(0)("DailyRootingDepth")
+            mDroughtTolerance = NullSafetyWrap(dsRiparianSettings.Tables(0).Rows(0)("DroughtTolerance"), enumTYPES.enumInteger)
+            mCapillaryFringeHeight = NullSafetyWrap(dsRiparianSettings.Tables(0).Rows(0)("CapillaryFringeHeight"), enumTYPES.enumSingle)
+            mMinViabilityDate = dsRiparianSettings.Tables(0).Rows(0)("MinViabilityDate")
+            m_ViableRootDepth = dsRiparianSettings.Tables(0).Rows(0)("ViableRootDepth")
+            m_sngFC2ScourQRedThreshold = NullSafetyWrap(dsRiparianSettings.Tables(0).Rows(0)("FC2ScourQRedThreshold"), enumTYPES.enumSingle)
+            m_sngFC2ScourQYellowThreshold = NullSafetyWrap(dsRiparianSettings.Tables(0).Rows(0)("FC2ScourQYellowThreshold"), enumTYPES.enumSingle)
+            m_iFC2YrsVulnerable = NullSafetyWrap(dsRiparianSettings.Tables(0).Rows(0)("FC2YrsVulnerable"), enumTYPES.enumInteger)
+            m_iDataInstanceFC2 = NullSafetyWrap(dsRiparianSettings.Tables(0).Rows(0)("DataInstanceFC2"), enumTYPES.enumInteger)
+            m_iThreshSeedlingStatusID = NullSafetyWrap(dsRiparianSettings.Tables(0).Rows(0)("ThreshSeedlingStatusID"), enumTYPES.enumInteger)
+            m_iCrossSectionDataInstance = dsRiparianSettings.Tables(0).Rows(0)("CrossSectionDataInstance")
+            dsRiparianSettings.Dispose()
+            dsRiparianSettings = Nothing
 
             oFlows = oFlowsIn
 
@@ -561,7 +561,7 @@ Public Class RiparianInitiation
         Dim iYearOfOriginThisSeedling As Integer
         Dim yrStart As Integer = SimStart.Year + 1
         Dim yrEnd As Integer = SimEnd.Year
-        Dim yrsApplicable() As Integer
+        Dim yrsNotApplicable() As Integer
         Dim iYEarOfOriginStartModel As Integer
         Dim iYEarOfOriginEndModel As Integer
 
@@ -580,7 +580,7 @@ Public Class RiparianInitiation
             If oFlows.LastYear <= yrEnd Then iYEarOfOriginEndModel = oFlows.LastYear Else iYEarOfOriginEndModel = yrEnd
             ' The year-of-origin bounds are the overlap of the flow record with yrStart..yrEnd. The
             ' years outside those bounds are passed to the annual rollup.
-            yrsApplicable = ARollNotApplicableYears(yrStart, yrEnd, iYEarOfOriginStartModel, iYEarOfOriginEndModel)
+            yrsNotApplicable = ARollNotApplicableYears(yrStart, yrEnd, iYEarOfOriginStartModel, iYEarOfOriginEndModel)
 
             ' Preset so that leaving through the outer Catch after this point returns FAILURE.
             RunFC1 = enumRUN_OUTCOME.FAILURE
@@ -589,7 +589,7 @@ Public Class RiparianInitiation
             'iterate through each year of origin's data
             For iYearOfOriginThisSeedling = iYEarOfOriginStartModel To iYEarOfOriginEndModel
                 'clear output
-                thisOutput.r.Tables(0).Clear()
+                thisOutput.OutputDataSet.Tables(0).Clear()
 
                 ' The hydrology year of origin runs from 1 October of the previous year to 30
                 ' September.
@@ -610,7 +610,7 @@ Public Class RiparianInitiation
                 'get distance, elevations, and habitat information
                 'NOTE: arrXSecInfo() contains distance, elevation for a particular cross-section
                 'iterate through cross-sections
-                For Each dr As System.Data.DataRow In thisXSection.q.Tables(1).Rows
+                For Each dr As System.Data.DataRow In thisXSection.CrossSectionsDataSet.Tables(1).Rows
 
                     iXSectionID = dr("CrossSectionID")
 
@@ -916,7 +916,7 @@ PastWhileLoop:
 
             'rollup to get annual colors only
             oThresholdAnnualRollupMgr = New Threshold_RollupMgr(m_iThreshSeedlingStatusID, Me.DataMaster)
-            oThresholdAnnualRollupMgr.AnnualRollup(Me.RunID, FSModels.Threshold_RollupMgr.enumFSModelIs.Riparian, enumSummaryOut_ThresholdColors.BLANK, 0, yrsApplicable)
+            oThresholdAnnualRollupMgr.AnnualRollup(Me.RunID, FSModels.Threshold_RollupMgr.enumFSModelIs.Riparian, enumSummaryOut_ThresholdColors.BLANK, 0, yrsNotApplicable)
             thisXSection = Nothing
             thisOutput = Nothing
             oThresholdAnnualRollupMgr = Nothing
@@ -997,7 +997,7 @@ PastWhileLoop:
                 Return m_DM
             End Get
         End Property
-        Public ReadOnly Property r() As System.Data.DataSet
+        Public ReadOnly Property OutputDataSet() As System.Data.DataSet
             Get
                 Return m_dsRiparianOutput
             End Get
@@ -1030,7 +1030,7 @@ PastWhileLoop:
             Try
                 ' Preset so that a thrown save returns the failed-writes status.
                 WriteToDB = Global.DataMaster.DataMaster.enumOutputWriteStatus.FINISHED_WITH_FAILED_WRITES
-                WriteToDB = Me.DataMaster.SaveRiparianModelOutput(r)
+                WriteToDB = Me.DataMaster.SaveRiparianModelOutput(OutputDataSet)
             Catch ex As Exception
                 WriteToDB = Global.DataMaster.DataMaster.enumOutputWriteStatus.FINISHED_WITH_FAILED_WRITES
                 ProcessException(ex, System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.FullName, System.Reflection.MethodInfo.GetCurrentMethod.Name, EventLogEntryType.Error, True)
@@ -1079,7 +1079,7 @@ PastWhileLoop:
                 Return m_iCrossSectionDataInstance
             End Get
         End Property
-        Public ReadOnly Property q() As System.Data.DataSet
+        Public ReadOnly Property CrossSectionsDataSet() As System.Data.DataSet
             Get
                 Return m_dsCrossSections
             End Get

@@ -872,7 +872,7 @@ Public Class DataMasterFSModels
     ''' </summary>
     Public Function WUASpawningLoadAtLocation(ByVal nRunID As Integer, ByVal nPMID As Integer, ByVal nLocationID As Integer, _
                                              ByVal sTblWUAData As String, ByVal sTblWUAScalars As String) As DataSet
-        'gets WUA data for spawning, rearing and scalars 4) ADDED WUA_SqFt in the table output 5) user sets eNCWUASpawningProperties which must match this
+        'gets WUA data for spawning, rearing and scalars, with WUA_SqFt in the table output; user sets eNCWUASpawningProperties which must match this
         Dim sSPName1 As String = "spCSWUADataAtLocation"
         Dim sSPName2 As String = "spCSWUASpawningScalars"
         Dim sParams As String = ""
@@ -907,7 +907,6 @@ Public Class DataMasterFSModels
     ''' Deletes spawning WUA output for a run and species. Errors are only reported.
     ''' </summary>
     Public Sub WUASpawningDelete(ByVal nRunID As Integer, ByVal nSpeciesID As Integer)
-        '6) format change, and deletes only LifeHistoryID = 1, need a loop on LifeHistoryID (for Rearing, too)
         Dim sSPName As String = "spCSWUASpawningDelete"
         Dim sParams As String = ""
 
@@ -963,7 +962,7 @@ Public Class DataMasterFSModels
             sXmlDoc = dsXMLBulkSave.GetXml() 'start with XML of existing output
 
             'tag replacements (short tags make file shorter)
-            sXmlDoc = sXmlDoc.Replace("Date>", "a>")                     '3) Ca format Date
+            sXmlDoc = sXmlDoc.Replace("Date>", "a>")
             ' Date> is matched first here and becomes a, not c as in the riparian save. Any column
             ' whose name ends in Date would become a as well.
             sXmlDoc = sXmlDoc.Replace("IsLifeHistRollup>", "b>")
@@ -1079,12 +1078,12 @@ Public Class DataMasterFSModels
         'returns WUA data for a given run/location needed in mpORC for the ATU weight model
         'NOTE: assumes start for the April15 model; now must assume start from earliest emergence date
 
-        '4) Change: uses table name from DSs in XML; assumes table exists (does not create it dynamically from SP called)
+        'uses table name from DSs in XML; assumes table exists (does not create it dynamically from SP called)
         'ATU Weights requires spATUDailyWeight after this table is created; in the exe it's pulled into the dataSet with a postSQL string;
         'postSQL string required that the source table exist (or it crashed), and there was no mechanism for sequence control for executing
         'post-fill String; hence postSQL was used only in the exe.
 
-        Dim sSPName1 As String = "spCSWUARearingThresholds"     '4) Change
+        Dim sSPName1 As String = "spCSWUARearingThresholds"
         Dim sSPName2 As String = "spCSWUACalculated"
         Dim sParams As String = ""
         Dim dsAll As DataSet
@@ -1112,7 +1111,6 @@ Public Class DataMasterFSModels
     ''' Deletes rearing WUA output for a run and species. Errors are only reported.
     ''' </summary>
     Public Sub WUARearingDelete(ByVal nRunID As Integer, ByVal nSpeciesID As Integer)
-        '6) format change, and deletes only LifeHistoryID = 1, need a loop on LifeHistoryID (for Rearing, too)
         Dim sSPName As String = "spCSWUARearingDelete"
         Dim sParams As String = ""
 
@@ -1134,7 +1132,7 @@ Public Class DataMasterFSModels
     ''' must stay last.
     ''' </summary>
     Public Function WUARearingSave(ByVal nRunID As Integer, ByVal nPMID As enumPMID, ByVal nSpeciesID As Integer, ByVal dtOutput As DataTable) As enumOutputWriteStatus
-        'save rearing output; uses xml bulk save; 2) format change: one XML save per spawning transaction
+        'save rearing output; uses xml bulk save; format change: one XML save per spawning transaction
         'output is UniversalID + PMID + all other data (for this PM + UniversalID), one big XML save would blow the SQL string size;
         'chosen solution: loop in the function (rather then pass it off to an sp) and XMLBulk save each location at a time; this
         'may also open the door to report batches of SQL errors
@@ -1161,7 +1159,7 @@ Public Class DataMasterFSModels
             sXmlDoc = dsXMLBulkSave.GetXml() 'start with XML of existing output
 
             'tag replacements (short tags make file shorter)
-            sXmlDoc = sXmlDoc.Replace("LocationID>", "a>")                     '2) Format
+            sXmlDoc = sXmlDoc.Replace("LocationID>", "a>")
             ' LocationID is renamed before Date here. Any column whose name ends in Date would
             ' also become b.
             sXmlDoc = sXmlDoc.Replace("Date>", "b>")                       'Ca format Date
@@ -1537,7 +1535,6 @@ Public Class DataMasterFSModels
     ''' Deletes redd dewatering output for a run and species. Errors are only reported.
     ''' </summary>
     Public Sub ReddDewaterDelete(ByVal nRunID As Integer, ByVal nSpeciesID As Integer)
-        '6) format change, and deletes only LifeHistoryID = 1, need a loop on LifeHistoryID (for Rearing, too)
         Dim sSPName As String = "spCSReddDewaterDelete"
         Dim sParams As String = ""
 
@@ -1563,9 +1560,9 @@ Public Class DataMasterFSModels
         'output is UniversalID + PMID + all other data (for this PM + UniversalID), one big XML save would blow the SQL string size;
         'chosen solution: loop in the function (rather then pass it off to an sp) and XMLBulk save each location at a time; this
         'may also open the door to report batches of SQL errors
-        '4) Format(change), need to rollup inside the ReddDewaterXMLSave sp, not pass off to a new rollup table population sp
+        'need to rollup inside the ReddDewaterXMLSave sp, not pass off to a new rollup table population sp
         'are rollup calc to CS_SpawnDewaterRollup within the batches that go into the CS_SpawnDewaterXMLSave table
-        '6) call spCSReddDewaterXMLSave to deposit output; ReddDewaterPMOut to rollup..
+        'call spCSReddDewaterXMLSave to deposit output; ReddDewaterPMOut to rollup..
         Dim sSPName1 As String = "spCSReddDewaterXMLSave"
         Dim sSPName2 As String = "spCSReddDewaterRollup"
 
@@ -1886,7 +1883,6 @@ Public Class DataMasterFSModels
     ''' transaction, and errors are only reported.
     ''' </summary>
     Public Sub ReddScourRollup(ByVal nRunID As Integer, ByVal nPMID As Integer, ByVal fGoodOKFlow As Single, ByVal fOKBadFlow As Single)
-        '6) delta delta event reporting data done
         Dim sSPName As String = "spCSReddScourRollup"
         Dim sParams As String
 
@@ -1941,7 +1937,6 @@ Public Class DataMasterFSModels
     ''' Deletes juvenile stranding output for a run and species. Errors are only reported.
     ''' </summary>
     Public Sub JuvStrandingDelete(ByVal nRunID As Integer, ByVal nSpeciesID As Integer)
-        '6) format change, and deletes only LifeHistoryID = 1, need a loop on LifeHistoryID (for Rearing, too)
         Dim sSPName As String = "spCSJuvStrandingDelete"
         Dim sParams As String = ""
 
@@ -1967,7 +1962,7 @@ Public Class DataMasterFSModels
         'chosen solution: loop in the function (rather then pass it off to an sp) and XMLBulk save each location at a time; this
         'may also open the door to report batches of SQL errors
 
-        '4) Format(change), need to rollup inside the JuvXMLSave sp, not pass off to a new rollup table population sp
+        'need to rollup inside the JuvXMLSave sp, not pass off to a new rollup table population sp
         'the rollup calc is now passed into the batches that go into the CS_Juv table
 
 
@@ -2003,7 +1998,7 @@ Public Class DataMasterFSModels
             sSQL = dsXMLBulkSave.GetXml()
 
             'tag replacements (short tags make file shorter)
-            sSQL = sSQL.Replace("LocationID>", "a>")                     '2) Format
+            sSQL = sSQL.Replace("LocationID>", "a>")
             sSQL = sSQL.Replace("Date>", "b>")
             sSQL = sSQL.Replace("IsLifeHistRollup>", "c>")
             sSQL = sSQL.Replace("WaterYear>", "d>")

@@ -472,13 +472,13 @@ Public Class DataMaster
                (strSQLConnection, _
                 SqlClient.SqlBulkCopyOptions.TableLock)
       Try
-      bulkCopy.DestinationTableName = "DataOut_MetaData_ScenDetails"
-      ' TableLock holds a bulk update lock on the destination table for the duration of the copy.
-      bulkCopy.WriteToServer(dtDataTable)
+        bulkCopy.DestinationTableName = "DataOut_MetaData_ScenDetails"
+        ' TableLock holds a bulk update lock on the destination table for the duration of the copy.
+        bulkCopy.WriteToServer(dtDataTable)
 
       Finally
-      ' Close the SqlBulkCopy instance
-      bulkCopy.Close()
+        ' Close the SqlBulkCopy instance
+        bulkCopy.Close()
       End Try
       bulkCopy = Nothing
       '-- then clear the table forever
@@ -585,31 +585,31 @@ Public Class DataMaster
       oTransProc = oSQL.DBServer.BeginTransaction
 
       Try
-      For iLoop = 1 To iNumCommandStringsNeeded
-        ' needs only be here in order to view the whole string when debugging
-        strDocumentString = "<" & dsTemperatureModelOutput_Temp.DataSetName & ">" & vbCr
-        ' This literal is the real batch size. It must stay equal to iNumRowsPerCommandString, or
-        ' rows are skipped or batches come out short.
-        For idx = 1 To 150
-          If iRdx <= iNumRows - 1 Then
-            '--Add Row to XML document
-            strDocumentString = strDocumentString & aNodes.Item(iRdx).OuterXml & vbCr
-            iRdx = iRdx + 1
-          End If
+        For iLoop = 1 To iNumCommandStringsNeeded
+          ' needs only be here in order to view the whole string when debugging
+          strDocumentString = "<" & dsTemperatureModelOutput_Temp.DataSetName & ">" & vbCr
+          ' This literal is the real batch size. It must stay equal to iNumRowsPerCommandString, or
+          ' rows are skipped or batches come out short.
+          For idx = 1 To 150
+            If iRdx <= iNumRows - 1 Then
+              '--Add Row to XML document
+              strDocumentString = strDocumentString & aNodes.Item(iRdx).OuterXml & vbCr
+              iRdx = iRdx + 1
+            End If
+          Next
+          strDocumentString = strDocumentString & "</" & dsTemperatureModelOutput_Temp.DataSetName & ">"
+
+          ' The parameters are packed as name^value pairs joined by a bar.
+          strSQLCommand = "@RowPattern^" & strRowPattern & "|" & "@XMLdoc^" & strDocumentString
+
+          ' Every batch runs on the same oTransProc. The final argument is True only for the last
+          ' batch (iLoop = iNumCommandStringsNeeded).
+          oSQL.DoInsertCommand(CommandType.StoredProcedure, strStoredProc, strSQLCommand, _
+                     False, True, _
+                     oTransProc, _
+                     iLoop = iNumCommandStringsNeeded)
+
         Next
-        strDocumentString = strDocumentString & "</" & dsTemperatureModelOutput_Temp.DataSetName & ">"
-
-        ' The parameters are packed as name^value pairs joined by a bar.
-        strSQLCommand = "@RowPattern^" & strRowPattern & "|" & "@XMLdoc^" & strDocumentString
-
-        ' Every batch runs on the same oTransProc. The final argument is True only for the last
-        ' batch (iLoop = iNumCommandStringsNeeded).
-        oSQL.DoInsertCommand(CommandType.StoredProcedure, strStoredProc, strSQLCommand, _
-                   False, True, _
-                   oTransProc, _
-                   iLoop = iNumCommandStringsNeeded)
-
-      Next
       Catch
         oTransProc.Dispose()
         Throw
@@ -709,29 +709,29 @@ Public Class DataMaster
       oTransProc = oSQL.DBServer.BeginTransaction
 
       Try
-      For iLoop = 1 To iNumCommandStringsNeeded
-        strDocumentString = "<" & dsKokaneeModelOutput_Temp.DataSetName & ">" & vbCr
-        ' This literal must match iNumRowsPerCommandString (60). The batch count above is computed
-        ' from that variable, but rows are taken by this loop.
-        For idx = 1 To 60
-          If iRdx <= iNumRows - 1 Then
-            '--Add Row to XML document
-            strDocumentString = strDocumentString & aNodes.Item(iRdx).OuterXml & vbCr
-            iRdx = iRdx + 1
-          End If
+        For iLoop = 1 To iNumCommandStringsNeeded
+          strDocumentString = "<" & dsKokaneeModelOutput_Temp.DataSetName & ">" & vbCr
+          ' This literal must match iNumRowsPerCommandString (60). The batch count above is computed
+          ' from that variable, but rows are taken by this loop.
+          For idx = 1 To 60
+            If iRdx <= iNumRows - 1 Then
+              '--Add Row to XML document
+              strDocumentString = strDocumentString & aNodes.Item(iRdx).OuterXml & vbCr
+              iRdx = iRdx + 1
+            End If
+          Next
+          strDocumentString = strDocumentString & "</" & dsKokaneeModelOutput_Temp.DataSetName & ">"
+
+          strSQLCommand = "@RowPattern^" & strRowPattern & "|" & "@XMLdoc^" & strDocumentString
+
+          ' All batches share oTransProc. True is passed as the last argument only on the final
+          ' batch.
+          oSQL.DoInsertCommand(CommandType.StoredProcedure, strStoredProc, strSQLCommand, _
+                     False, True, _
+                     oTransProc, _
+                     iLoop = iNumCommandStringsNeeded)
+
         Next
-        strDocumentString = strDocumentString & "</" & dsKokaneeModelOutput_Temp.DataSetName & ">"
-
-        strSQLCommand = "@RowPattern^" & strRowPattern & "|" & "@XMLdoc^" & strDocumentString
-
-        ' All batches share oTransProc. True is passed as the last argument only on the final
-        ' batch.
-        oSQL.DoInsertCommand(CommandType.StoredProcedure, strStoredProc, strSQLCommand, _
-                   False, True, _
-                   oTransProc, _
-                   iLoop = iNumCommandStringsNeeded)
-
-      Next
       Catch
         oTransProc.Dispose()
         Throw
@@ -831,29 +831,29 @@ Public Class DataMaster
       oTransProc = oSQL.DBServer.BeginTransaction
 
       Try
-      For iLoop = 1 To iNumCommandStringsNeeded
-        strDocumentString = "<" & dsHydrologyModelOutput_Temp.DataSetName & ">" & vbCr
-        ' This literal must match iNumRowsPerCommandString (60), which the batch count is computed
-        ' from.
-        For idx = 1 To 60
-          If iRdx <= iNumRows - 1 Then
-            '--Add Row to XML document
-            strDocumentString = strDocumentString & aNodes.Item(iRdx).OuterXml & vbCr
-            iRdx = iRdx + 1
-          End If
+        For iLoop = 1 To iNumCommandStringsNeeded
+          strDocumentString = "<" & dsHydrologyModelOutput_Temp.DataSetName & ">" & vbCr
+          ' This literal must match iNumRowsPerCommandString (60), which the batch count is computed
+          ' from.
+          For idx = 1 To 60
+            If iRdx <= iNumRows - 1 Then
+              '--Add Row to XML document
+              strDocumentString = strDocumentString & aNodes.Item(iRdx).OuterXml & vbCr
+              iRdx = iRdx + 1
+            End If
+          Next
+          strDocumentString = strDocumentString & "</" & dsHydrologyModelOutput_Temp.DataSetName & ">"
+
+          strSQLCommand = "@RowPattern^" & strRowPattern & "|" & "@XMLdoc^" & strDocumentString
+
+          ' All batches share oTransProc. True is passed as the last argument only on the final
+          ' batch.
+          oSQL.DoInsertCommand(CommandType.StoredProcedure, strStoredProc, strSQLCommand, _
+                     False, True, _
+                     oTransProc, _
+                     iLoop = iNumCommandStringsNeeded)
+
         Next
-        strDocumentString = strDocumentString & "</" & dsHydrologyModelOutput_Temp.DataSetName & ">"
-
-        strSQLCommand = "@RowPattern^" & strRowPattern & "|" & "@XMLdoc^" & strDocumentString
-
-        ' All batches share oTransProc. True is passed as the last argument only on the final
-        ' batch.
-        oSQL.DoInsertCommand(CommandType.StoredProcedure, strStoredProc, strSQLCommand, _
-                   False, True, _
-                   oTransProc, _
-                   iLoop = iNumCommandStringsNeeded)
-
-      Next
       Catch
         oTransProc.Dispose()
         Throw
@@ -951,29 +951,29 @@ Public Class DataMaster
       oTransProc = oSQL.DBServer.BeginTransaction
 
       Try
-      For iLoop = 1 To iNumCommandStringsNeeded
-        strDocumentString = "<" & dsSocioEconModelOutput_.DataSetName & ">" & vbCr
-        ' This literal must match iNumRowsPerCommandString (80), which the batch count is computed
-        ' from.
-        For idx = 1 To 80
-          If iRdx <= iNumRows - 1 Then
-            '--Add Row to XML document
-            strDocumentString = strDocumentString & aNodes.Item(iRdx).OuterXml & vbCr
-            iRdx = iRdx + 1
-          End If
+        For iLoop = 1 To iNumCommandStringsNeeded
+          strDocumentString = "<" & dsSocioEconModelOutput_.DataSetName & ">" & vbCr
+          ' This literal must match iNumRowsPerCommandString (80), which the batch count is computed
+          ' from.
+          For idx = 1 To 80
+            If iRdx <= iNumRows - 1 Then
+              '--Add Row to XML document
+              strDocumentString = strDocumentString & aNodes.Item(iRdx).OuterXml & vbCr
+              iRdx = iRdx + 1
+            End If
+          Next
+          strDocumentString = strDocumentString & "</" & dsSocioEconModelOutput_.DataSetName & ">"
+
+          strSQLCommand = "@RowPattern^" & strRowPattern & "|" & "@XMLdoc^" & strDocumentString
+
+          ' All batches share oTransProc. True is passed as the last argument only on the final
+          ' batch.
+          oSQL.DoInsertCommand(CommandType.StoredProcedure, strStoredProc, strSQLCommand, _
+                     False, True, _
+                     oTransProc, _
+                     iLoop = iNumCommandStringsNeeded)
+
         Next
-        strDocumentString = strDocumentString & "</" & dsSocioEconModelOutput_.DataSetName & ">"
-
-        strSQLCommand = "@RowPattern^" & strRowPattern & "|" & "@XMLdoc^" & strDocumentString
-
-        ' All batches share oTransProc. True is passed as the last argument only on the final
-        ' batch.
-        oSQL.DoInsertCommand(CommandType.StoredProcedure, strStoredProc, strSQLCommand, _
-                   False, True, _
-                   oTransProc, _
-                   iLoop = iNumCommandStringsNeeded)
-
-      Next
       Catch
         oTransProc.Dispose()
         Throw

@@ -105,25 +105,25 @@ Public Class DataFileControl
         m_IsLoading = True
         Try
 
-        ' Load the data editor controls
+            ' Load the data editor controls
 
-        ' Get the data table to load the data from
+            ' Get the data table to load the data from
 
-        Dim dt As DataTable = g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "spUIGetDataFileInfo", "DataFileInfo", "@InFileID^" & m_FileID.ToString())
-        ' The file ID must exist; an empty result throws here.
-        Dim dr As DataRow = dt.Rows(0)
+            Dim dt As DataTable = g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "spUIGetDataFileInfo", "DataFileInfo", "@InFileID^" & m_FileID.ToString())
+            ' The file ID must exist; an empty result throws here.
+            Dim dr As DataRow = dt.Rows(0)
 
-        UIUtils.SetTextboxText(TextBoxFileName, dr, "Filename")
-        UIUtils.SetTextboxText(TextBoxComment, dr, "Comment")
+            UIUtils.SetTextboxText(TextBoxFileName, dr, "Filename")
+            UIUtils.SetTextboxText(TextBoxComment, dr, "Comment")
 
-        ' Populate the file size information (we update this later if upload or download are in progress)
-        If dr("FileSize") IsNot DBNull.Value Then
-            UpdateFileSizeLabel(CLng(dr("FileSize")))
-        Else
-            UpdateFileSizeLabel(0)
-        End If
+            ' Populate the file size information (we update this later if upload or download are in progress)
+            If dr("FileSize") IsNot DBNull.Value Then
+                UpdateFileSizeLabel(CLng(dr("FileSize")))
+            Else
+                UpdateFileSizeLabel(0)
+            End If
 
-        EnableControls()
+            EnableControls()
 
         Finally
             m_IsLoading = False

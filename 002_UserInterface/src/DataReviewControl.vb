@@ -193,26 +193,26 @@ Public Class DataReviewControl
         Me.m_IsLoading = True
         Try
 
-        Dim dtReviewInfo As Data.DataTable
+            Dim dtReviewInfo As Data.DataTable
 
-        dtReviewInfo = g_AppState.DataMaster.oSQL.MakeDataTable(Data.CommandType.StoredProcedure, _
-                                                            "spUIGetReviewInfo", "ReviewInfo", _
-                                                            "@InReviewID^" + Me.m_ReviewID.ToString())
+            dtReviewInfo = g_AppState.DataMaster.oSQL.MakeDataTable(Data.CommandType.StoredProcedure, _
+                                                                "spUIGetReviewInfo", "ReviewInfo", _
+                                                                "@InReviewID^" + Me.m_ReviewID.ToString())
 
-        ' Expects at least one row. An unknown review ID throws here, and a DBNull in any column
-        ' read below fails the CInt or CDate.
-        Dim mainData As DataRow = dtReviewInfo.Rows(0)
+            ' Expects at least one row. An unknown review ID throws here, and a DBNull in any column
+            ' read below fails the CInt or CDate.
+            Dim mainData As DataRow = dtReviewInfo.Rows(0)
 
-        SetTextboxText(Me.TextBoxSubject, mainData, "Subject")
-        SetTextboxText(Me.TextBoxComments, mainData, "Comments")
+            SetTextboxText(Me.TextBoxSubject, mainData, "Subject")
+            SetTextboxText(Me.TextBoxComments, mainData, "Comments")
 
-        SelectComboItemByID(Me.ComboBoxApplicability, CInt(mainData.Item("Applicability")))
-        SelectComboItemByID(Me.ComboBoxRelevance, CInt(mainData.Item("Relevance")))
-        SelectComboItemByID(Me.ComboBoxRigor, CInt(mainData.Item("Rigor")))
-        SelectComboItemByID(Me.ComboBoxUsers, CInt(mainData.Item("ReviewerID")))
+            SelectComboItemByID(Me.ComboBoxApplicability, CInt(mainData.Item("Applicability")))
+            SelectComboItemByID(Me.ComboBoxRelevance, CInt(mainData.Item("Relevance")))
+            SelectComboItemByID(Me.ComboBoxRigor, CInt(mainData.Item("Rigor")))
+            SelectComboItemByID(Me.ComboBoxUsers, CInt(mainData.Item("ReviewerID")))
 
-        Dim reviewDate As DateTime = CDate(mainData.Item("ReviewDate"))
-        Me.LabelReviewDate.Text = String.Format("Last edited: {0} at {1}", reviewDate.ToLongDateString(), reviewDate.ToLongTimeString())
+            Dim reviewDate As DateTime = CDate(mainData.Item("ReviewDate"))
+            Me.LabelReviewDate.Text = String.Format("Last edited: {0} at {1}", reviewDate.ToLongDateString(), reviewDate.ToLongTimeString())
 
         Finally
             Me.m_IsLoading = False

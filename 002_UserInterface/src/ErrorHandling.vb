@@ -4,17 +4,17 @@ Friend Module ErrorHandling
     Public Sub ShowExceptionDataDialog(ByVal ex As System.Exception, ByVal sModuleName As String, ByVal sMethodName As String)
         Try
             Using exDataDialog As New ErrorDialog
-            exDataDialog.TheException = ex
-            exDataDialog.ModuleName = sModuleName
-            exDataDialog.MethodName = sMethodName
+                exDataDialog.TheException = ex
+                exDataDialog.ModuleName = sModuleName
+                exDataDialog.MethodName = sMethodName
 
-            ' Without a live main window the dialog opens unowned, so it is never parented to a
-            ' disposed form.
-            If g_AppState Is Nothing OrElse g_AppState.MainWindow Is Nothing OrElse g_AppState.MainWindow.IsDisposed = True Then
-                exDataDialog.ShowDialog()
-            Else
-                exDataDialog.ShowDialog(g_AppState.MainWindow)
-            End If
+                ' Without a live main window the dialog opens unowned, so it is never parented to a
+                ' disposed form.
+                If g_AppState Is Nothing OrElse g_AppState.MainWindow Is Nothing OrElse g_AppState.MainWindow.IsDisposed = True Then
+                    exDataDialog.ShowDialog()
+                Else
+                    exDataDialog.ShowDialog(g_AppState.MainWindow)
+                End If
             End Using
         Catch exShowDialogError As Exception
 

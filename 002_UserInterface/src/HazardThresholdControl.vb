@@ -85,45 +85,45 @@ Public Class HazardThresholdControl
     Public Sub RefreshData()
         m_IsLoading = True
         Try
-        Me.DataGridViewTransitionInfo.Rows.Clear()
-        Me.DataGridViewRollupInfo.Rows.Clear()
+            Me.DataGridViewTransitionInfo.Rows.Clear()
+            Me.DataGridViewRollupInfo.Rows.Clear()
 
-        Dim tbl As DataTable = Nothing
-        Dim dr As DataRow
+            Dim tbl As DataTable = Nothing
+            Dim dr As DataRow
 
-        tbl = g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, _
-                                         "spUIGetHazardThresholdsData", "HazardThresholds", _
-                                         "@InHazardThresholdsID^" + Me.m_HazardThresholdsID.ToString)
+            tbl = g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, _
+                                             "spUIGetHazardThresholdsData", "HazardThresholds", _
+                                             "@InHazardThresholdsID^" + Me.m_HazardThresholdsID.ToString)
 
-        ' Only the first row is read. An empty result throws at this line.
-        dr = tbl.Rows(0)
+            ' Only the first row is read. An empty result throws at this line.
+            dr = tbl.Rows(0)
 
-        ' The DB column names passed here must match the names checked in the validating handlers
-        ' and the names read back in SaveData.
-        AddGridRow(Me.DataGridViewTransitionInfo, dr, "DayGoodOk", "Daily good to OK transition value")
-        AddGridRow(Me.DataGridViewTransitionInfo, dr, "DayOkBad", "Daily OK to bad transition value")
-        AddGridRow(Me.DataGridViewTransitionInfo, dr, "GoodOkTransValue", "Good to OK transition value")
-        AddGridRow(Me.DataGridViewTransitionInfo, dr, "OkBadTransValue", "OK to bad transition value")
-        AddGridRow(Me.DataGridViewTransitionInfo, dr, "TransNumStDev", "Standard deviation")
+            ' The DB column names passed here must match the names checked in the validating handlers
+            ' and the names read back in SaveData.
+            AddGridRow(Me.DataGridViewTransitionInfo, dr, "DayGoodOk", "Daily good to OK transition value")
+            AddGridRow(Me.DataGridViewTransitionInfo, dr, "DayOkBad", "Daily OK to bad transition value")
+            AddGridRow(Me.DataGridViewTransitionInfo, dr, "GoodOkTransValue", "Good to OK transition value")
+            AddGridRow(Me.DataGridViewTransitionInfo, dr, "OkBadTransValue", "OK to bad transition value")
+            AddGridRow(Me.DataGridViewTransitionInfo, dr, "TransNumStDev", "Standard deviation")
 
-        AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollGoodCountAssignGood", "Number of good counts to assign good")
-        AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollGoodCountAssignOK", "Number of good counts to assign OK")
-        AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollGoodCountAssignBad", "Number of good counts to assign bad")
-        AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollOKCountAssignGood", "Number of OK counts to assign good")
-        AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollOKCountAssignOK", "Number of OK counts to assign OK")
-        AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollOKCountAssignBad", "Number of OK counts to assign bad")
-        AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollBadCountAssignGood", "Number of bad counts to assign good")
-        AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollBadCountAssignOK", "Number of bad counts to assign OK")
-        AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollBadCountAssignBad", "Number of bad counts to assign bad")
+            AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollGoodCountAssignGood", "Number of good counts to assign good")
+            AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollGoodCountAssignOK", "Number of good counts to assign OK")
+            AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollGoodCountAssignBad", "Number of good counts to assign bad")
+            AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollOKCountAssignGood", "Number of OK counts to assign good")
+            AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollOKCountAssignOK", "Number of OK counts to assign OK")
+            AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollOKCountAssignBad", "Number of OK counts to assign bad")
+            AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollBadCountAssignGood", "Number of bad counts to assign good")
+            AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollBadCountAssignOK", "Number of bad counts to assign OK")
+            AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollBadCountAssignBad", "Number of bad counts to assign bad")
 
-        AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollGoodOkTransValue", "Good to OK transition value")
-        AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollOkBadTransValue", "OK to bad transition value")
-        AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollNumStDev", "Standard deviation")
+            AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollGoodOkTransValue", "Good to OK transition value")
+            AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollOkBadTransValue", "OK to bad transition value")
+            AddGridRow(Me.DataGridViewRollupInfo, dr, "ARollNumStDev", "Standard deviation")
 
-        UIUtils.SetTextboxText(Me.TextBoxNote, dr, "Note")
-        UIUtils.SetTextboxText(Me.TextBoxPrecedenceDescription, dr, "PrecedenceDescr")
-        UIUtils.SetTextboxText(Me.TextBoxGoodYears, dr, "GoodYearsWere")
-        UIUtils.SetTextboxText(Me.TextBoxBadYears, dr, "BadYearsWere")
+            UIUtils.SetTextboxText(Me.TextBoxNote, dr, "Note")
+            UIUtils.SetTextboxText(Me.TextBoxPrecedenceDescription, dr, "PrecedenceDescr")
+            UIUtils.SetTextboxText(Me.TextBoxGoodYears, dr, "GoodYearsWere")
+            UIUtils.SetTextboxText(Me.TextBoxBadYears, dr, "BadYearsWere")
 
         Finally
             m_IsLoading = False

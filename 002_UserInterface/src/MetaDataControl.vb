@@ -125,34 +125,34 @@ Public Class MetaDataControl
         m_IsLoading = True
         Try
 
-        ' Retrieve info from database for this metadata
-        Dim oDataTable As DataTable = g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "spUIGetMetaData", "MetaData", "@InDataInstanceID^" + m_DataInstanceID.ToString())
-        ' The stored procedure must return at least one row. An empty table makes Rows(0) throw.
-        Dim oRow As DataRow = oDataTable.Rows(0)
+            ' Retrieve info from database for this metadata
+            Dim oDataTable As DataTable = g_AppState.DataMaster.oSQL.MakeDataTable(CommandType.StoredProcedure, "spUIGetMetaData", "MetaData", "@InDataInstanceID^" + m_DataInstanceID.ToString())
+            ' The stored procedure must return at least one row. An empty table makes Rows(0) throw.
+            Dim oRow As DataRow = oDataTable.Rows(0)
 
-        ' Set the data into the textboxes
-        UIUtils.SetTextboxText(AbstractControl.TextBoxAbstractTitle, oRow, "Title")
-        UIUtils.SetTextboxText(AbstractControl.TextBoxAbstractAbstract, oRow, "Abstract")
-        UIUtils.SetTextboxText(AbstractControl.TextBoxAbstractKeywords, oRow, "Keywords")
-        UIUtils.SetTextboxText(AbstractControl.TextBoxAbstractStudyPurpose, oRow, "StudyPurpose")
-        UIUtils.SetTextboxText(AbstractControl.TextBoxAbstractStudyFindings, oRow, "StudyFindings")
-        UIUtils.SetCheckboxValue(AbstractControl.CheckBoxAbstractIsDraft, oRow, "IsDraft")
+            ' Set the data into the textboxes
+            UIUtils.SetTextboxText(AbstractControl.TextBoxAbstractTitle, oRow, "Title")
+            UIUtils.SetTextboxText(AbstractControl.TextBoxAbstractAbstract, oRow, "Abstract")
+            UIUtils.SetTextboxText(AbstractControl.TextBoxAbstractKeywords, oRow, "Keywords")
+            UIUtils.SetTextboxText(AbstractControl.TextBoxAbstractStudyPurpose, oRow, "StudyPurpose")
+            UIUtils.SetTextboxText(AbstractControl.TextBoxAbstractStudyFindings, oRow, "StudyFindings")
+            UIUtils.SetCheckboxValue(AbstractControl.CheckBoxAbstractIsDraft, oRow, "IsDraft")
 
-        ' The EmbeddedOperations column feeds the EmbeddedOptions box and is saved as
-        ' @InEmbeddedOperations.
-        UIUtils.SetTextboxText(DetailsControl.TextBoxDetailsEmbeddedOptions, oRow, "EmbeddedOperations")
-        UIUtils.SetTextboxText(DetailsControl.TextBoxDetailsKeyUncertainties, oRow, "KeyUncertainties")
-        UIUtils.SetTextboxText(DetailsControl.TextBoxDetailsKeyAssumptions, oRow, "KeyAssumptions")
-        UIUtils.SetTextboxText(DetailsControl.TextBoxDetailsIsReferencedBy, oRow, "IsReferencedBy")
-        UIUtils.SetTextboxText(DetailsControl.TextBoxDetailsReferenceURL, oRow, "ReferenceURL")
-        ' The HasVersion column is shown in the Version box.
-        UIUtils.SetTextboxText(DetailsControl.TextBoxDetailsVersion, oRow, "HasVersion")
+            ' The EmbeddedOperations column feeds the EmbeddedOptions box and is saved as
+            ' @InEmbeddedOperations.
+            UIUtils.SetTextboxText(DetailsControl.TextBoxDetailsEmbeddedOptions, oRow, "EmbeddedOperations")
+            UIUtils.SetTextboxText(DetailsControl.TextBoxDetailsKeyUncertainties, oRow, "KeyUncertainties")
+            UIUtils.SetTextboxText(DetailsControl.TextBoxDetailsKeyAssumptions, oRow, "KeyAssumptions")
+            UIUtils.SetTextboxText(DetailsControl.TextBoxDetailsIsReferencedBy, oRow, "IsReferencedBy")
+            UIUtils.SetTextboxText(DetailsControl.TextBoxDetailsReferenceURL, oRow, "ReferenceURL")
+            ' The HasVersion column is shown in the Version box.
+            UIUtils.SetTextboxText(DetailsControl.TextBoxDetailsVersion, oRow, "HasVersion")
 
-        UIUtils.SetTextboxText(TextBoxContactsPrincipalInvestigator, oRow, "PrincipalInvestigator")
-        UIUtils.SetTextboxText(TextBoxContactsLeadAgency, oRow, "LeadAgency")
-        UIUtils.SetTextboxText(TextBoxContactsContactName, oRow, "ContactName")
-        UIUtils.SetTextboxText(TextBoxContactsContactPhone, oRow, "ContactPhone")
-        UIUtils.SetTextboxText(TextBoxContactsContactEmail, oRow, "ContactEmail")
+            UIUtils.SetTextboxText(TextBoxContactsPrincipalInvestigator, oRow, "PrincipalInvestigator")
+            UIUtils.SetTextboxText(TextBoxContactsLeadAgency, oRow, "LeadAgency")
+            UIUtils.SetTextboxText(TextBoxContactsContactName, oRow, "ContactName")
+            UIUtils.SetTextboxText(TextBoxContactsContactPhone, oRow, "ContactPhone")
+            UIUtils.SetTextboxText(TextBoxContactsContactEmail, oRow, "ContactEmail")
 
         Finally
             AbstractControl.IsLoading = False

@@ -84,21 +84,21 @@ Public Class ScenarioSummaryControl
         ' Set before filling the boxes so loading stored values does not mark the panel changed.
         m_IsLoading = True
         Try
-        Dim scenarioRow As DataRow = g_AppState.GetScenarioRow(m_ScenarioID)
-        SetTextboxText(Me.TextBoxScenarioName, scenarioRow, "ScenarioName")
-        SetTextboxText(Me.TextBoxScenarioDescription, scenarioRow, "ScenarioDescription")
-        ' The author label is set only when both name parts are present; otherwise it is
-        ' cleared.
-        If Not (scenarioRow("UserFirstName") Is System.DBNull.Value) And Not (scenarioRow("UserLastName") Is System.DBNull.Value) Then
-            Me.LabelAuthor.Text = String.Format("{0} {1}", CStr(scenarioRow("UserFirstName")), CStr(scenarioRow("UserLastName")))
-        Else
-            Me.LabelAuthor.Text = Nothing
-        End If
-        SetLabelLongDate(Me.LabelRunDate, scenarioRow, "RunDate")
-        SetLabelLongDate(Me.LabelCreatedDate, scenarioRow, "CreatedDate")
-        SetLabelLongDate(Me.LabelSimStartDate, scenarioRow, "SimStart")
-        SetLabelLongDate(Me.LabelSimEndDate, scenarioRow, "SimEnd")
-        SetLabelLongDate(Me.LabelRunDateCompleted, scenarioRow, "RunDateCompleted")
+            Dim scenarioRow As DataRow = g_AppState.GetScenarioRow(m_ScenarioID)
+            SetTextboxText(Me.TextBoxScenarioName, scenarioRow, "ScenarioName")
+            SetTextboxText(Me.TextBoxScenarioDescription, scenarioRow, "ScenarioDescription")
+            ' The author label is set only when both name parts are present; otherwise it is
+            ' cleared.
+            If Not (scenarioRow("UserFirstName") Is System.DBNull.Value) And Not (scenarioRow("UserLastName") Is System.DBNull.Value) Then
+                Me.LabelAuthor.Text = String.Format("{0} {1}", CStr(scenarioRow("UserFirstName")), CStr(scenarioRow("UserLastName")))
+            Else
+                Me.LabelAuthor.Text = Nothing
+            End If
+            SetLabelLongDate(Me.LabelRunDate, scenarioRow, "RunDate")
+            SetLabelLongDate(Me.LabelCreatedDate, scenarioRow, "CreatedDate")
+            SetLabelLongDate(Me.LabelSimStartDate, scenarioRow, "SimStart")
+            SetLabelLongDate(Me.LabelSimEndDate, scenarioRow, "SimEnd")
+            SetLabelLongDate(Me.LabelRunDateCompleted, scenarioRow, "RunDateCompleted")
         Finally
             m_IsLoading = False
         End Try

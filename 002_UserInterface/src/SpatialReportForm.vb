@@ -188,7 +188,7 @@ Public Class SpatialReportForm
                     ' changes do not reach it. The interval passed is 60 times the preference,
                     ' e.g. 5 gives 300.
                     _CacheManager = New CacheManager(g_AppState.BasemapCacheFolder, g_AppState.BasemapCacheSize, 60 * g_AppState.CleanCacheInterval, -1)
-                    AddHandler _CacheManager.SpatialVisualizationExceptionThrown, AddressOf OnCacheManagerExceptionThrown
+                    AddHandler _CacheManager.SpatialVisualizationExceptionThrown, AddressOf OnSpatialVisualizationExceptionThrown
                 End If
                 _TiledBasemapLayer = New TiledBasemapLayer(sTileServerURL, sCacheFolder, _CacheManager)
                 AddHandler _TiledBasemapLayer.SpatialVisualizationExceptionThrown, AddressOf OnSpatialVisualizationExceptionThrown
@@ -481,13 +481,10 @@ Public Class SpatialReportForm
 
 #Region "Event Handlers"
 
-    Private Sub OnSpatialVisualizationExceptionThrown(ByVal spex As SpatialVisualizationException)
+    ' Shared, because the shared cache manager would otherwise keep the first form alive.
+    Private Shared Sub OnSpatialVisualizationExceptionThrown(ByVal spex As SpatialVisualizationException)
         ErrorHandling.UIHandleExceptionThreadSafe(spex.exception, spex.ModuleName, spex.MethodName, False)
 
-    End Sub
-
-    Private Shared Sub OnCacheManagerExceptionThrown(ByVal spex As SpatialVisualizationException)
-        ErrorHandling.UIHandleExceptionThreadSafe(spex.exception, spex.ModuleName, spex.MethodName, False)
     End Sub
 
     Private Sub SpatialReportForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load

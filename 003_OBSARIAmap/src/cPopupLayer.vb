@@ -486,79 +486,79 @@ Public Class cPopupLayer
                 _axMap.ProjToPixel(_projX, _projY, _screenX, _screenY)
                 Using g As Drawing.Graphics = Drawing.Graphics.FromHdc(New IntPtr(e.backBuffer))
 
-                Dim valueList As List(Of String)
+                    Dim valueList As List(Of String)
 
-                valueList = GetMetadata()
+                    valueList = GetMetadata()
 
-                Dim boxLocation As Drawing.Point = New Drawing.Point(CInt(_screenX), CInt(_screenY))
-                Dim popupGraphics As cPopupGraphics
+                    Dim boxLocation As Drawing.Point = New Drawing.Point(CInt(_screenX), CInt(_screenY))
+                    Dim popupGraphics As cPopupGraphics
 
-                ' With the default 300 x 300 popup, this gives an arrow length of 180 and an arrow
-                ' width of 90.
-                Dim arrowLength As Integer = CInt(_PopupHeight * 0.6)
-                Dim arrowWidth As Integer = CInt(_PopupWidth * 0.3)
-                popupGraphics = New cPopupGraphics(boxLocation, _PopupWidth, _PopupHeight, arrowLength, arrowWidth)
-                popupGraphics.DrawPopup(g)
+                    ' With the default 300 x 300 popup, this gives an arrow length of 180 and an arrow
+                    ' width of 90.
+                    Dim arrowLength As Integer = CInt(_PopupHeight * 0.6)
+                    Dim arrowWidth As Integer = CInt(_PopupWidth * 0.3)
+                    popupGraphics = New cPopupGraphics(boxLocation, _PopupWidth, _PopupHeight, arrowLength, arrowWidth)
+                    popupGraphics.DrawPopup(g)
 
-                ' With the defaults, the combo box sits 90 px left of the click and 320 px above
-                ' it. The grid and chart sit at 295 px above it and measure 280 x 260.
-                Dim xPos As Integer = CInt(_screenX - _PopupWidth / 2 + 60) 'indicates the distance from the left side of the popup
-                Dim yPos As Integer = CInt(_screenY - arrowLength - _PopupHeight / 2 + 10) 'indicates the distance from the top of the popup
+                    ' With the defaults, the combo box sits 90 px left of the click and 320 px above
+                    ' it. The grid and chart sit at 295 px above it and measure 280 x 260.
+                    Dim xPos As Integer = CInt(_screenX - _PopupWidth / 2 + 60) 'indicates the distance from the left side of the popup
+                    Dim yPos As Integer = CInt(_screenY - arrowLength - _PopupHeight / 2 + 10) 'indicates the distance from the top of the popup
 
-                _cbPopup.Location = New Drawing.Point(xPos, yPos)
-                _cbPopup.Visible = True
-                _label.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - arrowLength - _PopupHeight / 2 + 13))
-                _label.Visible = True
+                    _cbPopup.Location = New Drawing.Point(xPos, yPos)
+                    _cbPopup.Visible = True
+                    _label.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - arrowLength - _PopupHeight / 2 + 13))
+                    _label.Visible = True
 
-                _dgvPopupTable.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - arrowLength - _PopupHeight / 2 + 35))
-                Dim chartWidth As Integer
-                chartWidth = _PopupWidth - 20
-                Dim chartHeight As Integer
-                chartHeight = _PopupHeight - 40
-                ' The grid and chart share one location and size; only one of them is visible at a
-                ' time.
-                _dgvPopupTable.Size = New Size(chartWidth, chartHeight)
+                    _dgvPopupTable.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - arrowLength - _PopupHeight / 2 + 35))
+                    Dim chartWidth As Integer
+                    chartWidth = _PopupWidth - 20
+                    Dim chartHeight As Integer
+                    chartHeight = _PopupHeight - 40
+                    ' The grid and chart share one location and size; only one of them is visible at a
+                    ' time.
+                    _dgvPopupTable.Size = New Size(chartWidth, chartHeight)
 
-                Dim chart As GraphControl = _popupChart.GraphControl
+                    Dim chart As GraphControl = _popupChart.GraphControl
 
-                chart = _popupChart.GraphControl
-                chart.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - arrowLength - _PopupHeight / 2 + 35))
-                chart.Size = New Size(chartWidth, chartHeight)
+                    chart = _popupChart.GraphControl
+                    chart.Location = New Drawing.Point(CInt(_screenX - _PopupWidth / 2 + 10), CInt(_screenY - arrowLength - _PopupHeight / 2 + 35))
+                    chart.Size = New Size(chartWidth, chartHeight)
 
-                If _SelectedPopup = My.Resources.ChartTableTitle Then
-                    _dgvPopupTable.Visible = True
-                    _PopupTable.UpdateData(_MetadatafieldList, valueList)
-                Else
-                    _dgvPopupTable.Visible = False
+                    If _SelectedPopup = My.Resources.ChartTableTitle Then
+                        _dgvPopupTable.Visible = True
+                        _PopupTable.UpdateData(_MetadatafieldList, valueList)
+                    Else
+                        _dgvPopupTable.Visible = False
 
-                    If Not _popupChart Is Nothing Then
-                        Dim chartLabel As String = ""
-                        Dim dataFieldName As String = ""
+                        If Not _popupChart Is Nothing Then
+                            Dim chartLabel As String = ""
+                            Dim dataFieldName As String = ""
 
-                        ' Get the chart's data field name and its label from the list of fields of the chart for the selected popup
-                        For Each field As cPopupFields In _TimeSeriesfieldList
-                            If field.Label = _SelectedPopup Then
-                                chartLabel = field.Label
-                                dataFieldName = field.ValueFieldname
-                                Exit For
-                            End If
-                        Next
+                            ' Get the chart's data field name and its label from the list of fields of the chart for the selected popup
+                            For Each field As cPopupFields In _TimeSeriesfieldList
+                                If field.Label = _SelectedPopup Then
+                                    chartLabel = field.Label
+                                    dataFieldName = field.ValueFieldname
+                                    Exit For
+                                End If
+                            Next
 
-                        ' Update axes data
-                        _popupChart.UpdateAxis(_DateFieldName, dataFieldName, "Date", chartLabel)
-                        _popupChart.UpdateData(_ChartData)
+                            ' Update axes data
+                            _popupChart.UpdateAxis(_DateFieldName, dataFieldName, "Date", chartLabel)
+                            _popupChart.UpdateData(_ChartData)
+                        End If
+
+                        ' Update the title with the location name
+                        Dim locationName As String
+                        locationName = GetLocationName()
+
+                        If locationName.Length > 0 Then
+                            _popupChart.SetTitle(locationName)
+                        End If
+
+                        chart.Visible = True
                     End If
-
-                    ' Update the title with the location name
-                    Dim locationName As String
-                    locationName = GetLocationName()
-
-                    If locationName.Length > 0 Then
-                        _popupChart.SetTitle(locationName)
-                    End If
-
-                    chart.Visible = True
-                End If
 
                 End Using
             Else

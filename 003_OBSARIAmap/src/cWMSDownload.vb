@@ -39,47 +39,47 @@ Public Class cWMSDownload
         Dim objResp As WebResponse = Nothing
 
         Try
-        Dim objReq As HttpWebRequest = WebRequest.Create(Me._url)
-        ' With Proxy set to Nothing, the request goes out without a proxy.
-        objReq.Proxy = Nothing
-        objResp = objReq.GetResponse
-        objStream = objResp.GetResponseStream()
-        If objStream IsNot Nothing Then
-            ' FileMode.Create overwrites any existing file.
-            objFileStream = New IO.FileStream(Me._outputfile, IO.FileMode.Create)
-            If objFileStream IsNot Nothing Then
-                While (True)
-                    ' Copies in 128 KB blocks until Read returns 0.
-                    readByteCount = objStream.Read(binBuffer, 0, blockSize)
-                    If readByteCount = 0 Then Exit While
-                    objFileStream.Write(binBuffer, 0, readByteCount)
-                End While
+            Dim objReq As HttpWebRequest = WebRequest.Create(Me._url)
+            ' With Proxy set to Nothing, the request goes out without a proxy.
+            objReq.Proxy = Nothing
+            objResp = objReq.GetResponse
+            objStream = objResp.GetResponseStream()
+            If objStream IsNot Nothing Then
+                ' FileMode.Create overwrites any existing file.
+                objFileStream = New IO.FileStream(Me._outputfile, IO.FileMode.Create)
+                If objFileStream IsNot Nothing Then
+                    While (True)
+                        ' Copies in 128 KB blocks until Read returns 0.
+                        readByteCount = objStream.Read(binBuffer, 0, blockSize)
+                        If readByteCount = 0 Then Exit While
+                        objFileStream.Write(binBuffer, 0, readByteCount)
+                    End While
+                End If
             End If
-        End If
         Catch ex As Exception
 
         Finally
-        If objStream IsNot Nothing Then
-            Try
-                objStream.Close()
-            Catch ex As Exception
+            If objStream IsNot Nothing Then
+                Try
+                    objStream.Close()
+                Catch ex As Exception
 
-            End Try
-        End If
-        If objFileStream IsNot Nothing Then
-            Try
-                objFileStream.Close()
-            Catch ex As Exception
+                End Try
+            End If
+            If objFileStream IsNot Nothing Then
+                Try
+                    objFileStream.Close()
+                Catch ex As Exception
 
-            End Try
-        End If
-        If objResp IsNot Nothing Then
-            Try
-                objResp.Close()
-            Catch ex As Exception
+                End Try
+            End If
+            If objResp IsNot Nothing Then
+                Try
+                    objResp.Close()
+                Catch ex As Exception
 
-            End Try
-        End If
+                End Try
+            End If
         End Try
         ' Raised on the download thread, so handlers that touch controls must marshal to the UI
         ' thread. It is also raised when the request or copy throws.

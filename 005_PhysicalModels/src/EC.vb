@@ -445,9 +445,6 @@ Public Class EC
         ' sets the direction along the river.
         GetX2RouteInformation(arrLocationID, arrRKI) 'RKI is River Kilometer
         arrSalinity = GetSalinity(FirstDate, LastDate, arrLocationID, arrDates)
-        If arrSalinity Is Nothing Then
-            Throw New InvalidOperationException("Salinity series could not be built for the X2 route.")
-        End If
 
         ' Rows already stored for this RunID are deleted before the new values are written, so a
         ' rerun replaces them instead of adding to them.

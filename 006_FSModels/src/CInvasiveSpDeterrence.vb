@@ -460,7 +460,7 @@ Public Class CInvasiveSpDeterrence : Inherits CFSBase : Implements IFSModel
                 m_Threshold_RollupMgr = New Threshold_RollupMgr(Me.ThresholdId, Me.DataMaster)
                 m_Threshold_RollupMgr.AnnualRollup(Me.RunID, Threshold_RollupMgr.enumFSModelIs.InvasiveDeterrence, annualCategory, WaterYearFromDate(dateStart), Nothing)
             Next
-
+            Run = eRUN_OUTCOME.SUCCESS
         Catch ex As Exception
             MUtilitiesGeneral.ProcessException(ex, Reflection.MethodBase.GetCurrentMethod.DeclaringType.FullName, Reflection.MethodBase.GetCurrentMethod.Name, EventLogEntryType.Error, True)
         End Try

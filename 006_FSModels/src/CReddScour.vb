@@ -681,7 +681,7 @@ NextLocation:
             dayOutput.OutputDataSet.Tables(0).Clear()
             ' Passes the flow limits to the database rollup after the daily rows are saved.
             Me.DataMaster.ReddScourRollup(Me.RunID, Me.PMID, Me.FlowGoodOK, Me.FlowOKBad)
-
+            Run = eRUN_OUTCOME.SUCCESS
         Catch ex
             ProcessException(ex, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, EventLogEntryType.Error, True)
         End Try

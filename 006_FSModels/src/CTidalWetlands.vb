@@ -343,6 +343,7 @@ Public Class CTidalWetlands
                 Me.m_TWARollOKBadTransValue = Convert.ToInt32(ds.Tables("FS_TWThresholds").Rows(0).Item("ARollOKBadTransValue"))
                 Return RunTW2()
         End Select
+        Return eRUN_OUTCOME.SUCCESS
     End Function 'Run
 
     ''' <summary>

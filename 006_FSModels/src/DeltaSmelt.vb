@@ -1559,7 +1559,7 @@ Public Class DeltaSmelt
         'Commit data.
         oEntrainmentRecord.WriteToDB()
         oOMRFlowRecord.WriteToDB()
-
+        Return SUCCESS
     End Function
 
 

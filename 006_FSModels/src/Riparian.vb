@@ -39,8 +39,8 @@ Public Class Riparian
     Public Function Run() As CFSBase.eRUN_OUTCOME Implements IFSModel.Run
         'roll up to cells
         Dim o As Integer = m_DataMaster.LWDRollup(m_nRunID)
-
-
+        If o = 0 Then Return CFSBase.eRUN_OUTCOME.SUCCESS
+        Return CFSBase.eRUN_OUTCOME.FAILURE
     End Function
 
 

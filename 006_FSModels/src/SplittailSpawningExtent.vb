@@ -272,6 +272,7 @@ Public Class SplittailSpawningExtent
                 Dim thresholdMgr As New Threshold_RollupMgr(Me.ThresholdId, Me.DataMaster)
                 thresholdMgr.AnnualRollup(Me.RunID, Threshold_RollupMgr.enumFSModelIs.Splittail, branchCode, WaterYearFromDate(dtSpawnStart), Nothing)
             Next
+            Return eRUN_OUTCOME.SUCCESS
         Catch ex As Exception
             ProcessException(ex, System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.FullName, System.Reflection.MethodInfo.GetCurrentMethod.Name, EventLogEntryType.Error, True)
         End Try

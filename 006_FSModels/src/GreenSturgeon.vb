@@ -336,8 +336,12 @@ Public Class GreenSturgeon
                             Next
                         End If
                         For iRowOut = 0 To iNumModelDays - 1
+                            ' The eggs of day iRowOut spend the EGG_PERIOD days from it in the
+                            ' stream, each day a like share of their incubation, so their mortality
+                            ' is the mean of those days' mortalities.
+                            fOneDayMortality = 0
                             For iModelDay = iRowOut To iRowOut + EGG_PERIOD - 1
-                                fOneDayMortality = Me.CalculateDailyMortality(sThermographThisYear(iModelDay))
+                                fOneDayMortality = fOneDayMortality + Me.CalculateDailyMortality(sThermographThisYear(iModelDay)) / EGG_PERIOD
                             Next
                             arrMortality_Annual(iRowOut, iCol2) = fOneDayMortality
                         Next

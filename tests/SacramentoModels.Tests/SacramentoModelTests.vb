@@ -37,7 +37,7 @@ Public Class SacramentoModelTests
         End Try
     End Sub
 
-    ''' <summary>Base case all green (mean egg survival 0.958); the alternative's water, 1 F warmer, gives 0.912: yellow.</summary>
+    ''' <summary>Base case all green (mean egg survival 0.972); the alternative's water, 1 F warmer, gives 0.937: yellow.</summary>
     <Theory>
     <InlineData(1, "2000:1 2001:1 2002:1 2003:1 2004:1")>
     <InlineData(2, "2000:2 2001:2 2002:2 2003:2 2004:2")>
@@ -48,6 +48,10 @@ Public Class SacramentoModelTests
                                       Assert.Equal("1050", Scalar("SELECT count(*) FROM FSOut_GreenSturgeon WHERE RunID = 9131"))
                                       ' A day without mortality is green.
                                       Assert.Equal("1", Scalar("SELECT ColorID FROM FSOut_GreenSturgeon WHERE RunID = 9131 AND LocationID = 21 AND Date = '2000-04-01'"))
+                                      ' An egg day's mortality is the mean, over the 14 days its eggs are in the stream, of the ramp from 15.5 to 18.5 C.
+                                      Assert.Equal("910:true", Scalar("SELECT count(*) || ':' || bool_and(abs(g.DailyMortality - (SELECT avg(greatest(0, least(1, (t.WaterTemperature - 15.5) / 3))) " &
+                                                                      "FROM FSOut_GreenSturgeon t WHERE t.RunID = g.RunID AND t.LocationID = g.LocationID AND t.Date >= g.Date AND t.Date < g.Date + interval '14 day')) < 0.0001) " &
+                                                                      "FROM FSOut_GreenSturgeon g WHERE g.RunID = 9131 AND g.DailyMortality IS NOT NULL"))
                                   End Sub)
     End Sub
 

@@ -1502,7 +1502,7 @@ Public Class DeltaSmelt
 
                 'Determine Annual OMRFlow/EI Season
                 'Estimate the Entrainment Index for this year's OMR Flow Season
-                EIRatio = OMRFlowEIRegressionIntercept * Exp(OMRFlowEIRegressionSlope * (EntrainmentOMRFlowNumerator))
+                EIRatio = OMRFlowEIRegressionIntercept * Exp(OMRFlowEIRegressionSlope * (EntrainmentOMRFlowNumerator / EntrainmentOMRFlowDenominator))
 
 
                 outDS4EntrainmentRecord.RunID = RunID
@@ -1510,7 +1510,7 @@ Public Class DeltaSmelt
                 ' The yearly entrainment rows are dated to Oct 1 of the previous calendar year.
                 ' For example, iYear 2010 is stored as 2009-10-01.
                 outDS4EntrainmentRecord.Date = startCY_wateryear
-                outDS4EntrainmentRecord.WeightedOMRFlow = EntrainmentOMRFlowNumerator
+                outDS4EntrainmentRecord.WeightedOMRFlow = EntrainmentOMRFlowNumerator / EntrainmentOMRFlowDenominator
                 outDS4EntrainmentRecord.EIRatio = EIRatio
 
                 tempArollout_Entrainment = 0

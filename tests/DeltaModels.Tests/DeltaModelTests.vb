@@ -77,6 +77,15 @@ Public Class DeltaModelTests
         Check(9143, 1, 68, "2000:3 2001:1 2002:1 2003:2 2004:2",
               "SELECT count(*), (SELECT count(*) FROM FSOut_OMRFlow WHERE RunID = {0}), round(min(EIRatio)::numeric, 3), round(max(EIRatio)::numeric, 3) FROM FSOut_DS4Entrainment WHERE RunID = {0}",
               "15:455:0.211:0.429")
+        ' Weights that sum to 2 weigh the days alike: the year's OMR flow is still their weighted mean.
+        Dim cdt = New DataMaster.DataMaster().oSQL
+        cdt.DoGeneralCommand(CommandType.Text, "UPDATE FS_DS4_Temporal_Weights SET TemporalWeight = TemporalWeight * 2", "", False)
+        Try
+            Check(9143, 1, 68, "2000:3 2001:1 2002:1 2003:2 2004:2",
+                  "SELECT round(min(EIRatio)::numeric, 3), round(max(EIRatio)::numeric, 3) FROM FSOut_DS4Entrainment WHERE RunID = {0}", "0.211:0.429")
+        Finally
+            cdt.DoGeneralCommand(CommandType.Text, "UPDATE FS_DS4_Temporal_Weights SET TemporalWeight = TemporalWeight / 2", "", False)
+        End Try
     End Sub
 
     <Fact>

@@ -436,6 +436,13 @@ Public Class CReddScour
                         dateCurrent = dateCurrent.AddDays(1)
                         nIndex += 1
                     Next
+                    ' Days after the last flow row get NaN too.
+                    Do While nIndex < arrFlow.Length
+                        arrFlow(nIndex) = Single.NaN
+                        arrDatesReturned(nIndex) = dateCurrent
+                        dateCurrent = dateCurrent.AddDays(1)
+                        nIndex += 1
+                    Loop
 
 
                     ' Each spawn row i_first is scored against the flows from day offset i_first
@@ -596,6 +603,7 @@ GetOut:
                         'Move forward to the first spawn date on or after the flow date
                         Do While dateCurrentFlow > dateSpawn AndAlso dateCurrentFlow <> Date.MinValue
                             nIncubationIndex += 1
+                            If nIncubationIndex > Me.dtIncubation.Rows.Count - 1 Then Exit For 'NO MORE SPAWN DAYS FOR THIS REACH.
                             dateSpawn = Convert.ToDateTime(Me.dtIncubation.Rows(nIncubationIndex).Item(mk_sTblColSpawnDate))
                         Loop
 
@@ -908,11 +916,11 @@ NoData:
             i = 0
             For Each summRows In Timing.Rows
 
-                ' Period dates are moved into the year of the first returned date. A period whose
-                ' end month comes before its start month then ends before it starts and matches no
-                ' day.
-                arrStartDates(i) = DateSerial(arrDatesReturned(0).Year, Convert.ToInt32(Convert.ToDateTime(summRows.Item("StartDate")).Month), Convert.ToInt32(Convert.ToDateTime(summRows.Item("StartDate")).Day))
-                arrEndDates(i) = DateSerial(arrDatesReturned(0).Year, Convert.ToInt32(Convert.ToDateTime(summRows.Item("EndDate")).Month), Convert.ToInt32(Convert.ToDateTime(summRows.Item("EndDate")).Day))
+                ' Period dates keep their stored years, moved by as many years as the first
+                ' period's start is moved into the year of the first returned date, so a period
+                ' after December 31 stays in the next year.
+                arrStartDates(i) = Convert.ToDateTime(summRows.Item("StartDate")).AddYears(arrDatesReturned(0).Year - Convert.ToDateTime(Timing.Rows(0).Item("StartDate")).Year)
+                arrEndDates(i) = Convert.ToDateTime(summRows.Item("EndDate")).AddYears(arrDatesReturned(0).Year - Convert.ToDateTime(Timing.Rows(0).Item("StartDate")).Year)
                 arrTdProp(i) = Convert.ToSingle(summRows.Item("Proportion")) / Convert.ToSingle(DateDiff(DateInterval.Day, Convert.ToDateTime(summRows.Item("StartDate")), Convert.ToDateTime(summRows.Item("EndDate"))) + 1)
                 i = i + 1
             Next

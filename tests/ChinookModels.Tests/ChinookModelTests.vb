@@ -67,6 +67,16 @@ Public Class ChinookModelTests
     <Fact>
     Public Sub ReddScour()
         Assert.Equal("3100 daily, 15 yearly | 2000:3 2001:1 2002:1 2003:3 2004:2", RunPM(9125, 222, "FSOut_ReddScour"))
+        ' Reach 13's temperatures (so its spawn days) end with water year 2002 and its flows start after it: the other reaches are still rated.
+        Dim cdt = New DataMaster.DataMaster().oSQL
+        Dim sMove As String = "UPDATE DataImport_Flow SET Date = Date + interval '{0} year', WaterYear = WaterYear + {0} WHERE DataInstanceID = 101 AND LocationID = 13 AND {1}; " &
+                              "UPDATE DataImport_Temperature SET Date = Date + interval '{0} year', WaterYear = WaterYear + {0} WHERE DataInstanceID = 111 AND LocationID = 13 AND {2}"
+        cdt.DoGeneralCommand(CommandType.Text, String.Format(sMove, 400, "Date < '2002-10-01'", "Date >= '2002-10-01'"), "", False)
+        Try
+            Assert.Equal("2125 daily, 10 yearly | 2000:3 2001:1 2002:1 2003:2 2004:2", RunPM(9125, 222, "FSOut_ReddScour"))
+        Finally
+            cdt.DoGeneralCommand(CommandType.Text, String.Format(sMove, -400, "Date > '2300-01-01'", "Date > '2300-01-01'"), "", False)
+        End Try
     End Sub
 
     ' Late-fall-run redds made January to March, dried as flows fall in spring (0.41, 0.39, 0.40, 0.41, 0.41) against 0.38 / 0.41.

@@ -93,6 +93,8 @@ Public Class PolygonLayer
         End Get
         Set(value As Date)
             _CurrentDate = value
+            ' The colours are those of the rows of the new date.
+            If _ReprojectedShapefile IsNot Nothing Then SetSymbology(_ReprojectedShapefile)
         End Set
     End Property
 
@@ -206,9 +208,12 @@ Public Class PolygonLayer
             ' The category name must convert to Integer, which holds only while location IDs are
             ' numeric.
             CurrentLocationID = CType(shapefile.Categories.Item(iShp).Name, Integer)
-            Dim arrRows As DataRow() = _dt.Select(_ReportLocation & " = " & CurrentLocationID.ToString)
-            ' Only a location with exactly one data row is coloured. With several rows, for
-            ' example one per date, its category keeps the generated style.
+            Dim sFilter As String = _ReportLocation & " = " & CurrentLocationID.ToString
+            ' Once a date is set (a time series), only the rows of that date count.
+            If _CurrentDate <> Nothing Then sFilter &= " AND " & _DateFieldName & " = #" & _CurrentDate.ToString(System.Globalization.DateTimeFormatInfo.InvariantInfo) & "#"
+            Dim arrRows As DataRow() = _dt.Select(sFilter)
+            ' Only a location with exactly one data row (of the current date, once one is set) is
+            ' coloured. With several rows its category keeps the generated style.
             If arrRows.Length = 1 Then
                 Dim oSpatialSymbology As cSpatialSymbology = _pRenderer.GetSymbology(arrRows(0))
                 ' RGB packs red + green*256 + blue*65536, so RGB(255, 128, 0) = 33023. Components

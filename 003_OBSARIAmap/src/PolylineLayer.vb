@@ -79,6 +79,8 @@ Public Class PolylineLayer
         End Get
         Set(value As Date)
             _CurrentDate = value
+            ' The colours are those of the rows of the new date.
+            If _ReprojectedShapefile IsNot Nothing Then SetSymbology(_ReprojectedShapefile)
         End Set
     End Property
 
@@ -169,9 +171,12 @@ Public Class PolylineLayer
         For iShp = 0 To shapefile.Categories.Count - 1
             ' The category name must convert to Integer.
             CurrentLocationID = CType(shapefile.Categories.Item(iShp).Name, Integer)
-            Dim arrRows As DataRow() = _dt.Select(_ReportLocation & " = " & CurrentLocationID.ToString)
-            ' Only a location with exactly one data row is styled. Locations with several rows
-            ' keep the generated style.
+            Dim sFilter As String = _ReportLocation & " = " & CurrentLocationID.ToString
+            ' Once a date is set (a time series), only the rows of that date count.
+            If _CurrentDate <> Nothing Then sFilter &= " AND " & _DateFieldName & " = #" & _CurrentDate.ToString(System.Globalization.DateTimeFormatInfo.InvariantInfo) & "#"
+            Dim arrRows As DataRow() = _dt.Select(sFilter)
+            ' Only a location with exactly one data row (of the current date, once one is set) is
+            ' styled. Locations with several rows keep the generated style.
             If arrRows.Length = 1 Then
                 Dim oSpatialSymbology As cSpatialSymbology = _pRenderer.GetSymbology(arrRows(0))
                 ' Only line colour, transparency and width are set, since a polyline has no fill.

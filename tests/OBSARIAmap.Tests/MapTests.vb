@@ -51,6 +51,48 @@ Public Class MapTests
     End Sub
 
     <Fact>
+    Public Sub PolygonLayerColoursEachLocationByTheRowsOfTheCurrentDate()
+        ' Two squares side by side, one row per location and date, the values swapped on the second date.
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "obsaria_areas_" & Guid.NewGuid().ToString("N") & ".shp")
+        Dim features = {-121.9, -121.4}.Select(Function(lon, i) New Feature(
+            New Polygon(New LinearRing({New Coordinate(lon, 37.2), New Coordinate(lon + 0.3, 37.2), New Coordinate(lon + 0.3, 38.2), New Coordinate(lon, 38.2), New Coordinate(lon, 37.2)})),
+            New AttributesTable(New Dictionary(Of String, Object) From {{"LocationID", i + 1}}))).ToArray()
+        NetTopologySuite.IO.Esri.Shapefile.WriteAllFeatures(features, path, WGS84)
+
+        Dim dt As New DataTable
+        dt.Columns.Add("LocationID", GetType(Integer))
+        dt.Columns.Add("Date", GetType(Date))
+        dt.Columns.Add("Value", GetType(Double))
+        dt.Rows.Add(1, #4/1/2001#, 5.0)
+        dt.Rows.Add(2, #4/1/2001#, 50.0)
+        dt.Rows.Add(1, #4/2/2001#, 50.0)
+        dt.Rows.Add(2, #4/2/2001#, 5.0)
+        Dim renderer As New cClassRenderer
+        For Each r In {({255, 0, 10}), ({0, 255, 100})}
+            Dim rule As New cSymbologyRule(New cSpatialSymbology("area") With {.FillRed = r(0), .FillBlue = r(1), .FillAlpha = 255, .BorderAlpha = 255, .SizeMin = 1})
+            rule.AddCriteria(New cSymbologyCriteria("Value", r(2)))
+            renderer.AddRule(rule)
+        Next
+
+        Dim map As New MapControl With {.Size = New Size(200, 200)}
+        map.SetExtent(-122.0, 37.0, -121.0, 38.5, 4326)
+        Dim layer As ILayer = New OBSARIA.map.Shapefile(path).CreateLayer(dt, renderer)
+        Assert.IsType(Of PolygonLayer)(layer)
+        map.AddLayer(layer)
+        For Each d In {(#4/1/2001#, Color.Red, Color.Blue), (#4/2/2001#, Color.Blue, Color.Red)}
+            layer.CurrentDate = d.Item1
+            Dim bmp As New Bitmap(200, 200)
+            map.AxMap.DrawToBitmap(bmp, New Rectangle(0, 0, 200, 200))
+            Dim colours = {-121.75, -121.25}.Select(Function(lon)
+                                                       Dim px, py As Double
+                                                       map.AxMap.ProjToPixel(MercatorX(lon), (map.Extent.MinY + map.Extent.MaxY) / 2, px, py)
+                                                       Return bmp.GetPixel(CInt(px), CInt(py)).ToArgb()
+                                                   End Function).ToArray()
+            Assert.Equal({d.Item2.ToArgb(), d.Item3.ToArgb()}, colours)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub SetExtentAndZoomChangeTheExtentAndRaiseTheEvent()
         Dim map As New MapControl With {.Size = New Size(200, 100)}
         Dim raised As Integer = 0

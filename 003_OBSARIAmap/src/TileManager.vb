@@ -113,8 +113,8 @@ Public Class TileManager
             Dim m5 As Match = rgx5.Match(lodstr)
 
             Dim level As Integer = CType(m5.Groups(1).Value, Integer)
-            Dim resolution As Double = CType(m5.Groups(2).Value, Double)
-            Dim scale As Double = CType(m5.Groups(3).Value, Double)
+            Dim resolution As Double = Double.Parse(m5.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+            Dim scale As Double = Double.Parse(m5.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
 
             Dim zl As New Zoomlevels(level, resolution, scale)
             _Zoomlevels.Add(zl)
@@ -124,8 +124,8 @@ Public Class TileManager
         Dim rgx3 As New Regex("""origin"":.*?""x"":(.*?),.*?""y"":(.*?)}", RegexOptions.Singleline)
         Dim m3 As Match = rgx3.Match(ServerSettingsString)
 
-        _OriginX = CType(m3.Groups(1).Value, Double)
-        _OriginY = CType(m3.Groups(2).Value, Double)
+        _OriginX = Double.Parse(m3.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+        _OriginY = Double.Parse(m3.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
 
     End Sub
 
@@ -159,6 +159,8 @@ Public Class TileManager
                     RaiseEvent TileDownloaded(tile, Nothing)
                     tile.Available = True
                 Else
+                    ' Not available until downloaded, also when a list comes back for a missing file.
+                    tile.Available = False
                     _TileServer.DownloadTileAsync(tile)
                     ' The world file depends only on the tile's grid position, so it is written
                     ' without waiting for the image.
@@ -579,7 +581,7 @@ Public Class TileDownloadRequest
             End If
 
             ' Reached only when no exception occurred. After a failure only the exception event is
-            ' raised, and the tile stays in the shared in-progress list.
+            ' raised, and the server's handler takes the tile off the shared in-progress list.
             OnDownloadFinished()
 
         Catch ex As Exception
@@ -646,6 +648,12 @@ Public Class TileServer
         Dim cr As New TileDownloadRequest(oTile)
         AddHandler cr.SpatialVisualizationExceptionThrown, AddressOf OnSpatialVisualizationExceptionThrown
         AddHandler cr.TileDownloadDone, AddressOf OnTileDownloaded
+        ' A failed download leaves the in-progress list, so a later request fetches the tile again.
+        AddHandler cr.SpatialVisualizationExceptionThrown, Sub(spex)
+                                                             SyncLock _TilesProcessing
+                                                                 _TilesProcessing.Remove(cr.Tile)
+                                                             End SyncLock
+                                                         End Sub
         cr.Start()
 
     End Sub

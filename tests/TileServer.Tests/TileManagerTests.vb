@@ -71,4 +71,33 @@ Public Class TileManagerTests
         _service.Stop()
         Assert.True(Fetch(manager, manager.GetTileList(Scale7, Sacramento)))
     End Sub
+
+    <Fact>
+    Public Sub LevelsAreReadUnderACultureWithADecimalComma()
+        Dim culture As Globalization.CultureInfo = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.Equal(Scale7, New TileManager(_url, _cache).GetNearestScale(4600000), 3)
+        Finally
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ATileThatFailedOrLeftTheCacheIsFetchedAgain()
+        Dim manager As New TileManager(_url, _cache)
+        ' Level 8, which no other test fetches (the in-progress list is the process's).
+        Dim tiles As List(Of cTile) = manager.GetTileList(Scale7 / 2, Sacramento)
+        ' An address the service doesn't know: every download fails with "not found".
+        manager.ServerURL = _url & "x"
+        manager.RequestAllTiles(tiles)
+        Thread.Sleep(3000)
+        manager.ServerURL = _url
+        Assert.True(Fetch(manager, tiles), "failed tiles not fetched again")
+
+        ' The same list again, one image gone from the cache: done once it is downloaded again.
+        IO.File.Delete(tiles(0).ImageFile)
+        Assert.True(Fetch(manager, tiles))
+        Assert.True(IO.File.Exists(tiles(0).ImageFile))
+    End Sub
 End Class

@@ -15,6 +15,17 @@ Public Class MapTests
         Return rule
     End Function
 
+    ''' <summary>Draws the 200 x 200 map and returns the colours at the longitudes, halfway up.</summary>
+    Private Shared Function PixelColours(map As MapControl, lons As Double()) As Integer()
+        Dim bmp As New Bitmap(200, 200)
+        map.AxMap.DrawToBitmap(bmp, New Rectangle(0, 0, 200, 200))
+        Return lons.Select(Function(lon)
+                               Dim px, py As Double
+                               map.AxMap.ProjToPixel(MercatorX(lon), (map.Extent.MinY + map.Extent.MaxY) / 2, px, py)
+                               Return bmp.GetPixel(CInt(px), CInt(py)).ToArgb()
+                           End Function).ToArray()
+    End Function
+
     <Fact>
     Public Sub PolylineLayerDrawsEachLocationWithTheFirstRuleItPasses()
         ' Four north-south lines in lon/lat; location 2 has two of them, and location 3 has no data
@@ -40,14 +51,7 @@ Public Class MapTests
         Assert.IsType(Of PolylineLayer)(layer)
         map.AddLayer(layer)
 
-        Dim bmp As New Bitmap(200, 200)
-        map.AxMap.DrawToBitmap(bmp, New Rectangle(0, 0, 200, 200))
-        Dim colours = {-121.8, -121.5, -121.2, -121.35}.Select(Function(lon)
-                                                          Dim px, py As Double
-                                                          map.AxMap.ProjToPixel(MercatorX(lon), (map.Extent.MinY + map.Extent.MaxY) / 2, px, py)
-                                                          Return bmp.GetPixel(CInt(px), CInt(py)).ToArgb()
-                                                      End Function).ToArray()
-        Assert.Equal({Color.Red.ToArgb(), Color.Blue.ToArgb(), Color.White.ToArgb(), Color.Blue.ToArgb()}, colours)
+        Assert.Equal({Color.Red.ToArgb(), Color.Blue.ToArgb(), Color.White.ToArgb(), Color.Blue.ToArgb()}, PixelColours(map, {-121.8, -121.5, -121.2, -121.35}))
     End Sub
 
     <Fact>
@@ -81,14 +85,7 @@ Public Class MapTests
         map.AddLayer(layer)
         For Each d In {(#4/1/2001#, Color.Red, Color.Blue), (#4/2/2001#, Color.Blue, Color.Red)}
             layer.CurrentDate = d.Item1
-            Dim bmp As New Bitmap(200, 200)
-            map.AxMap.DrawToBitmap(bmp, New Rectangle(0, 0, 200, 200))
-            Dim colours = {-121.75, -121.25}.Select(Function(lon)
-                                                       Dim px, py As Double
-                                                       map.AxMap.ProjToPixel(MercatorX(lon), (map.Extent.MinY + map.Extent.MaxY) / 2, px, py)
-                                                       Return bmp.GetPixel(CInt(px), CInt(py)).ToArgb()
-                                                   End Function).ToArray()
-            Assert.Equal({d.Item2.ToArgb(), d.Item3.ToArgb()}, colours)
+            Assert.Equal({d.Item2.ToArgb(), d.Item3.ToArgb()}, PixelColours(map, {-121.75, -121.25}))
         Next
     End Sub
 
